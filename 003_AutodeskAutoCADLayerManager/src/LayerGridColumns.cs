@@ -1,0 +1,427 @@
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+using System.ComponentModel;
+using Autodesk.AutoCAD.DatabaseServices;
+
+
+namespace Autodesk.AutoCAD.LayerManager
+{
+  /// <summary>
+  /// Status column: a double-click on its icons shows the objects that use the layer, and
+  /// ctrl+shift is passed as an extra flag.
+  /// </summary>
+  internal class LayerGridUsedColumn : LayerGridBaseColumn
+  {
+    public LayerGridUsedColumn(LayerViewManager mgr, string mappingName, string headerText,
+        LayerPropertyPainter painter, ImageList imgs)
+      : base(mappingName, headerText, painter, null)
+    {
+      mgr_ = mgr;
+    }
+
+    public override bool OnMouseDown(MouseEventArgs e, CurrencyManager source, int rowNum)
+    {
+      // Only double-clicks are handled here; a single click goes on to selection.
+      if (e.Button == MouseButtons.Left && e.Clicks == 2) //no long click or single click in this column
+      {
+        LayerRecord layer = source.List[rowNum] as LayerRecord;
+        if (layer != null)
+        {
+          // Picks the "show" action from the click's x position inside the cell's icon pattern,
+          // limited to the first 50 pixels.
+          bool show = ((e.X % 18) < 10 && e.X < 50);
+
+          mgr_.ShowLayerUsedByObjects(
+              layer, show,
+              ((Control.ModifierKeys & Keys.Control) == Keys.Control
+              && (Control.ModifierKeys & Keys.Shift) == Keys.Shift));
+          return true;
+        }
+      }
+
+      return base.OnMouseDown(e, source, rowNum);
+    }
+
+    private LayerViewManager mgr_;
+  }
+
+  internal class LayerGridNameColumn : LayerGridTextColumn
+  {
+    LayerViewManager mgr_;
+
+    public LayerGridNameColumn(LayerViewManager mgr, string mappingName, string headerText,
+        TextPropertyPainter painter)
+      : base(mappingName, headerText, painter)
+    {
+      mgr_ = mgr;
+    }
+
+    /// <summary>
+    /// Normalises any casing of the zero-layer name to its stored form and rejects a name another
+    /// layer already uses; a change of case only on the same layer is allowed.
+    /// </summary>
+    protected override bool OnAcceptEditing(ref string val)
+    {
+      LayerRecord layer = mgr_.CurrentView[DataGrid.CurrentCell.RowNumber] as LayerRecord;
+
+      if (string.Compare(val, ZeroLayer.Name, true) == 0)
+      {
+        val = ZeroLayer.Name;
+        return true;
+      }
+      if (string.Compare(val, ((AbstractLayerRecord)layer).Name, false) != 0 &&
+          mgr_.CurrentView.Find(val) >= 0)
+        throw new InvalidPropertyValueException(
+            LocalResources.GetString("IDS_NOM_LAYER_NAME_DUPLICATED"),
+            null,
+            true);
+
+      //change name only if it is a valid name. But for the "0" layer we don't want to call
+      // this routine here since it will fail because the "0" layer already exists - but
+      // in the recycle bin
+      if (((Autodesk.AutoCAD.DatabaseServices.DBObject)(layer.RealLayer)).ObjectId != Autodesk.AutoCAD.DatabaseServices.SymbolUtilityServices.LayerZeroId)
+        layer.RealLayer.Name = val;
+
+      if (layer.RealLayer.IsErased)
+      {
+        mgr_.CurrentView.DeleteErasedLayer(layer);
+        layer.Undelete(val);
+
+      }
+      // Re-filters and re-sorts so a renamed layer moves to its new place.
+      mgr_.CurrentView.ApplyFilterAndSort();
+
+      return true;
+    }
+  }
+
+  #region LayerGridColumns
+  /// <summary>
+  /// Column base class: holds one value while it is edited and writes it back only when it differs
+  /// from the original, then paints selection and the focus frame itself.
+  /// </summary>
+  internal class LayerGridBaseColumn : DataGridColumnStyle, IEditingEvents
+  {
+    public LayerGridBaseColumn(string mappingName,
+        string headerText,
+        LayerPropertyPainter painter,
+        LayerPropertyEditor editor)
+    {
+      MappingName = mappingName;
+      HeaderText = headerText;
+      painter_ = painter;
+      AllowNull = false;
+
+      curVal_ = null;
+      oldVal_ = null;
+
+      // -1 means not yet attached to a grid, and no row being edited.
+      myIndex_ = -1;
+      rowBeingEdited_ = -1;
+      editor_ = editor;
+      backBrush_ = new System.Drawing.SolidBrush(System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.Highlight));
+    }
+
+    protected object ValueBeingEdited
+    {
+      get
+      {
+        return curVal_;
+      }
+
+      set
+      {
+        curVal_ = value;
+      }
+    }
+
+    public bool AllowNull
+    {
+      get
+      {
+        return allowNull_;
+      }
+
+      set
+      {
+        allowNull_ = value;
+      }
+    }
+
+    protected LayerGrid DataGrid
+    {
+      get
+      {
+        return grid_;
+      }
+    }
+
+    public bool IsEditing
+    {
+      get
+      {
+        return !(rowBeingEdited_ == -1);
+      }
+    }
+
+    public int RowBeingEdited
+    {
+      get
+      {
+        return rowBeingEdited_;
+      }
+    }
+
+    public virtual bool OnMouseDown(MouseEventArgs e, CurrencyManager source, int rowNum)
+    {
+      //Can't start editing without being in view so if currently being edited, 
+      // ignore the mouse down - it must be on the edit control
+      if (RowBeingEdited == rowNum)
+        return true;
+
+      return false; //nothing to do
+    }
+
+    public virtual bool OnMouseUp(MouseEventArgs e, CurrencyManager source, int rowNum)
+    {
+      return false; //nothing to do
+    }
+
+    public virtual bool OnKeyDown(KeyEventArgs ke, CurrencyManager source, int rowNum)
+    {
+      //F2 - means edit grid cell
+      if (ke.KeyData == Keys.F2)
+        return true;
+
+      return false; //nothing to do
+    }
+
+    protected override void Abort(int rowNum)
+    {
+      if (RowBeingEdited == rowNum)
+      {
+        object val = ValueBeingEdited;
+        rowBeingEdited_ = -1;
+        curVal_ = null;
+        oldVal_ = null;
+      }
+    }
+
+    public bool IsValueDifferent(object val)
+    {
+      // Compares with TriState rules, so DBNull and null match only themselves.
+      return (!TriState.Equals(val, oldVal_));
+    }
+
+    protected override bool Commit(CurrencyManager dataSource, int rowNum)
+    {
+      // rowBeingEdited_ is cleared before the write, so a setter that throws still leaves the
+      // column out of edit mode.
+      if (RowBeingEdited == rowNum && rowNum != -1)
+      {
+        object val = ValueBeingEdited;
+
+        rowBeingEdited_ = -1;  
+        if (IsValueDifferent(val))
+        {
+          try
+          {
+            SetColumnValueAtRow(dataSource, rowNum, val);
+          }
+          catch (System.Reflection.TargetInvocationException e)
+          {
+            //remap the exception to what was thrown not this wierd one
+            throw e.InnerException;
+          }
+          Invalidate();
+        }
+        curVal_ = null;
+        oldVal_ = null;
+
+      }
+      return true;
+    }
+
+    protected override int GetMinimumHeight()
+    {
+      return 16;
+    }
+
+    protected override int GetPreferredHeight(Graphics g, object value)
+    {
+      return 16;
+    }
+
+    protected override Size GetPreferredSize(Graphics g, object value)
+    {
+      return new Size(40, GetPreferredHeight(g, value));
+    }
+
+    protected override void Edit(CurrencyManager source, int rowNum,
+        Rectangle bounds, bool readOnly, string instantText, bool cellIsVisible)
+    {
+      // Ignores a read-only column and rows past the end of the source; a null value is not edited
+      // either.
+      if (this.ReadOnly || rowNum >= source.Count)
+        return;
+
+      object originalValue = GetColumnValueAtRow(source, rowNum);
+      if (!AllowEdit(originalValue))
+        return;
+
+      rowBeingEdited_ = rowNum;
+      ValueBeingEdited = originalValue;
+      oldVal_ = originalValue;
+    }
+
+    protected virtual bool AllowEdit(object val)
+    {
+      if (val == null)
+        return false;
+      return true;
+    }
+
+    protected sealed override void Paint(Graphics g,
+        Rectangle bounds, CurrencyManager source, int rowNum)
+    {
+      Paint(g, bounds, source, rowNum, false);
+    }
+
+    protected sealed override void Paint(
+        Graphics g,
+        Rectangle bounds,
+        CurrencyManager source,
+        int rowNum,
+        bool alignToRight)
+    {
+      using (SolidBrush backBrush = new SolidBrush(DataGrid.BackgroundColor))
+      {
+        using (SolidBrush foreBrush = new SolidBrush(DataGrid.ForeColor))
+        {
+          base.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight);
+        }
+      }
+    }
+
+    /// <summary>
+    /// Selected rows get the highlight brush; the focused current cell gets a one-pixel fore-colour
+    /// frame inside a one-pixel margin.
+    /// </summary>
+    protected sealed override void Paint(Graphics g,
+        Rectangle bounds, CurrencyManager source, int rowNum,
+        Brush backBrush, Brush foreBrush, bool alignToRight)
+    {
+      LayerGrid grid = DataGrid;
+      if (grid.IsSelected(rowNum))
+        backBrush = backBrush_;
+
+      g.FillRectangle(backBrush, bounds);
+      bounds.Inflate(-1, -1);
+
+      if (grid.Focused)
+      {
+        if (grid.CurrentRowIndex == rowNum)
+        {
+          if (myIndex_ == grid.CurrentCell.ColumnNumber)
+          {
+            g.FillRectangle(foreBrush, bounds);
+            bounds.Inflate(-1, -1);
+            g.FillRectangle(backBrush, bounds);
+
+            //draw contents as if they are highlighted
+            PaintForeground(g, bounds, source, rowNum,
+                backBrush, foreBrush, alignToRight);
+            return;
+          }
+        }
+      }
+      //draw content as if is is not highlighted
+      PaintForeground(g, bounds, source, rowNum,
+          backBrush, foreBrush, alignToRight);
+    }
+
+    protected LayerPropertyPainter Painter
+    {
+      get
+      {
+        return painter_;
+      }
+    }
+
+    protected virtual void PaintForeground(Graphics g, Rectangle bounds,
+        CurrencyManager source, int rowNum, Brush backBrush, Brush foreBrush, bool alignToRight)
+    {
+      Painter.Paint((AbstractLayerRecord)source.List[rowNum],
+          GetColumnValueAtRow(source, rowNum), g,
+          bounds, backBrush, foreBrush, DataGrid.Font, alignToRight);
+    }
+
+    public virtual string GetToolTipText(CurrencyManager source, int rowNum, ref Rectangle bounds)
+    {
+      return Painter.GetToolTipText(GetColumnValueAtRow(source, rowNum), ref bounds);
+    }
+
+    public virtual SizeF MeasureItem(CurrencyManager source, int rowNum, Graphics g, Font font)
+    {
+      return Painter.MeasureItem(GetColumnValueAtRow(source, rowNum), g, font);
+    }
+
+    protected override void SetDataGridInColumn(System.Windows.Forms.DataGrid value)
+    {
+      grid_ = (LayerGrid)value;
+      // The index is fixed when the column is attached, so the column must already be in the
+      // collection by then.
+      myIndex_ = grid_.TableStyle.GridColumnStyles.IndexOf(this);
+    }
+
+    protected LayerPropertyEditor Editor
+    {
+      get
+      {
+        return editor_;
+      }
+    }
+
+    /// <summary>
+    /// Starts an edit if none is open, runs the editor on the value, and commits only when the
+    /// editor reports a change; returns whether the value was committed.
+    /// </summary>
+    public virtual bool EditValue(CurrencyManager dataSource, int rowNum, bool mouseUp)
+    {
+      Rectangle bounds = DataGrid.GetCellBounds(DataGrid.CurrentCell);
+
+      if (!IsEditing)
+        Edit(dataSource, rowNum, bounds, false, null);
+
+      if (IsEditing && ValueBeingEdited != null && Editor != null)
+      {
+        if (Editor.Edit(DataGrid, ref curVal_))
+        {
+          Commit(dataSource, RowBeingEdited);
+          return true;
+        }
+
+        Invalidate();
+      }
+
+      return false;
+    }
+
+    private int myIndex_;
+    private LayerPropertyPainter painter_;
+    private LayerPropertyEditor editor_;
+    private SolidBrush backBrush_;
+
+    private object curVal_;     // value being edited (not on the grid yet)
+    private object oldVal_;     // original value
+
+    private bool allowNull_;
+    private LayerGrid grid_;
+    private int rowBeingEdited_;
+  }
+  #endregion
+
+
+
+}

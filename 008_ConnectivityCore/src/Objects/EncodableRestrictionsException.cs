@@ -1,0 +1,87 @@
+using System;
+using System.Xml;
+using System.Diagnostics;
+using System.Resources;
+
+using Connectivity.Core.Exceptions;
+using Connectivity.Core.Validation;
+using Connectivity.Core.Util;
+using Connectivity.Core.Security;
+using Connectivity.Core.Util.Trace;
+
+namespace Connectivity.Core.Objects
+{
+	/// <summary>
+	/// Hides the base Code with a typed view of the same numeric value.
+	/// </summary>
+	public class SecurityRestriction : Restriction
+	{
+		public SecurityRestriction(SecurityRestrictionCodes code, long offendingEntityId, params object[] paramList)
+			: base((int)code, offendingEntityId, paramList)
+		{
+		}
+		public SecurityRestrictionCodes Code
+		{
+			get
+			{
+				return (SecurityRestrictionCodes)base.Code;
+			}
+		}
+	}
+
+	public class SecurityRestrictions : Restrictions
+	{
+		public SecurityRestrictions()
+		{
+		}
+	}
+}
+
+namespace Connectivity.Core.Exceptions
+{
+	public abstract class EncodableRestrictionsException : EncodableException
+	{
+		public Restrictions m_restrictions;
+		public EncodableRestrictionsException(Enum errCode, Restrictions restrictions)
+			: base(errCode)
+		{
+			m_restrictions = restrictions;
+		}
+		protected override void WriteSoapDetailEncodedXml(System.Diagnostics.TraceSwitch traceSwitch, System.Xml.XmlTextWriter wtr)
+		{
+			base.WriteSoapDetailEncodedXml(traceSwitch, wtr); ;
+
+			// Write restrictions
+			wtr.WriteStartElement("sl:restrictions");
+			foreach (Restriction rest in m_restrictions)
+			{
+				wtr.WriteStartElement("sl:restriction");
+				// Only the code and parameters are written; OffendingMasterId is not part of the
+				// encoded detail.
+				wtr.WriteAttributeString("sl:code", Convert.ToInt32(rest.Code).ToString());
+				for (int i = 0; i < rest.Parameters.Length; i++)
+				{
+					wtr.WriteStartElement("sl:param");
+					wtr.WriteAttributeString("sl:index", i.ToString());
+					// Each parameter is written as its ToString text with its position, so a null
+					// parameter fails here.
+					wtr.WriteString(rest.Parameters[i].ToString());
+					wtr.WriteEndElement();
+				}
+				wtr.WriteEndElement();
+			}
+			wtr.WriteEndElement();
+		}
+	}
+}
+
+namespace Connectivity.Core.Objects
+{
+	public class EncodableSecurityRestrictionsException : EncodableRestrictionsException
+	{
+		public EncodableSecurityRestrictionsException(SecurityRestrictions restrictions)
+			: base(SecurityErrCodes.RestrictionsOccurred, restrictions)
+		{
+		}
+	}
+}

@@ -1,0 +1,19 @@
+namespace Connectivity.Core.Objects
+{
+    /// <summary>
+    /// Specifies the transaction needs of service methods.
+    /// </summary>
+    public enum TransactionReqs
+    {
+        /// <summary>
+        /// Implicit values 0 to 3 in declaration order; RequiresNone is the default.
+        /// </summary>
+        RequiresNone,
+
+        RequiresNew,
+
+        Requires,
+
+        Supported
+    }
+}

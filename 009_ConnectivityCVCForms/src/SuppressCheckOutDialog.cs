@@ -1,0 +1,65 @@
+using System.Windows.Forms;
+
+using Connectivity.Explorer.Framework;
+
+namespace Connectivity.CVC.Forms
+{
+    /// <summary>
+    /// Contains load/save access to the suppress check out dialog setting and for all of the check out 
+    /// dialog preferences.
+    /// </summary>
+    public class SuppressCheckOutDialog
+    {
+        /// <summary>
+        /// Persisted category for the plain check-out dialog; it differs from
+        /// "CheckOutDialogOnFileOpenOptions" so the two check-out dialogs keep separate choices.
+        /// </summary>
+        private const string CATEGORY = "CheckOutDialogOptions";
+        private const string SUPPRESS_SETTING = "Suppressed";
+        private const string GET_LATEST_VERSION = "GetLatestVersion";
+        private const string INCLUDE_CHILDREN = "IncludeChildren";
+        private const string INCLUDE_PARENTS = "IncludeParents";
+
+        /// <summary>
+        /// Gets or sets whether the dialog is suppressed.
+        /// When it is suppressed, it will close and the option to show it is disabled.
+        /// </summary>
+        static public bool SuppressSetting
+        {
+            // Shown by default until the user suppresses it.
+            get { return GlobalPreferences.Get(CATEGORY, SUPPRESS_SETTING, false); }
+            set { GlobalPreferences.Set(CATEGORY, SUPPRESS_SETTING, value); }
+        }
+
+        /// <summary>
+        /// [Vault only] Gets or sets bool if the latest file version should be retrieved with a check out.
+        /// </summary>
+        static public bool GetLatestVersion
+        {
+            // Off by default, so a check-out does not fetch the latest version unless the user has
+            // chosen it.
+            get { return GlobalPreferences.Get(CATEGORY, GET_LATEST_VERSION, false); }
+            set { GlobalPreferences.Set(CATEGORY, GET_LATEST_VERSION, value); }
+        }
+
+        /// <summary>
+        /// Gets or sets bool if child files should be included in the check out.
+        /// </summary>
+        static public bool IncludeChildren
+        {
+            // This dialog includes children by default, whereas SuppressCheckOutDialogOnFileOpen
+            // defaults the same preference name to false.
+            get { return GlobalPreferences.Get(CATEGORY, INCLUDE_CHILDREN, true); }
+            set { GlobalPreferences.Set(CATEGORY, INCLUDE_CHILDREN, value); }
+        }
+
+        /// <summary>
+        /// Gets or sets bool if parent files should be included in the check out.
+        /// </summary>
+        static public bool IncludeParents
+        {
+            get { return GlobalPreferences.Get(CATEGORY, INCLUDE_PARENTS, false); }
+            set { GlobalPreferences.Set(CATEGORY, INCLUDE_PARENTS, value); }
+        }
+    }
+}

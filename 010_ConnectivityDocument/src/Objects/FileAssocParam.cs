@@ -1,0 +1,20 @@
+namespace Connectivity.Document.Objects
+{
+	#region AssociationTypeEnum
+	public enum AssociationTypeEnum
+	{
+		Dependency		=	0,
+		Attachment		=   1,
+	}
+
+	/// <summary>
+	/// All is 3, the bitwise OR of Children and Parents.
+	/// </summary>
+	public enum AssociationRelationEnum 
+	{
+		Children		=	1,
+		Parents			=	2,
+		All				=	3,
+	}
+	#endregion
+}

@@ -1,0 +1,16 @@
+using System;
+using Connectivity.Core.Exceptions;
+
+namespace Connectivity.Document.Util
+{
+    /// <summary>
+    /// Carries a DocServiceErrCodes value with optional string parameters and an inner exception.
+    /// </summary>
+    public class DocumentException : EncodableException
+    {
+        public DocumentException(DocServiceErrCodes code) : base(code) { }
+        public DocumentException(DocServiceErrCodes code, Exception e) : base(code, e) { }
+        public DocumentException(DocServiceErrCodes code, string[] param) : base(code, param) { }
+        public DocumentException(DocServiceErrCodes code, string[] param, Exception e) : base(code, param, e) { }
+    }
+}

@@ -1,0 +1,50 @@
+using System;
+using System.IO;
+using System.Runtime.InteropServices;
+using Connectivity.Explorer.Framework;
+
+namespace InventorVault.Shortcuts {
+
+internal class CShortcutEventSink : IDisposable
+{
+    // Fields
+    private unsafe CSelectVaultFileDialog* m_pParentDlg;
+
+    // Methods
+    public unsafe CShortcutEventSink(CSelectVaultFileDialog* pParentDlg)
+    {
+        this.m_pParentDlg = pParentDlg;
+    }
+
+    public void OnShortcutExternalChanged()
+    {
+        // Reset runs before Load, so the externally changed shortcuts are read into a reset
+        // manager.
+        ExplorerApp.ShortcutMgr.Reset(false);
+        ExplorerApp.ShortcutMgr.Load();
+    }
+
+    // IDisposable overrides
+    protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
+    {
+    }
+
+    public void Dispose()
+    {
+        this.Dispose(true);
+        // Finalization is skipped once the sink has been disposed explicitly.
+        GC.SuppressFinalize(this);
+    }
+}
+
+internal class CFileChangeEventSink
+{
+    // Methods
+    public unsafe void OnChanged(object pSender, FileSystemEventArgs pEventArgs)
+    {
+        Module1.cly(Module1.clt());
+    }
+
+
+}
+}
