@@ -10,10 +10,12 @@ using Connectivity.Web.Services.Objects;
 using Connectivity.Core.Services;
 using Connectivity.Core.Security;
 using Connectivity.Core.Exceptions;
+using License = Connectivity.Web.Services.Objects.License;
 
 
 namespace Connectivity.Web.Services
 {
+	using Core = Connectivity.Core;
 	/// <summary>
 	///		Summary description for AdminService.
 	/// </summary>

@@ -3,7 +3,6 @@ using System.ComponentModel;
 using System.Web;
 using System.Web.UI;
 using Connectivity.Core;
-using Connectivity.Core.Aop;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Security;
 using System.Xml;

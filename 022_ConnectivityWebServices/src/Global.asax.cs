@@ -3,13 +3,8 @@ using System.ComponentModel;
 using System.Web;
 using System.Web.SessionState;
 using Connectivity.Core.Security;
-using Connectivity.Core.Storage.SystemsStore;
-using Connectivity.Core.Storage.MetaIndexStore;
-using Connectivity.Core.Storage.FsStore;
 using Connectivity.Core;
 using Connectivity.Core.Services;
-using Connectivity.Transport;
-using Connectivity.Core.Storage.FileStore;
 using Connectivity.Core.Util;
 
 

@@ -2,7 +2,6 @@ using System.Collections;
 using System.ComponentModel;
 using System.Web.Services;
 using Connectivity.Core;
-using Connectivity.Core.Aop;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Security;
 using Connectivity.Web.Services.Objects;
@@ -10,6 +9,7 @@ using Connectivity.Web.Services.Objects;
 
 namespace Connectivity.Web.Services
 {
+	using Core = Connectivity.Core;
 	/// <summary>
 	/// The Information Web Service returns the server name and the products and facilities
 	/// supported by the server.

@@ -10,6 +10,7 @@ using Connectivity.Core.Services;
 
 namespace Connectivity.Web.Services
 {
+	using Core = Connectivity.Core;
 	/// <summary>
 	/// Factory Job related functions.
 	/// </summary>

@@ -11,6 +11,7 @@ using Connectivity.Web.Services.Objects;
 
 namespace Connectivity.Web.Services
 {
+	using Core = Connectivity.Core;
 	[WebService(Namespace="http://AutodeskDM/Services/KnowledgeVault/01/02/2007/")]
 	public class KnowledgeVaultService : System.Web.Services.WebService
 	{

@@ -14,6 +14,7 @@ using Connectivity.Web.Services.Objects;
 
 namespace Connectivity.Web.Services
 {
+	using Core = Connectivity.Core;
 	/// <summary>
 	/// Summary description for SecurityService.
 	/// </summary>

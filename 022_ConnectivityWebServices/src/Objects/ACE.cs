@@ -4,6 +4,7 @@ using System.Xml.Serialization;
 
 namespace Connectivity.Web.Services.Objects
 {
+	using Core = Connectivity.Core;
 	[XmlType("ACE")]
 	public class ACE
 	{

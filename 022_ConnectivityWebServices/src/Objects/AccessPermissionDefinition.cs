@@ -3,6 +3,7 @@ using System.Xml.Serialization;
 
 namespace Connectivity.Web.Services.Objects
 {
+	using Core = Connectivity.Core;
 	[XmlType("AccessPermisDef")]
 	public class AccessPermissionDefinition
 	{

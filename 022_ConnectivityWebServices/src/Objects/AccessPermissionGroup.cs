@@ -3,6 +3,7 @@ using Connectivity.Core.Exceptions;
 
 namespace Connectivity.Web.Services.Objects
 {
+	using Core = Connectivity.Core;
 	[XmlType("AccessPermisGrp")]
 	public class AccessPermissionGroup
 	{

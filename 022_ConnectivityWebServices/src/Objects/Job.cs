@@ -3,16 +3,10 @@ using System.Collections;
 using Connectivity.Core;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Services;
-using Connectivity.Core.LogUtil;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Security;
 using System.Security.Principal;
-using Connectivity.Transport;
-using Connectivity.Core.Storage.SystemsStore;
 using System.Runtime.CompilerServices;
-using Connectivity.Core.Storage.MetaIndexStore;
-using Connectivity.Core.PerfCounter;
-using Connectivity.Core.GarbageCollection;
 using Connectivity.Core.Util;
 
 namespace Connectivity.Web.Services.Objects

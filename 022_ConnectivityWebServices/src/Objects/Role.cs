@@ -4,6 +4,7 @@ using Connectivity.Core.Exceptions;
 
 namespace Connectivity.Web.Services.Objects
 {
+	using Core = Connectivity.Core;
 	[XmlType("Role")]
 	public class Role
 	{

@@ -2,13 +2,8 @@ using System;
 using Connectivity.Core;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Services;
-using Connectivity.Core.Storage.FileStore;
-using Connectivity.Core.Storage.SystemsStore;
 using System.Collections;
-using Connectivity.Core.Storage.MetaIndexStore;
-using Connectivity.Core.Storage.FsIndex;
 using Connectivity.Core.Util;
-using Connectivity.Transport;
 using Connectivity.Core.Exceptions;
 
 namespace Connectivity.Web.Services.Objects

@@ -36,6 +36,8 @@ namespace WebHost
 			if (string.IsNullOrEmpty(port))
 				port = "8280";
 			site = Path.GetFullPath(site);
+			// Relative paths in the site's configuration are taken from the site folder.
+			Directory.SetCurrentDirectory(site);
 
 			CopyHostToBin(site);
 			Host host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), vpath, site);

@@ -1,0 +1,1 @@
+<%@ Page Language="C#" Inherits="Connectivity.Web.Services.EntityDataCommandRequest" AutoEventWireup="false" %>

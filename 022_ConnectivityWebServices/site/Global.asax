@@ -1,0 +1,1 @@
+<%@ Application Inherits="Connectivity.Web.Services.Global" %>

@@ -1,0 +1,18 @@
+#!/bin/bash
+# Starts the server: the private MariaDB (scripts/db.sh) and the web host (stubs/WebHost) serving the
+# site 022_ConnectivityWebServices/site under /AutodeskDM/Services on 127.0.0.1, port
+# BACKEND_WEB_PORT (default 8280). Builds the site's assemblies into site/bin first unless
+# BACKEND_NO_BUILD is set. Runs in the foreground; Ctrl+C stops the web host (MariaDB keeps running).
+set -e
+ROOT="$(cd "$(dirname "$0")/.." && pwd)"
+cd "$ROOT"
+PORT="${BACKEND_WEB_PORT:-8280}"
+SITE="$ROOT/022_ConnectivityWebServices/site"
+if [ -z "$BACKEND_NO_BUILD" ]; then
+  for proj in 022_ConnectivityWebServices/Connectivity.Web.Services.csproj stubs/WebHost/WebHost.csproj; do
+    dotnet build "$proj" -v q -nologo >/dev/null || { dotnet build "$proj" -v q -nologo; exit 1; }
+  done
+fi
+scripts/db.sh
+echo "Base URL: http://127.0.0.1:$PORT/AutodeskDM/Services/"
+exec mono stubs/WebHost/bin/Debug/WebHost.exe --site "$SITE" --port "$PORT"
