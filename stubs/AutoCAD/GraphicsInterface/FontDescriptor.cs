@@ -1,0 +1,16 @@
+// Stands in for the CAD host's GraphicsInterface.FontDescriptor (a text style's font).
+namespace Autodesk.AutoCAD.GraphicsInterface
+{
+	public partial struct FontDescriptor
+	{
+		public FontDescriptor(string typeFace, bool bold, bool italic, int characterSet, int pitchAndFamily)
+		{
+			TypeFace = typeFace; Bold = bold; Italic = italic; CharacterSet = characterSet; PitchAndFamily = pitchAndFamily;
+		}
+		public string TypeFace { get; }
+		public bool Bold { get; }
+		public bool Italic { get; }
+		public int CharacterSet { get; }
+		public int PitchAndFamily { get; }
+	}
+}
