@@ -218,8 +218,7 @@ namespace DWFGenerator.DWFLibrary
 
                 //bring in the progid
                 //just in case the host appliacation has already launched another instance
-                Type oAppType = System.Type.GetTypeFromProgID("Inventor.Application");
-                m_objInventorApplication = System.Activator.CreateInstance(oAppType) as Inventor.Application;
+                m_objInventorApplication = Inventor.Application.GetOrCreate();
                 if (null == m_objInventorApplication)
                 {
                     lRes = 16;

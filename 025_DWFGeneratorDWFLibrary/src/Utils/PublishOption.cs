@@ -276,16 +276,6 @@ namespace DWFGenerator.DWFLibrary.Utils
 
   #region Enumerations
 
-  //The publish model type 
-  public enum PublishModel
-  {
-    //Custom DWF publishing.
-    CustomDWFPublish,
-
-    //Full DWF publishing.
-    FullDWFPublish
-  }//enum PublishModel
-
   //The units type 
   public enum Units
   {

@@ -28,9 +28,8 @@ namespace DWFGenerator.DWFLibrary.Utils
       m_PublishOptions = new PublishOptions();
       bool bDeserialized = false;
 
-      // Per-user settings folder under the roaming application data; the file name is appended
-      // with a backslash, so only Windows paths are expected.
-      string strVltHomeDir = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + @"\Autodesk\VaultCommon";
+      // Per-user settings folder under the roaming application data.
+      string strVltHomeDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Autodesk", "VaultCommon");
 
       //get the application current path
       string strCurrentPath = Directory.GetCurrentDirectory();
@@ -38,10 +37,10 @@ namespace DWFGenerator.DWFLibrary.Utils
       string strFileName = "Publish Options.xml";
 
       // Full path of publish option xml files
-      string strUserPublishOptionFileName = strVltHomeDir + "\\" + strFileName;
+      string strUserPublishOptionFileName = Path.Combine(strVltHomeDir, strFileName);
       // Relative to the process working directory, not the assembly folder, so the fallback copy
       // depends on how the host was started.
-      string strInstallPublishOptionFileName = strCurrentPath + "\\" + strFileName;
+      string strInstallPublishOptionFileName = Path.Combine(strCurrentPath, strFileName);
 
       try
       {
