@@ -12,13 +12,18 @@ namespace Autodesk.AutoCAD.DatabaseServices
 		internal readonly Dictionary<DBObject, DBObject> snapshots = new Dictionary<DBObject, DBObject>();
 		internal readonly List<DBObject> created = new List<DBObject>();
 		bool ended;
+		// A transaction handed out by TopTransaction only refers to the open one: disposing it
+		// ends nothing.
+		readonly Transaction real;
 
-		internal Transaction(TransactionManager manager) { this.manager = manager; }
+		internal Transaction(TransactionManager manager) { this.manager = manager; real = this; }
+		internal Transaction(Transaction open) { manager = open.manager; real = open; }
 
 		public DBObject GetObject(ObjectId id, OpenMode mode) { return GetObject(id, mode, false, false); }
 		public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased) { return GetObject(id, mode, openErased, false); }
 		public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased, bool forceOpenOnLockedLayer)
 		{
+			if (real != this) return real.GetObject(id, mode, openErased, forceOpenOnLockedLayer);
 			if (ended) throw new Runtime.Exception(ErrorStatus.NoActiveTransactions);
 			if (id.IsNull) throw new Runtime.Exception(ErrorStatus.NullObjectId, "eNullObjectId");
 			DBObject obj = id.Target;
@@ -31,6 +36,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 		public void AddNewlyCreatedDBObject(DBObject obj, bool add)
 		{
+			if (real != this) { real.AddNewlyCreatedDBObject(obj, add); return; }
 			if (obj.database == null) throw new Runtime.Exception(ErrorStatus.NullObjectId, "eNoDatabase");
 			if (!add) return;
 			if (!created.Contains(obj)) created.Add(obj);
@@ -38,6 +44,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 		public void Commit()
 		{
+			if (real != this) { real.Commit(); return; }
 			if (ended) throw new Runtime.Exception(ErrorStatus.NoActiveTransactions);
 			ended = true;
 			manager.End(this, true);
@@ -45,12 +52,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 		public void Abort()
 		{
+			if (real != this) { real.Abort(); return; }
 			if (ended) return;
 			ended = true;
 			manager.End(this, false);
 		}
 
-		protected override void Dispose(bool disposing) { Abort(); }
+		protected override void Dispose(bool disposing) { if (real == this) Abort(); }
 
 		internal void Track(DBObject obj)
 		{
@@ -79,7 +87,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			return t;
 		}
 
-		public Transaction TopTransaction { get { return open.Count == 0 ? null : open[open.Count - 1]; } }
+		public Transaction TopTransaction { get { return open.Count == 0 ? null : new Transaction(open[open.Count - 1]); } }
 		public int NumberOfActiveTransactions { get { return open.Count; } }
 
 		public DBObject GetObject(ObjectId id, OpenMode mode) { return Top.GetObject(id, mode, false, false); }
@@ -104,8 +112,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
 		internal void ObjectAdded(DBObject obj)
 		{
-			Transaction t = TopTransaction;
-			if (t != null) t.created.Add(obj);
+			if (open.Count > 0) open[open.Count - 1].created.Add(obj);
 		}
 
 		// Ending a transaction ends those started inside it first; a committed inner transaction
@@ -117,7 +124,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			while (open.Count - 1 > index) open[open.Count - 1].Abort();
 			open.RemoveAt(index);
 			if (!commit) { t.Undo(); }
-			Transaction outer = TopTransaction;
+			Transaction outer = open.Count == 0 ? null : open[open.Count - 1];
 			if (commit && outer != null)
 			{
 				foreach (KeyValuePair<DBObject, DBObject> s in t.snapshots)
