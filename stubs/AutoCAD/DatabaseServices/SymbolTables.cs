@@ -79,7 +79,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			get { return name; }
 			set
 			{
-				if (value == null || value.Length == 0 || value.Trim().Length == 0 || value.IndexOfAny(InvalidNameChars.ToCharArray()) >= 0 || value.Length > 255)
+				// Block names of the host's own spaces start with '*'.
+				string rest = value != null && this is BlockTableRecord && value.StartsWith("*") ? value.Substring(1) : value;
+				if (rest == null || rest.Length == 0 || rest.Trim().Length == 0 || rest.IndexOfAny(InvalidNameChars.ToCharArray()) >= 0 || value.Length > 255)
 					throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
 				if (database != null && ownerId.Target is SymbolTable)
 				{
