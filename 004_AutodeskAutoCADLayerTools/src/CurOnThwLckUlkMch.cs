@@ -45,8 +45,8 @@ namespace Autodesk.AutoCAD.LayerTools
 			}
 			catch{
 				m_ed.WriteMessage("\n" +  LocalResources.GetString("IDS_LAYERTOOLS_NOTHING_SELECTED"));
+				return false;
 			}
-			// If GetSelection threw, prRes is still null at this point.
 			if (prRes.Status == PromptStatus.OK)
 			{
 				// prRes.Value is a seleset object
@@ -275,6 +275,7 @@ namespace Autodesk.AutoCAD.LayerTools
 			}
 			catch {
 				m_ed.WriteMessage("\n" +  LocalResources.GetString("IDS_LAYERTOOLS_NOTHING_SELECTED"));
+				return false;
 			}
 	
 			if (prRes.Status == PromptStatus.OK)

@@ -37,6 +37,32 @@ namespace AutoCADHost
 			Ed.WriteMessage("Layer \"{0}\" created.", r.StringResult);
 		}
 
+		public static void LayerSet()
+		{
+			PromptResult name = Ed.GetString(new PromptStringOptions("\nLayer name: ") { AllowSpaces = true });
+			if (name.Status != PromptStatus.OK || name.StringResult.Length == 0) return;
+			PromptKeywordOptions o = new PromptKeywordOptions("\nSet layer [On/Off/Freeze/Thaw/Lock/Unlock]: ", "On Off Freeze Thaw Lock Unlock");
+			PromptResult state = Ed.GetKeywords(o);
+			if (state.Status != PromptStatus.OK) return;
+			using (Transaction t = Db.TransactionManager.StartTransaction())
+			{
+				LayerTable layers = (LayerTable)t.GetObject(Db.LayerTableId, OpenMode.ForRead);
+				LayerTableRecord l = (LayerTableRecord)t.GetObject(layers[name.StringResult], OpenMode.ForWrite);
+				switch (state.StringResult)
+				{
+					case "On": l.IsOff = false; break;
+					case "Off": l.IsOff = true; break;
+					case "Freeze":
+						if (l.ObjectId == Db.Clayer) { Ed.WriteMessage("Cannot freeze the current layer."); return; }
+						l.IsFrozen = true; break;
+					case "Thaw": l.IsFrozen = false; break;
+					case "Lock": l.IsLocked = true; break;
+					case "Unlock": l.IsLocked = false; break;
+				}
+				t.Commit();
+			}
+		}
+
 		public static void Point()
 		{
 			PromptPointResult r = Ed.GetPoint("\nSpecify a point: ");

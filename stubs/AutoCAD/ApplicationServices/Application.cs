@@ -77,6 +77,8 @@ namespace Autodesk.AutoCAD.ApplicationServices
 		public bool IsApplicationContext { get { return false; } }
 
 		public int Count { get { return 1; } }
+
+		internal void Replace(Document document) { active = document; }
 	}
 
 	public partial class Document

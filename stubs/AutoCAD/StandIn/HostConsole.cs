@@ -26,3 +26,22 @@ namespace Autodesk.AutoCAD.StandIn
 		}
 	}
 }
+
+namespace Autodesk.AutoCAD.StandIn
+{
+	using Autodesk.AutoCAD.ApplicationServices;
+	using Autodesk.AutoCAD.DatabaseServices;
+
+	public static class HostSession
+	{
+		// Replaces the active drawing by a new empty one; a file name makes it a titled drawing.
+		public static Document NewDrawing(string fileName)
+		{
+			Database db = new Database(true, false);
+			db.Filename = fileName ?? "";
+			Document doc = new Document(db, string.IsNullOrEmpty(fileName) ? "Drawing1.dwg" : fileName);
+			Application.DocumentManager.Replace(doc);
+			return doc;
+		}
+	}
+}
