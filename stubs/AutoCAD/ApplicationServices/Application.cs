@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Runtime;
+using Autodesk.AutoCAD.StandIn;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
@@ -59,8 +60,14 @@ namespace Autodesk.AutoCAD.ApplicationServices
 			variables[name] = Convert.ChangeType(value, old.GetType(), System.Globalization.CultureInfo.InvariantCulture);
 		}
 
-		public static DialogResult ShowModalDialog(Form form) { return form.ShowDialog(); }
-		public static DialogResult ShowModalDialog(IWin32Window owner, Form form) { return form.ShowDialog(owner); }
+		public static DialogResult ShowModalDialog(Form form) { return ShowModalDialog(null, form); }
+
+		public static DialogResult ShowModalDialog(IWin32Window owner, Form form)
+		{
+			if (HostConsole.DialogsFromConsole)
+				form.Shown += (s, e) => form.BeginInvoke((Action)(() => HostConsole.AnswerDialog(form)));
+			return form.ShowDialog(owner);
+		}
 		public static void UpdateScreen() { }
 	}
 

@@ -41,16 +41,21 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			modified = true;
 		}
 
-		// Reads the file again and takes the item of the same name from it.
+		// Finds the source file (as HostApplicationServices.FindFile does), reads it and takes the
+		// item of the same name, or the first item when none was chosen yet.
 		public void Load(string password)
 		{
-			using (UnderlayFile file = Host.GetFile(activeFileName, password))
+			string found = HostApplicationServices.Current.FindFile(sourceFileName, database, FindFileHint.UnderlayFile);
+			using (UnderlayFile file = Host.GetFile(found, password))
 			{
-				UnderlayItem found = null;
-				foreach (UnderlayItem i in file.Items.List) if (item == null || string.Equals(i.Name, item.Name, StringComparison.OrdinalIgnoreCase)) { found = i; break; }
-				if (found == null) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
-				item = found;
+				UnderlayItem match = null;
+				foreach (UnderlayItem i in file.Items.List)
+					if (item == null || string.Equals(i.Name, item.Name, StringComparison.OrdinalIgnoreCase)) { match = i; break; }
+				if (match == null) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
+				item = match;
+				activeFileName = found;
 				loaded = true;
+				modified = true;
 			}
 		}
 

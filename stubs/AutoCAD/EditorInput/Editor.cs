@@ -102,12 +102,13 @@ namespace Autodesk.AutoCAD.EditorInput
 		public PromptResult GetString(PromptStringOptions options)
 		{
 			string text = options.Text();
-			if (options.UseDefaultValue && !string.IsNullOrEmpty(options.DefaultValue)) text = text.TrimEnd() + " <" + options.DefaultValue + "> ";
+			// A default given is what Enter answers.
+			if (!string.IsNullOrEmpty(options.DefaultValue)) text = text.TrimEnd() + " <" + options.DefaultValue + "> ";
 			HostConsole.Write(text);
 			string answer = HostConsole.ReadAnswer();
 			if (answer == null) return new PromptResult(PromptStatus.Cancel, "");
 			if (!options.AllowSpaces) { int space = answer.IndexOf(' '); if (space >= 0) answer = answer.Substring(0, space); }
-			if (answer.Length == 0 && options.UseDefaultValue && options.DefaultValue != null) answer = options.DefaultValue;
+			if (answer.Length == 0 && options.DefaultValue != null) answer = options.DefaultValue;
 			return new PromptResult(PromptStatus.OK, answer);
 		}
 

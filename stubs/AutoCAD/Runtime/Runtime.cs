@@ -130,8 +130,17 @@ namespace Autodesk.AutoCAD.Runtime
 	{
 		public static string DistanceToString(double value) { return value.ToString("0.0000", CultureInfo.InvariantCulture); }
 		public static string AngleToString(double value) { return (value * 180.0 / Math.PI).ToString("0.####", CultureInfo.InvariantCulture); }
-		public static double StringToDistance(string text) { return double.Parse(text, NumberStyles.Float, CultureInfo.InvariantCulture); }
-		public static double StringToAngle(string text) { return double.Parse(text, NumberStyles.Float, CultureInfo.InvariantCulture) * Math.PI / 180.0; }
+		public static double StringToDistance(string text) { return Parse(text); }
+		public static double StringToAngle(string text) { return Parse(text) * Math.PI / 180.0; }
+
+		// Text that is no number fails as the host's parser does, with eInvalidInput.
+		static double Parse(string text)
+		{
+			double value;
+			if (text == null || !double.TryParse(text.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, out value))
+				throw new Exception(ErrorStatus.InvalidInput);
+			return value;
+		}
 	}
 
 	public static partial class UnmanagedResource

@@ -65,7 +65,7 @@ namespace Autodesk.AutoCAD.Windows
 			{
 				while (true)
 				{
-					DialogResult r = f.ShowDialog();
+					DialogResult r = Application.ShowModalDialog(f);
 					if (r != DialogResult.OK) return r;
 					try
 					{
@@ -93,7 +93,7 @@ namespace Autodesk.AutoCAD.Windows
 				if (IncludeByBlockByLayer || (w != LineWeight.ByLayer && w != LineWeight.ByBlock)) values.Add(w);
 			using (PickerForm f = new PickerForm("Lineweight", values.ToArray(), LineWeight))
 			{
-				DialogResult r = f.ShowDialog();
+				DialogResult r = Application.ShowModalDialog(f);
 				if (r == DialogResult.OK && f.Choice != null) LineWeight = (LineWeight)f.Choice;
 				return r;
 			}
@@ -122,7 +122,7 @@ namespace Autodesk.AutoCAD.Windows
 			}
 			using (PickerForm f = new PickerForm("Select Linetype", names.ToArray(), current))
 			{
-				DialogResult r = f.ShowDialog();
+				DialogResult r = Application.ShowModalDialog(f);
 				if (r == DialogResult.OK && f.Choice != null) Linetype = table.IdByName((string)f.Choice);
 				return r;
 			}
@@ -139,7 +139,7 @@ namespace Autodesk.AutoCAD.Windows
 		{
 			using (PickerForm f = new PickerForm("Select Plot Style", null, PlotStyle))
 			{
-				DialogResult r = f.ShowDialog();
+				DialogResult r = Application.ShowModalDialog(f);
 				if (r == DialogResult.OK && ((string)f.Choice).Trim().Length > 0) PlotStyle = ((string)f.Choice).Trim();
 				return r;
 			}
