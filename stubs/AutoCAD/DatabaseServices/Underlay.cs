@@ -138,6 +138,17 @@ namespace Autodesk.AutoCAD.DatabaseServices
 				double y0 = Math.Min(boundary[0].Y, boundary[1].Y), y1 = Math.Max(boundary[0].Y, boundary[1].Y);
 				if (x0 == x1 || y0 == y1) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
 			}
+			else
+			{
+				// A polygon must enclose an area.
+				double area = 0;
+				for (int i = 0; i < boundary.Length; i++)
+				{
+					Point2d a = boundary[i], b = boundary[(i + 1) % boundary.Length];
+					area += a.X * b.Y - b.X * a.Y;
+				}
+				if (Math.Abs(area) < 1e-12) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
+			}
 			clipBoundary = (Point2d[])boundary.Clone();
 			isClipped = true;
 			modified = true;
