@@ -1,0 +1,66 @@
+CREATE DATABASE IF NOT EXISTS master CHARACTER SET utf8mb4;
+
+DELIMITER $$
+
+CREATE OR REPLACE FUNCTION master.DB_NAME() RETURNS VARCHAR(64) CHARSET utf8mb4
+  READS SQL DATA
+BEGIN
+  RETURN DATABASE();
+END$$
+
+CREATE OR REPLACE FUNCTION master.DB_ID(p_Name VARCHAR(64)) RETURNS BIGINT
+  READS SQL DATA
+BEGIN
+  RETURN (SELECT COUNT(*) FROM information_schema.SCHEMATA s
+           WHERE s.SCHEMA_NAME <= p_Name
+             AND EXISTS (SELECT 1 FROM information_schema.SCHEMATA x WHERE x.SCHEMA_NAME = p_Name));
+END$$
+
+CREATE OR REPLACE FUNCTION master.DATABASEPROPERTYEX(p_Database VARCHAR(64), p_Property VARCHAR(128)) RETURNS VARCHAR(255) CHARSET utf8mb4
+  READS SQL DATA
+BEGIN
+  IF NOT EXISTS (SELECT 1 FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = p_Database) THEN
+    RETURN NULL;
+  END IF;
+  CASE LOWER(p_Property)
+    WHEN 'collation' THEN RETURN (SELECT DEFAULT_COLLATION_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = p_Database);
+    WHEN 'status' THEN RETURN 'ONLINE';
+    WHEN 'updateability' THEN RETURN 'READ_WRITE';
+    WHEN 'useraccess' THEN RETURN 'MULTI_USER';
+    WHEN 'version' THEN RETURN CAST(master.DATABASEPROPERTY(p_Database, 'Version') AS CHAR);
+    ELSE RETURN NULL;
+  END CASE;
+END$$
+
+CREATE OR REPLACE FUNCTION master.DATABASEPROPERTY(p_Database VARCHAR(64), p_Property VARCHAR(128)) RETURNS INT
+  READS SQL DATA
+BEGIN
+  IF NOT EXISTS (SELECT 1 FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = p_Database) THEN
+    RETURN NULL;
+  END IF;
+  IF LOWER(p_Property) = 'version' THEN
+    RETURN CAST(SUBSTRING_INDEX(VERSION(), '.', 1) AS INT) * 10000
+         + CAST(SUBSTRING_INDEX(SUBSTRING_INDEX(VERSION(), '.', 2), '.', -1) AS INT) * 100;
+  END IF;
+  RETURN NULL;
+END$$
+
+CREATE OR REPLACE PROCEDURE master.sp_helpdb(IN p_dbname VARCHAR(64))
+BEGIN
+  SELECT s.SCHEMA_NAME AS name,
+         CONCAT(ROUND(IFNULL(SUM(t.DATA_LENGTH + t.INDEX_LENGTH), 0) / 1048576, 2), ' MB') AS db_size,
+         CURRENT_USER() AS owner, master.DB_ID(s.SCHEMA_NAME) AS dbid, NULL AS created,
+         CONCAT('Collation=', s.DEFAULT_COLLATION_NAME) AS status, 100 AS compatibility_level
+    FROM information_schema.SCHEMATA s LEFT JOIN information_schema.TABLES t ON t.TABLE_SCHEMA = s.SCHEMA_NAME
+   WHERE s.SCHEMA_NAME = p_dbname
+   GROUP BY s.SCHEMA_NAME, s.DEFAULT_COLLATION_NAME;
+  SELECT s.SCHEMA_NAME AS name, 1 AS fileid, CONCAT(@@datadir, s.SCHEMA_NAME, '.mdf') AS filename,
+         'PRIMARY' AS filegroup, NULL AS size, 'Unlimited' AS maxsize, NULL AS growth, 'data only' AS `usage`
+    FROM information_schema.SCHEMATA s WHERE s.SCHEMA_NAME = p_dbname
+  UNION ALL
+  SELECT CONCAT(s.SCHEMA_NAME, '_log'), 2, CONCAT(@@datadir, s.SCHEMA_NAME, '_log.ldf'),
+         NULL, NULL, 'Unlimited', NULL, 'log only'
+    FROM information_schema.SCHEMATA s WHERE s.SCHEMA_NAME = p_dbname;
+END$$
+
+DELIMITER ;
