@@ -2,7 +2,6 @@ using System.Resources;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for the layer color; the value must be a Color or the record's cast throws.

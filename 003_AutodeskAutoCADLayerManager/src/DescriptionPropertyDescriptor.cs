@@ -3,7 +3,6 @@ using System.ComponentModel;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for the description; the record may show a fallback text when the layer has

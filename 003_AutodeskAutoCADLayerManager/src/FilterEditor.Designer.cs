@@ -15,9 +15,9 @@ namespace Autodesk.AutoCAD.LayerManager {
             this.btnShowExample_ = new System.Windows.Forms.Button();
             this.btnHelp_ = new System.Windows.Forms.Button();
             this.textBoxFilterExpression = new System.Windows.Forms.TextBox();
-            this.cmRowHeader_ = new System.Windows.Forms.ContextMenu();
-            this.ID_FILTERCTX_DUPLICATE = new System.Windows.Forms.MenuItem();
-            this.ID_FILTERCTX_DELETEROW = new System.Windows.Forms.MenuItem();
+            this.cmRowHeader_ = new ContextMenu();
+            this.ID_FILTERCTX_DUPLICATE = new MenuItem();
+            this.ID_FILTERCTX_DELETEROW = new MenuItem();
             this.panel1.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)( this.gridPreview_ )).BeginInit();
             ((System.ComponentModel.ISupportInitialize)( this.gridFilter_ )).BeginInit();

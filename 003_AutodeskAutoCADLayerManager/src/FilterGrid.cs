@@ -180,7 +180,7 @@ namespace Autodesk.AutoCAD.LayerManager
 		}
 
 		/// <summary>
-		/// Uses Win32 GetFocus. Returns null when nothing has focus or the handle does not belong
+		/// Uses GetFocus below. Returns null when nothing has focus or the handle does not belong
 		/// to a .NET control.
 		/// </summary>
 		internal static Control GetFocusedControl()
@@ -257,7 +257,13 @@ namespace Autodesk.AutoCAD.LayerManager
 		[System.Runtime.InteropServices.DllImport("user32.dll")]
 		private static extern IntPtr PostMessage(IntPtr h, int m, int wParam, int lParam);
 
-		[System.Runtime.InteropServices.DllImport("user32.dll", CharSet = System.Runtime.InteropServices.CharSet.Auto)]
-		private static extern IntPtr GetFocus();
+		private static IntPtr GetFocus()
+		{
+			// user32's GetFocus is not on Mono: the innermost active control of the active form.
+			Control c = Form.ActiveForm;
+			while (c is ContainerControl && ((ContainerControl)c).ActiveControl != null)
+				c = ((ContainerControl)c).ActiveControl;
+			return c != null && c.Focused ? c.Handle : IntPtr.Zero;
+		}
 	}
 }

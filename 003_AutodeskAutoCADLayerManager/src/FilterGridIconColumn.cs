@@ -11,8 +11,11 @@ namespace Autodesk.AutoCAD.LayerManager
 	/// </summary>
 	internal class FilterGridIconColumn : FilterGridBaseColumn
 	{
-		[System.Runtime.InteropServices.DllImport("User32.dll")]
-		private static extern bool MoveWindow(IntPtr h, int x, int y, int width, int height, bool repaint);
+		private static bool MoveWindow(IntPtr h, int x, int y, int width, int height, bool repaint)
+		{
+			Control.FromHandle(h).SetBounds(x, y, width, height);
+			return true;
+		}
 
 		protected GridComboBox Editor
 		{

@@ -10,7 +10,7 @@ namespace Autodesk.AutoCAD.LayerManager
 	/// Tree of layer filters. Each node's Tag holds its LayerFilterProxy, and the proxy's TreeNode
 	/// points back at that node.
 	/// </summary>
-	internal class FilterTree : Autodesk.AutoCAD.Windows.MultiTreeView
+	internal class FilterTree : MultiTreeView
 	{
 		private const int WM_PAINT = 0x0F;
 

@@ -2,7 +2,6 @@ using System.Resources;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for freeze; the record throws when freezing the current layer.

@@ -2,7 +2,6 @@ using System.Resources;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for lock; the record writes only when the value actually changes.

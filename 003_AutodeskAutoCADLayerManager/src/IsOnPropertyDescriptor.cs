@@ -2,7 +2,6 @@ using System.Resources;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for "on", the inverse of the layer's IsOff flag on the record.

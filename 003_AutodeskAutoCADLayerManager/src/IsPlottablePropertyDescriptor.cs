@@ -2,7 +2,6 @@ using System.Resources;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-    using AcWindows;
 
 	/// <summary>
 	/// Grid column for plotting; the record refuses changes on the Defpoints layer.

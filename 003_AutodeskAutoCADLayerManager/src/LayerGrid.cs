@@ -179,6 +179,9 @@ namespace Autodesk.AutoCAD.LayerManager
         //find current layer and make it current in the grid too
         if (!preview)
         {
+          // Mono's grid takes a current cell only once its window exists.
+          if (!IsHandleCreated)
+            CreateHandle();
           for (int i = 0; i < lv.Count; i++)
           {
             // Reference comparison: the row is current only when it is the same record object as
@@ -479,7 +482,7 @@ namespace Autodesk.AutoCAD.LayerManager
             if (selectedItems_.Count == 0 && currentItem_ == null)
               break;
 
-            string name = ((AbstractLayerRecord)ListManager.List[idx]).Name;
+            string name = (string)((AbstractLayerRecord)ListManager.List[idx]).Name;
 
             if (currentItem_ != null && String.Compare(currentItem_, name) == 0)
             {
@@ -531,9 +534,9 @@ namespace Autodesk.AutoCAD.LayerManager
         if (IsSelected(idx))
         {
           if (idx == CurrentRowIndex)
-            currentItem_ = ((AbstractLayerRecord)ListManager.List[idx]).Name;
+            currentItem_ = (string)((AbstractLayerRecord)ListManager.List[idx]).Name;
           else
-            selectedItems_.Add(((AbstractLayerRecord)ListManager.List[idx]).Name);
+            selectedItems_.Add((string)((AbstractLayerRecord)ListManager.List[idx]).Name);
 
           if (clear)
             UnSelect(idx);
@@ -888,7 +891,7 @@ namespace Autodesk.AutoCAD.LayerManager
           {
             // Case-insensitive match of the name's prefix against the typed text.
             if (String.Compare(
-                ((AbstractLayerRecord)rows[row]).Name, 0,
+                (string)((AbstractLayerRecord)rows[row]).Name, 0,
                 findString_, 0, findString_.Length, true) == 0)
             {
               if (CurrentRowIndex != row)

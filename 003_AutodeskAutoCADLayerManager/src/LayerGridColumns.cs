@@ -7,95 +7,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Autodesk.AutoCAD.LayerManager
 {
-  /// <summary>
-  /// Status column: a double-click on its icons shows the objects that use the layer, and
-  /// ctrl+shift is passed as an extra flag.
-  /// </summary>
-  internal class LayerGridUsedColumn : LayerGridBaseColumn
-  {
-    public LayerGridUsedColumn(LayerViewManager mgr, string mappingName, string headerText,
-        LayerPropertyPainter painter, ImageList imgs)
-      : base(mappingName, headerText, painter, null)
-    {
-      mgr_ = mgr;
-    }
-
-    public override bool OnMouseDown(MouseEventArgs e, CurrencyManager source, int rowNum)
-    {
-      // Only double-clicks are handled here; a single click goes on to selection.
-      if (e.Button == MouseButtons.Left && e.Clicks == 2) //no long click or single click in this column
-      {
-        LayerRecord layer = source.List[rowNum] as LayerRecord;
-        if (layer != null)
-        {
-          // Picks the "show" action from the click's x position inside the cell's icon pattern,
-          // limited to the first 50 pixels.
-          bool show = ((e.X % 18) < 10 && e.X < 50);
-
-          mgr_.ShowLayerUsedByObjects(
-              layer, show,
-              ((Control.ModifierKeys & Keys.Control) == Keys.Control
-              && (Control.ModifierKeys & Keys.Shift) == Keys.Shift));
-          return true;
-        }
-      }
-
-      return base.OnMouseDown(e, source, rowNum);
-    }
-
-    private LayerViewManager mgr_;
-  }
-
-  internal class LayerGridNameColumn : LayerGridTextColumn
-  {
-    LayerViewManager mgr_;
-
-    public LayerGridNameColumn(LayerViewManager mgr, string mappingName, string headerText,
-        TextPropertyPainter painter)
-      : base(mappingName, headerText, painter)
-    {
-      mgr_ = mgr;
-    }
-
-    /// <summary>
-    /// Normalises any casing of the zero-layer name to its stored form and rejects a name another
-    /// layer already uses; a change of case only on the same layer is allowed.
-    /// </summary>
-    protected override bool OnAcceptEditing(ref string val)
-    {
-      LayerRecord layer = mgr_.CurrentView[DataGrid.CurrentCell.RowNumber] as LayerRecord;
-
-      if (string.Compare(val, ZeroLayer.Name, true) == 0)
-      {
-        val = ZeroLayer.Name;
-        return true;
-      }
-      if (string.Compare(val, ((AbstractLayerRecord)layer).Name, false) != 0 &&
-          mgr_.CurrentView.Find(val) >= 0)
-        throw new InvalidPropertyValueException(
-            LocalResources.GetString("IDS_NOM_LAYER_NAME_DUPLICATED"),
-            null,
-            true);
-
-      //change name only if it is a valid name. But for the "0" layer we don't want to call
-      // this routine here since it will fail because the "0" layer already exists - but
-      // in the recycle bin
-      if (((Autodesk.AutoCAD.DatabaseServices.DBObject)(layer.RealLayer)).ObjectId != Autodesk.AutoCAD.DatabaseServices.SymbolUtilityServices.LayerZeroId)
-        layer.RealLayer.Name = val;
-
-      if (layer.RealLayer.IsErased)
-      {
-        mgr_.CurrentView.DeleteErasedLayer(layer);
-        layer.Undelete(val);
-
-      }
-      // Re-filters and re-sorts so a renamed layer moves to its new place.
-      mgr_.CurrentView.ApplyFilterAndSort();
-
-      return true;
-    }
-  }
-
   #region LayerGridColumns
   /// <summary>
   /// Column base class: holds one value while it is edited and writes it back only when it differs
@@ -369,6 +280,9 @@ namespace Autodesk.AutoCAD.LayerManager
 
     protected override void SetDataGridInColumn(System.Windows.Forms.DataGrid value)
     {
+      // Mono's column collection also calls this with no grid yet; the grid's own call follows.
+      if (value == null)
+        return;
       grid_ = (LayerGrid)value;
       // The index is fixed when the column is attached, so the column must already be in the
       // collection by then.

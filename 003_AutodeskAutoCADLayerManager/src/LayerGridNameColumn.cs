@@ -54,7 +54,7 @@ namespace Autodesk.AutoCAD.LayerManager
         {
             // The record is looked up by the row index in the manager's current view, so that view
             // must match the grid rows.
-            AbstractLayerRecord recordBeingEdited = mgr_.CurrentView[RowBeingEdited];
+            AbstractLayerRecord recordBeingEdited = (AbstractLayerRecord)mgr_.CurrentView[RowBeingEdited];
             if (recordBeingEdited.ValidateName(value))
                 return true;
 

@@ -32,8 +32,10 @@ namespace Autodesk.AutoCAD.LayerManager
             renameTimer_.Tick += new EventHandler(renameTimer_Tick);
         }
 
-        [DllImport("User32.dll")]
-        private static extern int GetDoubleClickTime();
+        private static int GetDoubleClickTime()
+        {
+            return SystemInformation.DoubleClickTime;
+        }
 
         Timer renameTimer_ = new Timer();
 

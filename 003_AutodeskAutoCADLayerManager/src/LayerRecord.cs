@@ -5,7 +5,6 @@ using Autodesk.AutoCAD.Colors;
 
 namespace Autodesk.AutoCAD.LayerManager 
 {
-    using AcWindows;
 
 	using System.Windows.Forms;
 
@@ -125,7 +124,7 @@ namespace Autodesk.AutoCAD.LayerManager
 		{
 			get 
 			{
-				Viewport actVp = LayerViewManager.Current.CurrentViewport;
+				ViewportProxy actVp = LayerViewManager.Current.CurrentViewport;
 				// True means the layer is frozen in the current viewport; this getter and the
 				// setter below share that meaning.
 				return actVp.IsLayerFrozen(RealLayer);
@@ -137,7 +136,7 @@ namespace Autodesk.AutoCAD.LayerManager
 				// be changed.
 				if ((bool)ViewportVisibilityCurrent != bValue)
                 {
-	                Viewport actVp = LayerViewManager.Current.CurrentViewport;
+	                ViewportProxy actVp = LayerViewManager.Current.CurrentViewport;
     
 				    // No AssertWriteEnabled here: the change goes to the viewport, not to the
 				    // layer record.

@@ -12,7 +12,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.Internal;
 using Autodesk.AutoCAD.Runtime;
-using Autodesk.AutoCAD.PlottingServices;
 using Application = Autodesk.AutoCAD.ApplicationServices.Application;
 using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 
@@ -613,7 +612,7 @@ namespace Autodesk.AutoCAD.LayerManager
     {
       // Names are compared case-insensitively, so "LAYER1" and "layer1" count as the same name.
       foreach (LayerRecord lr in allLayers_)
-        if (string.Compare(lr.Name, name, true) == 0)
+        if (string.Compare((string)lr.Name, name, true) == 0)
           return lr;
       return null;
     }

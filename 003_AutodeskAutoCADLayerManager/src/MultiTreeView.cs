@@ -276,12 +276,13 @@ namespace Autodesk.AutoCAD.LayerManager
 			if (m.Msg == WM_RBUTTONDOWN && SelectedNodes.Count > 1)
 			{
 				// lParam packs client x in the low word and y in the high word. WM_CONTEXTMENU
-				// takes screen coordinates packed the same way, so (10, 20) becomes 0x0014000A.
+				// takes screen coordinates packed the same way; the menu is shown there directly.
 				int x = m.LParam.ToInt32() & 0xffff;
 				int y = m.LParam.ToInt32() >> 16;
 				Point topLeftScreen = PointToScreen(new Point(x, y));
 				// The base handler is skipped so a right click does not reset the multi-selection.
-				SendMessage(this.Handle, WM_CONTEXTMENU, this.Handle, (IntPtr)((topLeftScreen.X) + ((topLeftScreen.Y)<<16)));
+				if (ContextMenu != null)
+					ContextMenu.Show(this, PointToClient(topLeftScreen));
 			}
 			else
 			{

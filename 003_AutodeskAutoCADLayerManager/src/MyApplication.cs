@@ -4,6 +4,8 @@ using System.Resources;
 using System.Globalization;
 using Autodesk.AutoCAD.DatabaseServices;
 
+[assembly: ExtensionApplication(typeof(Autodesk.AutoCAD.LayerManager.MyApplication))]
+
 namespace Autodesk.AutoCAD.LayerManager
 { 
  public class MyApplication : IExtensionApplication
