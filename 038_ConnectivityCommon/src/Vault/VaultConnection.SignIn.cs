@@ -1,0 +1,82 @@
+using System;
+using Connectivity.Proxies.Security.SecurityServiceProxy;
+using Connectivity.Proxies.Utils;
+
+namespace Connectivity.Common.Vault
+{
+	/// <summary>
+	/// Sign-in and sign-out through the server's security service (SecurityService.asmx): the
+	/// security header it sends back becomes the connection's SecurityContext.
+	/// </summary>
+	public partial class VaultConnection
+	{
+		private SecurityContext m_securityContext;
+
+		/// <summary>
+		/// The signed-in session (user id, ticket, server); null while signed out.
+		/// </summary>
+		public SecurityContext SecurityContext
+		{
+			get { return m_securityContext; }
+		}
+
+		/// <summary>
+		/// Signs in to the vault on server ("host" or "host:port"). An anonymous sign-in, allowed
+		/// only with AllowAnonymousLogin, sends no user name or password. On success the login
+		/// preferences take the values used (the password encrypted).
+		/// </summary>
+		public bool SignIn(string userName, string password, string vaultName, string server, bool anonymous)
+		{
+			if (anonymous && !m_allowAnonymousLogin)
+				return false;
+			if (m_signedIn)
+				SignOut();
+			if (!DiscoverProxies(server))
+				return false;
+
+			SecurityService service = new SecurityService();
+			service.Url = SecurityUtilities.AdjustWebMethodUrlHostName(service.Url, server);
+			service.SignIn(anonymous ? String.Empty : userName, anonymous ? String.Empty : password, vaultName);
+			SecurityHeader header = service.SecurityHeaderValue;
+			m_securityContext = new SecurityContext(header.UserId, header.Ticket, server);
+			m_signedIn = true;
+			m_signedInAsAnonymous = anonymous;
+			m_host = server;
+
+			LoginPreferences.AppLoginPreference login = m_loginPreferences.CurrentLogin;
+			login.UserName = anonymous ? String.Empty : userName;
+			login.Password = anonymous ? String.Empty : Security.Encrypt(password);
+			login.Server = server;
+			login.VaultName = vaultName;
+			login.Anonymous = anonymous;
+			return true;
+		}
+
+		/// <summary>
+		/// Ends the session on the server and forgets it.
+		/// </summary>
+		public bool SignOut()
+		{
+			if (!m_signedIn)
+				return false;
+			try
+			{
+				SecurityService service = new SecurityService();
+				service.Url = SecurityUtilities.AdjustWebMethodUrlHostName(service.Url, m_securityContext.RemoteHost);
+				SecurityHeader header = new SecurityHeader();
+				header.UserId = m_securityContext.UserID;
+				header.Ticket = m_securityContext.Ticket;
+				service.SecurityHeaderValue = header;
+				service.SignOut();
+			}
+			finally
+			{
+				m_securityContext = null;
+				m_signedIn = false;
+				m_signedInAsAnonymous = false;
+				m_discovered.Clear();
+			}
+			return true;
+		}
+	}
+}
