@@ -61,6 +61,9 @@ namespace Autodesk.AutoCAD.LayerTools
 			using (Button cancel = new Button())
 			{
 				dlg.Text = LocalResources.GetString("IDS_MCH_DLG_TITLE");
+				list.Name = "listLayers";
+				ok.Name = "btnOK";
+				cancel.Name = "btnCancel";
 				dlg.FormBorderStyle = FormBorderStyle.FixedDialog;
 				dlg.MinimizeBox = dlg.MaximizeBox = false;
 				dlg.ClientSize = new Size(280, 260);

@@ -100,6 +100,15 @@ namespace AcLayerTools.Tests
 		}
 
 		[Fact]
+		public void LaymchByNameTakesTheLayerChosenInTheDialog()
+		{
+			string output = Run("LAYMCH\n11 12\n\nName\nlistLayers=Doors;btnOK\nLAYMCH\n13\n\nName\nbtnCancel\nLIST\n");
+			Assert.Contains("2 objects changed to layer \"Doors\".", output);
+			Assert.Contains("layer=Doors", Listed(output, "12"));
+			Assert.Contains("layer=Walls", Listed(output, "13"));
+		}
+
+		[Fact]
 		public void LaymchWithNothingPickedOffersTheCurrentLayer()
 		{
 			string output = Run("SETVAR\nCLAYER\nDoors\n-LAYMCH\n13\n\n\nYes\nLIST\n");
