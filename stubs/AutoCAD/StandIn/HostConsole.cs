@@ -44,7 +44,9 @@ namespace Autodesk.AutoCAD.StandIn
 				if (eq < 0) { Click(form, item); continue; }
 				System.Windows.Forms.Control[] found = form.Controls.Find(item.Substring(0, eq).Trim(), true);
 				if (found.Length == 0) { Write("No control " + item.Substring(0, eq).Trim() + ".\n"); continue; }
-				Fill(found[0], item.Substring(eq + 1));
+				try { Fill(found[0], item.Substring(eq + 1)); }
+				catch (FormatException) { Write("Invalid value for " + found[0].Name + ".\n"); }
+				catch (ArgumentException) { Write("Invalid value for " + found[0].Name + ".\n"); }
 			}
 			if (form.Visible && form.DialogResult == System.Windows.Forms.DialogResult.None)
 				form.BeginInvoke((Action)(() => AnswerDialog(form)));
