@@ -7,8 +7,8 @@ using Xunit;
 
 namespace AcLayerTools.Tests
 {
-	// Each test types a script into the host stand-in with the layer tools loaded. Handles: the
-	// first entity made in a new drawing is 11, the next 12, and so on.
+	// Each test types a script into the host stand-in with the layer tools loaded. Handles (hex):
+	// after the setup's two layers the points are 13, 14 and 15.
 	public class LayerToolsCommandTests
 	{
 		static readonly string Plugin = typeof(Autodesk.AutoCAD.LayerTools.Commands).Assembly.Location;
@@ -26,19 +26,19 @@ namespace AcLayerTools.Tests
 		[Fact]
 		public void LaycurMovesSelectedObjectsToTheCurrentLayer()
 		{
-			string output = Run("SETVAR\nCLAYER\nDoors\nLAYCUR\n11 13\n\nLIST\n");
+			string output = Run("SETVAR\nCLAYER\nDoors\nLAYCUR\n13 15\n\nLIST\n");
 			Assert.Contains("2 objects changed to layer \"Doors\"", output);
-			Assert.Contains("layer=Doors", Listed(output, "11"));
-			Assert.Contains("layer=0", Listed(output, "12"));
 			Assert.Contains("layer=Doors", Listed(output, "13"));
+			Assert.Contains("layer=0", Listed(output, "14"));
+			Assert.Contains("layer=Doors", Listed(output, "15"));
 		}
 
 		[Fact]
 		public void LaycurLeavesObjectsOnLockedLayers()
 		{
-			string output = Run("LAYERSET\nWalls\nLock\nLAYCUR\n13\n\nLIST\n");
+			string output = Run("LAYERSET\nWalls\nLock\nLAYCUR\n15\n\nLIST\n");
 			Assert.Contains("1 were filtered out", output);
-			Assert.Contains("layer=Walls", Listed(output, "13"));
+			Assert.Contains("layer=Walls", Listed(output, "15"));
 		}
 
 		[Fact]
@@ -63,7 +63,7 @@ namespace AcLayerTools.Tests
 		[Fact]
 		public void LaylckLocksThePickedObjectsLayerOnce()
 		{
-			string output = Run("LAYLCK\n\n13\nLAYLCK\n13\nLAYERS\n");
+			string output = Run("LAYLCK\n\n15\nLAYLCK\n15\nLAYERS\n");
 			Assert.Contains("Nothing selected.", output);
 			Assert.Contains("Layer \"Walls\" has been locked.", output);
 			Assert.Contains("Layer \"Walls\" is already locked.", output);
@@ -73,7 +73,7 @@ namespace AcLayerTools.Tests
 		[Fact]
 		public void LayulkUnlocksThePickedObjectsLayer()
 		{
-			string output = Run("LAYULK\n13\nLAYERSET\nWalls\nLock\nLAYULK\n13\nLAYERS\n");
+			string output = Run("LAYULK\n15\nLAYERSET\nWalls\nLock\nLAYULK\n15\nLAYERS\n");
 			Assert.Contains("Layer \"Walls\" is not locked.", output);
 			Assert.Contains("Layer \"Walls\" has been unlocked.", output);
 			Assert.Contains(" Walls on thawed unlocked", output);
@@ -82,39 +82,39 @@ namespace AcLayerTools.Tests
 		[Fact]
 		public void LaymchMovesSelectedObjectsToThePickedObjectsLayer()
 		{
-			string output = Run("LAYMCH\n11 12\n\n13\nLIST\n");
+			string output = Run("LAYMCH\n13 14\n\n15\nLIST\n");
 			Assert.Contains("2 objects changed to layer \"Walls\".", output);
-			Assert.Contains("layer=Walls", Listed(output, "11"));
-			Assert.Contains("layer=Walls", Listed(output, "12"));
+			Assert.Contains("layer=Walls", Listed(output, "13"));
+			Assert.Contains("layer=Walls", Listed(output, "14"));
 		}
 
 		[Fact]
 		public void LaymchByNameRefusesBadCharactersAndCreatesAMissingLayer()
 		{
-			string output = Run("-LAYMCH\n11\n\nName\nRo<of\nRoof\nNo\n-LAYMCH\n12\n\nType-it\nRoof\n\nLIST\nLAYERS\n");
+			string output = Run("-LAYMCH\n13\n\nName\nRo<of\nRoof\nNo\n-LAYMCH\n14\n\nType-it\nRoof\n\nLIST\nLAYERS\n");
 			Assert.Contains("Invalid characters in layer name.", output);
-			Assert.Contains("layer=0", Listed(output, "11"));
+			Assert.Contains("layer=0", Listed(output, "13"));
 			Assert.Contains("One object changed to layer \"Roof\".", output);
-			Assert.Contains("layer=Roof", Listed(output, "12"));
+			Assert.Contains("layer=Roof", Listed(output, "14"));
 			Assert.Contains(" Roof on", output);
 		}
 
 		[Fact]
 		public void LaymchByNameTakesTheLayerChosenInTheDialog()
 		{
-			string output = Run("LAYMCH\n11 12\n\nName\nlistLayers=Doors;btnOK\nLAYMCH\n13\n\nName\nbtnCancel\nLIST\n");
+			string output = Run("LAYMCH\n13 14\n\nName\nlistLayers=Doors;btnOK\nLAYMCH\n15\n\nName\nbtnCancel\nLIST\n");
 			Assert.Contains("2 objects changed to layer \"Doors\".", output);
-			Assert.Contains("layer=Doors", Listed(output, "12"));
-			Assert.Contains("layer=Walls", Listed(output, "13"));
+			Assert.Contains("layer=Doors", Listed(output, "14"));
+			Assert.Contains("layer=Walls", Listed(output, "15"));
 		}
 
 		[Fact]
 		public void LaymchWithNothingPickedOffersTheCurrentLayer()
 		{
-			string output = Run("SETVAR\nCLAYER\nDoors\n-LAYMCH\n13\n\n\nYes\nLIST\n");
+			string output = Run("SETVAR\nCLAYER\nDoors\n-LAYMCH\n15\n\n\nYes\nLIST\n");
 			Assert.Contains("Nothing selected.", output);
 			Assert.Contains("One object changed to layer \"Doors\". (the current layer)", output);
-			Assert.Contains("layer=Doors", Listed(output, "13"));
+			Assert.Contains("layer=Doors", Listed(output, "15"));
 		}
 	}
 }

@@ -12,8 +12,8 @@ namespace AcUnderlay.Tests
 {
 	// Each test types a script into the host stand-in with the underlay commands loaded (dialogs
 	// answered from the script, so the tests run under xvfb). Handles are hex: in a new drawing
-	// the first attach makes the definitions dictionary F, the definition 10 and the reference 11;
-	// a second type's attach then makes 12, 13 and 14.
+	// the first attach makes the definitions dictionary 11, the definition 12 and the reference 13;
+	// a second type's attach then makes 14, 15 and 16.
 	public class UnderlayCommandTests
 	{
 		static readonly string Plugin = typeof(Autodesk.AutoCAD.Underlay.Commands).Assembly.Location;
@@ -57,7 +57,7 @@ namespace AcUnderlay.Tests
 			Assert.Contains("\nUpper floor", output);
 			Assert.DoesNotContain("\nGround floor", output);
 			Assert.Contains("Size: 279.4000 x 215.9000 Millimeters", output);
-			string line = Line(output, "11");
+			string line = Line(output, "13");
 			Assert.Contains("DwfReference", line);
 			Assert.Contains("definition=plan-Upper floor", line);
 			Assert.Contains("at=(5,5,0) scale=2 rotation=90", line);
@@ -76,7 +76,7 @@ namespace AcUnderlay.Tests
 		public void DgnAttachCmdLineTakesTheFirstModelAndScalesItsUnits()
 		{
 			string output = Run("-DGNATTACH\n" + Site + "\n\n1,2\n\n\nLIST\n");
-			string line = Line(output, "11");
+			string line = Line(output, "13");
 			Assert.Contains("DgnReference", line);
 			Assert.Contains("item=Default", line);
 			Assert.Contains("at=(1,2,0) scale=1000", line);
@@ -86,7 +86,7 @@ namespace AcUnderlay.Tests
 		public void DwfAttachDialogPlacesTheSheetWithTheDialogsScale()
 		{
 			string output = Run("DWFATTACH\n" + Plan + "\nListBox=Ground floor;checkBoxSpecifyScale=false;textBoxScale=3;btn_ok\n4,4\nLIST\n");
-			string line = Line(output, "11");
+			string line = Line(output, "13");
 			Assert.Contains("definition=plan-Ground floor", line);
 			Assert.Contains("at=(4,4,0) scale=3", line);
 		}
@@ -104,7 +104,7 @@ namespace AcUnderlay.Tests
 		{
 			string output = Run(string.Format(AttachPlan, Plan) + "DWFATTACH\n" + Path.Combine(Dir, "other", "plan.dwf") +
 				"\ntextBoxKey=roofplan;btn_ok\nListBox=Roof;checkBoxSpecifyInsertionPt=false;checkBoxSpecifyScale=false;btn_ok\nLIST\n");
-			Assert.Contains("definition=plan-Ground floor", Line(output, "11"));
+			Assert.Contains("definition=plan-Ground floor", Line(output, "13"));
 			Assert.Contains("definition=roofplan-Roof", output);
 			Assert.Equal(2, Definitions("ACAD_DWFDEFINITIONS"));
 		}
@@ -113,36 +113,36 @@ namespace AcUnderlay.Tests
 		public void DwfClipRejectsOtherUnderlaysThenClipsAndTurnsTheClipOff()
 		{
 			string output = Run(string.Format(AttachPlan, Plan) + "-DGNATTACH\n" + Site + "\n\n0,0\n\n\n" +
-				"DWFCLIP\n14\n11\n\nR\n10,10\n50,40\nLIST\nDWFCLIP\n11\nOFF\nLIST\n");
+				"DWFCLIP\n16\n13\n\nR\n10,10\n50,40\nLIST\nDWFCLIP\n13\nOFF\nLIST\n");
 			Assert.Contains("The object is not a DWF underlay.", output);
 			Assert.Contains("clipped=True clip=(10,10) (50,40)", output);
-			Assert.Contains("clipped=False", Line(output, "11"));
+			Assert.Contains("clipped=False", Line(output, "13"));
 		}
 
 		[Fact]
 		public void DgnClipTakesAPolygonAndRefusesOneWithoutArea()
 		{
-			string output = Run("-DGNATTACH\n" + Site + "\n\n0,0\n1\n0\nDGNCLIP\n11\nNew\nPolygonal\n0,0\n10,0\n20,0\n\nDGNCLIP\n11\n\nP\n0,0\n4,0\n4,3\n\nLIST\n");
+			string output = Run("-DGNATTACH\n" + Site + "\n\n0,0\n1\n0\nDGNCLIP\n13\nNew\nPolygonal\n0,0\n10,0\n20,0\n\nDGNCLIP\n13\n\nP\n0,0\n4,0\n4,3\n\nLIST\n");
 			Assert.Contains("The boundary encloses no area.", output);
-			Assert.Contains("clipped=True clip=(0,0) (4,0) (4,3)", Line(output, "11"));
+			Assert.Contains("clipped=True clip=(0,0) (4,0) (4,3)", Line(output, "13"));
 		}
 
 		[Fact]
 		public void DwfAdjustSetsFadeContrastAndMonochromeWithinLimits()
 		{
-			string output = Run(string.Format(AttachPlan, Plan) + "-DWFADJUST\n11\n\nFade\n90\n60\nDWFADJUST\n11\n\nContrast\n\nDWFADJUST\nL\n\nMonochrome\nYes\nLIST\n");
+			string output = Run(string.Format(AttachPlan, Plan) + "-DWFADJUST\n13\n\nFade\n90\n60\nDWFADJUST\n13\n\nContrast\n\nDWFADJUST\nL\n\nMonochrome\nYes\nLIST\n");
 			Assert.Contains("Value must be between 0 and 80.", output);
-			Assert.Contains("fade=60 contrast=20 monochrome=True", Line(output, "11"));
+			Assert.Contains("fade=60 contrast=20 monochrome=True", Line(output, "13"));
 		}
 
 		[Fact]
 		public void DgnAdjustOnlyTakesDgnUnderlays()
 		{
-			string output = Run(string.Format(AttachPlan, Plan) + "-DGNATTACH\n" + Site + "\n\n0,0\n\n\n-DGNADJUST\nALL\n\nContrast\n101\n75\nDGNADJUST\n11\n\nLIST\n");
+			string output = Run(string.Format(AttachPlan, Plan) + "-DGNATTACH\n" + Site + "\n\n0,0\n\n\n-DGNADJUST\nALL\n\nContrast\n101\n75\nDGNADJUST\n13\n\nLIST\n");
 			Assert.Contains("1 were filtered out", output);
 			Assert.Contains("Value must be between 0 and 100.", output);
-			Assert.Contains("contrast=20", Line(output, "11"));
-			Assert.Contains("contrast=75", Line(output, "14"));
+			Assert.Contains("contrast=20", Line(output, "13"));
+			Assert.Contains("contrast=75", Line(output, "16"));
 		}
 	}
 }

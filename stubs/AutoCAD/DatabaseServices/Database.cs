@@ -20,8 +20,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			transactionManager = new TransactionManager(this);
 			Insunits = UnitsValue.Millimeters;
 			TileMode = true;
-			if (!buildDefaultDrawing) return;
+			if (buildDefaultDrawing) BuildDefaultDrawing(true);
+		}
 
+		// Layers 0 and Defpoints, linetypes, the Standard text style, model and paper space with
+		// their layouts, the named-objects dictionary; with layouts only when asked (a drawing
+		// read from a file brings its own).
+		void BuildDefaultDrawing(bool withLayouts)
+		{
 			BlockTableId = AddObject(new BlockTable(), ObjectId.Null);
 			LayerTableId = AddObject(new LayerTable(), ObjectId.Null);
 			LinetypeTableId = AddObject(new LinetypeTable(), ObjectId.Null);
@@ -39,9 +45,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
 			textstyle = styles.Add(new TextStyleTableRecord { Name = "Standard" });
 			BlockTable blocks = (BlockTable)Find(BlockTableId.Handle);
 			CurrentSpaceId = blocks.Add(new BlockTableRecord { Name = BlockTableRecord.ModelSpace });
-			blocks.Add(new BlockTableRecord { Name = "*Paper_Space" });
+			ObjectId paper = blocks.Add(new BlockTableRecord { Name = BlockTableRecord.PaperSpace });
 			DBDictionary nod = (DBDictionary)Find(NamedObjectsDictionaryId.Handle);
 			LayoutDictionaryId = nod.SetAt("ACAD_LAYOUT", new DBDictionary());
+			if (!withLayouts) return;
+			DBDictionary layouts = (DBDictionary)Find(LayoutDictionaryId.Handle);
+			layouts.SetAt("Model", new Layout { LayoutName = "Model", BlockTableRecordId = CurrentSpaceId });
+			layouts.SetAt("Layout1", new Layout { LayoutName = "Layout1", BlockTableRecordId = paper });
 		}
 
 		public TransactionManager TransactionManager { get { return transactionManager; } }
@@ -78,13 +88,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 		{
 			get { return textstyle; }
 			set { if (!(value.Target is TextStyleTableRecord)) throw new Runtime.Exception(ErrorStatus.InvalidInput); textstyle = value; }
-		}
-
-		// Only drawings written by SaveAs of this stand-in could be read; there is no file format here.
-		public void ReadDwgFile(string fileName, FileShare shareMode, bool allowCPConversion, string password)
-		{
-			if (!File.Exists(fileName)) throw new Runtime.Exception(ErrorStatus.FileNotFound);
-			throw new Runtime.Exception(ErrorStatus.InvalidDwgVersion, "eBadDwgHeader");
 		}
 
 		internal DBObject Find(long handle)
