@@ -3,7 +3,6 @@ using System.Data.SqlTypes;
 
 using Connectivity.Document.Objects;
 using Connectivity.Core.DataAccess;
-using Client = Connectivity.Document.Util.SqlParameterUtil.Client;
 
 namespace Connectivity.Document.DataAccess
 {

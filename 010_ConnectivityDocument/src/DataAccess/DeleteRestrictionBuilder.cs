@@ -8,7 +8,6 @@ using Connectivity.Core.Util;
 using Connectivity.Document.Objects;
 using Connectivity.Document.Services;
 using Connectivity.Document.Util;
-using Client = Connectivity.Document.Util.SqlParameterUtil.Client;
 
 namespace Connectivity.Document.DataAccess
 {

@@ -3,7 +3,7 @@ using System.Reflection;
 
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Objects;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 using Connectivity.Document.Objects;
 
 namespace Connectivity.Document.DataAccess

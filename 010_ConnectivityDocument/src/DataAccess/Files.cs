@@ -20,6 +20,7 @@ using Connectivity.Core.Util;
 using Connectivity.Document.DataAccess.Builders;
 using Connectivity.Document.Objects;
 using Connectivity.Document.Util;
+using File = Connectivity.Document.Objects.File;
 
 namespace Connectivity.Document.DataAccess
 {

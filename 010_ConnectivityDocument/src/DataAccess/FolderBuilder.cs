@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using Connectivity.Core;
 using Connectivity.Core.DataAccess;
 using Connectivity.Document.Objects;
-using Connectivity.Document.Security;
 
 namespace Connectivity.Document.DataAccess
 {

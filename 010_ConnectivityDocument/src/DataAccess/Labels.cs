@@ -7,7 +7,6 @@ using Connectivity.Core.DataAccess;
 using Connectivity.Document;
 using Connectivity.Document.Util;
 using Connectivity.Document.Objects;
-using Connectivity.Document.Security;
 
 namespace Connectivity.Document.DataAccess
 {

@@ -6,7 +6,6 @@ using Connectivity.Core.Objects;
 using Connectivity.Core.Util;
 using Connectivity.Document.Objects;
 using Connectivity.Document.Util;
-using Client = Connectivity.Document.Util.SqlParameterUtil.Client;
 
 namespace Connectivity.Document.DataAccess
 {

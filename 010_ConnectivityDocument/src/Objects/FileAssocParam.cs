@@ -5,6 +5,8 @@ namespace Connectivity.Document.Objects
 	{
 		Dependency		=	0,
 		Attachment		=   1,
+		LatestOnly		=	2,
+		AllIterations	=	3,
 	}
 
 	/// <summary>

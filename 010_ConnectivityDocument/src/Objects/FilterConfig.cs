@@ -3,7 +3,6 @@ using System.Xml;
 using System.IO;
 using System.Xml.XPath;
 using System.Collections;
-using Connectivity.Indexing.IndexFiles;
 
 namespace Connectivity.Document.Objects
 {

@@ -12,7 +12,6 @@ using Connectivity.Core.DataAccess;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Replication;
-using Connectivity.Core.Results;
 using Connectivity.Core.Security;
 using Connectivity.Core.Services;
 using Connectivity.Core.Util;
@@ -49,6 +48,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="iterationId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public File GetFileById(
 			long iterationId)
 		{
@@ -67,6 +67,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilesByIds(
 			long[] fileIds)
 		{
@@ -84,6 +85,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="filePaths"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList FindLatestFilesByPaths(
 			string[] filePaths)
 		{
@@ -144,6 +146,7 @@ namespace Connectivity.Document.Services
 		/// <param name="filePaths"></param>
 		/// <param name="checksums"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList FindFilesByFilePathsAndChecksums(
 			string[] filePaths,
 			int[] checksums)
@@ -179,6 +182,7 @@ namespace Connectivity.Document.Services
 		/// <param name="filenames"></param>
 		/// <param name="checksums"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList FindFilesByFoldersNamesAndChecksums(
 			long[] folderIds,
 			string[] filenames,
@@ -217,6 +221,7 @@ namespace Connectivity.Document.Services
 		/// <param name="checksum"></param>
 		/// <param name="files"></param>
 		/// <param name="paths"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void FindFilePathsByNameAndChecksum(
 			string fileName,
 			int checksum,
@@ -241,6 +246,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileName"></param>
 		/// <param name="files"></param>
 		/// <param name="paths"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetLatestFilePathsByName(
 			string fileName,
 			out ArrayList files,
@@ -264,6 +270,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileNames"></param>
 		/// <param name="filesArray"></param>
 		/// <param name="pathsArray"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetLatestFilePathsByNames(
 			string[] fileNames,
 			out ArrayList filesArray,
@@ -303,6 +310,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="files"></param>
 		/// <param name="paths"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetLatestDuplicateFilePaths(
 			out ArrayList files,
 			out ArrayList paths)
@@ -321,6 +329,7 @@ namespace Connectivity.Document.Services
 		/// <param name="labelId"></param>
 		/// <param name="folders">output of Folder objects</param>
 		/// <param name="files">output of File objects</param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetFileFoldersByLabelId(
 			long labelId,
 			out ArrayList folders,
@@ -345,6 +354,7 @@ namespace Connectivity.Document.Services
 		/// is retrieving direct references to a file so hidden files are 
 		/// needed in such instance.</param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetLatestFilesByFolderId(
 			long folderId,
 			bool includeHidden)
@@ -367,6 +377,7 @@ namespace Connectivity.Document.Services
 		/// <param name="folderIds"></param>
 		/// <param name="includeHidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetLatestFilesByFolderIds(
 			long[] folderIds,
 			bool includeHidden)
@@ -396,6 +407,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="masterId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilesByMasterId(
 			long masterId)
 		{
@@ -413,6 +425,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="masterIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilesByMasterIds(
 			long[] masterIds)
 		{
@@ -440,6 +453,7 @@ namespace Connectivity.Document.Services
 		/// <param name="masterId"></param>
 		/// <param name="iterationNum"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public File GetFileByVersion(
 			long masterId,
 			int iterationNum)
@@ -459,6 +473,7 @@ namespace Connectivity.Document.Services
 		/// <param name="masterIds"></param>
 		/// <param name="iterationNums"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilesByVersions(
 			long[] masterIds,
 			int[] iterationNums)
@@ -499,6 +514,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public File GetLatestFileByMasterId(
 			long fileMasterId)
 		{
@@ -515,6 +531,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetLatestFilesByMasterIds(
 			long[] fileMasterIds)
 		{
@@ -530,6 +547,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public BOM GetBOMByFileId(
 			long fileId)
 		{
@@ -549,6 +567,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetBOMByFileIds(
 			long[] fileIds)
 		{
@@ -586,6 +605,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileDeleteRestrictionsByMasterId(
 			long fileMasterId, long folderId)
 		{
@@ -612,6 +632,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileDeleteRestrictionsByMasterIds(
 			long[] fileMasterIds,
 			long[] folderIds)
@@ -656,6 +677,7 @@ namespace Connectivity.Document.Services
 		/// <param name="filename"></param>
 		/// <param name="skipFileSizeCheck"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public Stream DownloadFile(
 			long fileIterationId,
 			bool allowSync,
@@ -710,6 +732,7 @@ namespace Connectivity.Document.Services
 		/// <param name="lastByte"></param>
 		/// <param name="allowSync"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public Stream DownloadFilePart(long fileIterationId, long firstByte, long lastByte,
 										bool allowSync)
 		{
@@ -777,6 +800,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="partStream"></param>
 		/// <param name="uploadIdentifier"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCreate)]
 		public void UploadFilePart(Stream partStream, ref Guid uploadIdentifier)
 		{
 			if (partStream == null)
@@ -835,6 +859,7 @@ namespace Connectivity.Document.Services
 		/// <param name="hidden"></param>
 		/// <param name="fileStream"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCheckIn)]
 		public File CheckinFile(
 			long fileMasterId,
 			string comment,
@@ -1015,6 +1040,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileClassification"></param>
 		/// <param name="hidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCheckIn)]
 		public File CheckinUploadedFile(long fileMasterId,
 										string comment,
 										bool keepCheckedOut,
@@ -1086,6 +1112,7 @@ namespace Connectivity.Document.Services
 		/// <param name="allowSync"></param>
 		/// <param name="fileStream"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCheckOut)]
 		public File CheckoutFile(
 			long folderId,
 			long fileMasterId,
@@ -1159,6 +1186,7 @@ namespace Connectivity.Document.Services
 		/// <param name="downloadFile"></param>
 		/// <param name="fileStream"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileUndoCheckOutCurrentUser)]
 		public File UndoCheckoutFile(
 			long fileMasterId,
 			bool downloadFile,
@@ -1212,6 +1240,7 @@ namespace Connectivity.Document.Services
 		/// <param name="dependFileIterIds"></param>
 		/// <param name="attachFileIterIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileAssociationRestrictionsById(
 			long parentFileIterId,
 			long[] dependFileIterIds,
@@ -1246,6 +1275,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileRenameRestrictionsByMasterId(
 			long fileMasterId,
 			string newFilename)
@@ -1278,6 +1308,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterIds"></param>
 		/// <param name="newFilenames"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileRenameRestrictionsByMasterIds(
 			long[] fileMasterIds,
 			string[] newFilenames)
@@ -1323,6 +1354,7 @@ namespace Connectivity.Document.Services
 		/// appropriate for immediate display.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, PrincipalReqs.RequiresSecureAndDatabaseAdmin)]
 		public VaultError[] ValidateFileService()
 		{
 			ArrayList errorList = new ArrayList();
@@ -1359,6 +1391,7 @@ namespace Connectivity.Document.Services
 		/// <param name="keepCount"></param>
 		/// <param name="minAge"></param>
 		/// <param name="comment"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeSetOptions)]
 		public void SetPurgeOptions(int keepCount, int minAge, string comment)
 		{
 			// A keep count of at least 1 and a minimum age of at least 0 are enforced here. The
@@ -1383,6 +1416,7 @@ namespace Connectivity.Document.Services
 		/// <param name="keepCount"></param>
 		/// <param name="minAge"></param>
 		/// <param name="comment"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeGetOptions)]
 		public void GetPurgeOptions(ref int keepCount, ref int minAge, ref string comment)
 		{
 			// The -1 and null values remain only when an exception is thrown. On success,
@@ -1423,6 +1457,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="onProgress"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeFiles)]
 		public PurgeResult PurgeFileIterations(OnProgressDelegate onProgress)
 		{
 			if (onProgress == null)
@@ -1530,6 +1565,7 @@ namespace Connectivity.Document.Services
 		/// the option file.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public bool GetUniqueFileNameRequired()
 		{
 			string boolString = KnowledgeMasters.GetKnowledgeOption(
@@ -1546,6 +1582,7 @@ namespace Connectivity.Document.Services
 		/// the option file.
 		/// </summary>
 		/// <param name="required"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetUniqueFileNameRequired(bool required)
 		{
 			// The value is written as "TRUE" or "FALSE". Boolean.Parse on the read side accepts
@@ -1563,6 +1600,7 @@ namespace Connectivity.Document.Services
 		/// location option exists.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public string GetDWFPublishFolderLocation()
 		{
 			string option = KnowledgeMasters.GetKnowledgeOption(
@@ -1587,6 +1625,7 @@ namespace Connectivity.Document.Services
 		/// creates a localName store then it will be created.
 		/// </summary>
 		/// <param name="location"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetDWFPublishFolderLocation(string location)
 		{
 			if (location == null)
@@ -1602,6 +1641,7 @@ namespace Connectivity.Document.Services
 		/// Method returns enable attachment option
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public bool GetEnableDWFAttachment()
 		{
 			string boolString = KnowledgeMasters.GetKnowledgeOption("Enable DWF Attachment");
@@ -1615,6 +1655,7 @@ namespace Connectivity.Document.Services
 		/// Method sets enable attachment option
 		/// </summary>
 		/// <param name="enabled"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetEnableDWFAttachment(bool enabled)
 		{
 			KnowledgeMasters.SetKnowledgeOption("Enable DWF Attachment", enabled.ToString().ToUpper());
@@ -1626,6 +1667,7 @@ namespace Connectivity.Document.Services
 		/// using the option file.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public bool GetDWFPublishPreserveFolderHierarchy()
 		{
 			string boolString = KnowledgeMasters.GetKnowledgeOption(
@@ -1640,6 +1682,7 @@ namespace Connectivity.Document.Services
 		/// Sets the preserve folder hierarchy option for the DWF files publish 
 		/// </summary>
 		/// <param name="preserve"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetDWFPublishPreserveFolderHierarchy(bool preserve)
 		{
 			KnowledgeMasters.SetKnowledgeOption("DWF Publish Preserve Folder Hierarchy",
@@ -1653,6 +1696,7 @@ namespace Connectivity.Document.Services
 		/// check-out and check-in.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public bool GetEnforceWorkingFolder()
 		{
 			string boolString = KnowledgeMasters.GetKnowledgeOption("DesignService.EnforceWorkingFolder");
@@ -1666,6 +1710,7 @@ namespace Connectivity.Document.Services
 		/// Method sets enable working enforcement option.
 		/// </summary>
 		/// <param name="enforce"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetEnforceWorkingFolder(bool enforce)
 		{
 			KnowledgeMasters.SetKnowledgeOption("DesignService.EnforceWorkingFolder",
@@ -1680,6 +1725,7 @@ namespace Connectivity.Document.Services
 		/// location option exists.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public string GetRequiredWorkingFolderLocation()
 		{
 			string option = KnowledgeMasters.GetKnowledgeOption("DesignService.RequiredWorkingFolderLocation");
@@ -1698,6 +1744,7 @@ namespace Connectivity.Document.Services
 		/// Sets the required folder location for all check-out actions for all files.
 		/// </summary>
 		/// <param name="location"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetRequiredWorkingFolderLocation(string location)
 		{
 			if (location == null)
@@ -1712,6 +1759,7 @@ namespace Connectivity.Document.Services
 		/// Gets the file status tracking status for the application.
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsGet)]
 		public bool GetTrackFileStatus()
 		{
 			string boolString = KnowledgeMasters.GetKnowledgeOption("DesignService.TrackStatus");
@@ -1725,6 +1773,7 @@ namespace Connectivity.Document.Services
 		/// Sets the file status tracking status for the service to true or false.
 		/// </summary>
 		/// <param name="status"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
 		public void SetTrackFileStatus(bool status)
 		{
 			// This goes through the Files data layer rather than SetKnowledgeOption, unlike the
@@ -1745,6 +1794,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterId"></param>
 		/// <param name="fileStatus"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileStatusOverride)]
 		public File SetFileStatusByMasterId(long fileMasterId, FileStatus fileStatus)
 		{
 			File file = Files.SetFileStatusByMasterId(fileMasterId,fileStatus);
@@ -1772,6 +1822,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterIds"></param>
 		/// <param name="fileStatus"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileStatusOverride)]
 		public ArrayList SetFileStatusByMasterIds(
 			long[] fileMasterIds, FileStatus fileStatus)
 		{
@@ -1843,6 +1894,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterIds"></param>
 		/// <param name="fileStatus"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetSetFileStatusByMasterIdsRestrictions(
 			long[] fileMasterIds, FileStatus fileStatus)
 		{
@@ -1881,6 +1933,7 @@ namespace Connectivity.Document.Services
 		/// <param name="includeHidden"></param>
 		/// <param name="files"></param>
 		/// <param name="paths"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetAssociatedFilePathsById(
 			long fileId,
 			AssociationRelationEnum relation,
@@ -1915,6 +1968,7 @@ namespace Connectivity.Document.Services
 		/// <param name="includeHidden"></param>
 		/// <param name="filesArray"></param>
 		/// <param name="pathsArray"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetAssociatedFilePathsByIds(
 			long[] fileIds,
 			AssociationRelationEnum relation,
@@ -1960,6 +2014,7 @@ namespace Connectivity.Document.Services
 		/// <param name="includeHidden"></param>
 		/// <param name="files"></param>
 		/// <param name="paths"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetLatestAssociatedFilePathsByMasterId(
 			long fileMasterId,
 			AssociationRelationEnum relation,
@@ -1994,6 +2049,7 @@ namespace Connectivity.Document.Services
 		/// <param name="includeHidden"></param>
 		/// <param name="filesArray"></param>
 		/// <param name="pathsArray"></param>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public void GetLatestAssociatedFilePathsByMasterIds(
 			long[] fileMasterIds,
 			AssociationRelationEnum relation,
@@ -2040,6 +2096,7 @@ namespace Connectivity.Document.Services
 		/// <param name="relation"></param>
 		/// <param name="includeHidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileAssociationsById(
 			long fileId, AssociationRelationEnum relation, bool recurse,
 			bool includeHidden)
@@ -2060,6 +2117,7 @@ namespace Connectivity.Document.Services
 		/// <param name="relation"></param>
 		/// <param name="includeHidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileAssociationsByIds(
 			long[] fileIds, AssociationRelationEnum relation, bool recurse,
 			bool includeHidden)
@@ -2094,6 +2152,7 @@ namespace Connectivity.Document.Services
 		/// <param name="relation"></param>
 		/// <param name="includeHidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetLatestFileAssociationsByMasterId(
 			long fileMasterId, AssociationRelationEnum relation, bool recurse,
 			bool includeHidden)
@@ -2116,6 +2175,7 @@ namespace Connectivity.Document.Services
 		/// <param name="relation"></param>
 		/// <param name="includeHidden"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetLatestFileAssociationsByMasterIds(
 			long[] fileMasterIds, AssociationRelationEnum relation, bool recurse,
 			bool includeHidden)
@@ -2143,6 +2203,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public bool ValidateBOMByFileId(long fileId)
 		{
 			return Files.ValidateBOMByFileId(fileId);
@@ -2154,6 +2215,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterId"></param>
 		/// <param name="locked"></param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileLock)]
 		public File LockFileByMasterId(
 			long fileMasterId,
 			bool locked)
@@ -2172,6 +2234,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterIds"></param>
 		/// <param name="locked"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileLock)]
 		public ArrayList LockFilesByMasterIds(
 			long[] fileMasterIds,
 			bool locked)
@@ -2204,6 +2267,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterId"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileLockRestrictionsByMasterId(
 			long fileMasterId)
 		{
@@ -2224,6 +2288,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFileLockRestrictionsByMasterIds(
 			long[] fileMasterIds)
 		{
@@ -2246,6 +2311,7 @@ namespace Connectivity.Document.Services
 		/// Method returns the count of all files in the file store
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public long GetTotalNumberOfFiles()
 		{
 			long count = Files.GetTotalNumberOfFiles();
@@ -2257,6 +2323,7 @@ namespace Connectivity.Document.Services
 		/// Method returns the average number of files per master in the file store
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public float GetAvgNumberOfFilesPerMaster()
 		{
 			float count = Files.GetAvgNumberOfFilesPerMaster();
@@ -2268,6 +2335,7 @@ namespace Connectivity.Document.Services
 		/// Method returns the maxmimum number of files per master in the file store
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public int GetMaxNumberOfFilesPerMaster()
 		{
 			int count = Files.GetMaxNumberOfFilesPerMaster();
@@ -2279,6 +2347,7 @@ namespace Connectivity.Document.Services
 		/// Method returns the total size of all the files in the filestore
 		/// </summary>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public long GetTotalSizeOfAllFiles()
 		{
 			long total = Files.GetTotalSizeOfAllFiles();
@@ -2307,6 +2376,7 @@ namespace Connectivity.Document.Services
 		/// <param name="minAge"></param>
 		/// <param name="comment"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeFiles)]
 		public ArrayList PurgeFilesByMasterIdsUnconditional(
 			long[] fileMasterIds,
 			int keepCount,
@@ -2362,6 +2432,7 @@ namespace Connectivity.Document.Services
 		/// <param name="minAge"></param>
 		/// <param name="comment"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeFiles)]
 		public ArrayList PurgeFilesByMasterIds(
 			long[] fileMasterIds,
 			int keepCount,
@@ -2408,6 +2479,7 @@ namespace Connectivity.Document.Services
 		/// <param name="minAge"></param>
 		/// <param name="comment"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilePurgeRestrictionsByMasterIds(
 			long[] fileMasterIds,
 			int keepCount,
@@ -2445,6 +2517,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIterationIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeFiles)]
 		public ArrayList PurgeFilesByIterationIdsUnconditional(
 			long[] fileIterationIds)
 		{
@@ -2486,6 +2559,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIterationIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PurgeFiles)]
 		public ArrayList PurgeFilesByIterationIds(
 			long[] fileIterationIds)
 		{
@@ -2518,6 +2592,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIterationIds"></param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetFilePurgeRestrictionsByIterationIds(
 			long[] fileIterationIds)
 		{
@@ -2577,6 +2652,7 @@ namespace Connectivity.Document.Services
 		/// prepare ProgressState object that increments when each file
 		/// status is computed and notifies the ProgressState object to
 		/// determine whether the operation should continue. </param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileStatusOverride)]
 		public void CalculateFileStatusForAllFiles(OnProgressDelegate onProgress)
 		{
 			if (onProgress == null)
@@ -2657,6 +2733,7 @@ namespace Connectivity.Document.Services
 
 		/// Delete the UofM record and clear the UotM value for all files that currently use this UofM.
 		/// It returns an Int array containing the iterationIds of all files that currently use this Unit of Measure.
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.ItemAdministerUnitOfMeasure)]
 		public int[] DeleteUnitOfMeasure(long uomID)
 		{
 			return(Files.DeleteUnitOfMeasure(uomID));
@@ -2667,6 +2744,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="UofM">The unit of measurement meta data</param>
 		/// <returns>The contents of the UofM meta data with all of its new settings in the form of an UofM structure.</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.ItemAdministerUnitOfMeasure)]
 		public UnitOfMeasure CreateUnitOfMeasure(UnitOfMeasure UofM)
 		{
 			if(UofM == null)
@@ -2683,6 +2761,7 @@ namespace Connectivity.Document.Services
 		/// <param name="UofM">The unit of measurement meta data</param>
 		/// <returns>An array of int (1 or 0) indicating the success or failure of this operation for each file associated with this UofM.
 		/// </returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.ItemAdministerUnitOfMeasure)]
 		public int[] EditUnitOfMeasure(UnitOfMeasure UofM)
 		{
 			if(UofM == null)
@@ -2699,6 +2778,7 @@ namespace Connectivity.Document.Services
 		/// <param name="flag">Indicates which type of call this is</param>
 		/// <param name="uomID">The physical UofM id</param>
 		/// <returns></returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
 		public ArrayList GetUnitOfMeasure(long flag, long uomID)
 		{
 			return(Files.GetUnitOfMeasure(flag, uomID));		//Call Files.UofM_GetUofM of DataAccess
@@ -2712,6 +2792,7 @@ namespace Connectivity.Document.Services
         /// Service method to add a file naming scheme
         /// </summary>
         /// <param name="scheme">File naming scheme to add</param>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
         public FileNamingScheme AddFileNamingScheme(FileNamingScheme scheme)
         {
             // Only the name is checked here, and a null scheme object is not guarded against.
@@ -2726,6 +2807,7 @@ namespace Connectivity.Document.Services
         /// Service method to update a file naming scheme
         /// </summary>
         /// <param name="scheme">File naming scheme to update</param>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
         public FileNamingScheme UpdateFileNamingScheme(FileNamingScheme scheme)
         {
             if (scheme.Name == null || scheme.Name.Length == 0)
@@ -2743,6 +2825,7 @@ namespace Connectivity.Document.Services
         /// Service method to delete a file naming scheme
         /// </summary>
         /// <param name="schemeId">Scheme Id of the file naming scheme to delete</param>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
         public void DeleteFileNamingScheme(long schemeId)
         {
             Files.DeleteFileNamingScheme(schemeId);
@@ -2753,6 +2836,7 @@ namespace Connectivity.Document.Services
         /// Service method to set the default file naming scheme
         /// </summary>
         /// <param name="schemeId">Scheme Id of the file naming scheme to set as the default</param>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
         public void SetDefaultFileNamingScheme(long schemeId)
         {
             Files.SetDefaultFileNamingScheme(schemeId);
@@ -2763,6 +2847,7 @@ namespace Connectivity.Document.Services
         /// Service method to get all file naming schemes
         /// </summary>
         /// <returns>ArrayList containing FileNamingScheme objects</returns>
+        [ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList GetFileNamingSchemes()
         {
             return Files.GetFileNamingSchemes();
@@ -2774,6 +2859,7 @@ namespace Connectivity.Document.Services
         /// </summary>
         /// <param name="fileNamingSchemeId">Id of the file naming scheme to retrieve</param>
         /// <returns>FileNamingScheme object</returns>
+        [ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public FileNamingScheme GetFileNamingScheme(long fileNamingSchemeId)
         {
             return Files.GetFileNamingScheme(fileNamingSchemeId);
@@ -2789,6 +2875,7 @@ namespace Connectivity.Document.Services
         /// <param name="fileNamingSchemeId">Id of the file naming scheme to retrieve filenames from</param>
         /// <param name="size">Number of filenames to retrieve</param>
         /// <returns>ArrayList of FileNamingDescription objects</returns>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCreate)]
         public ArrayList ReserveFileNamingDescriptions(long fileNamingSchemeId, int size)
         {
             // When too few names are available, the reservation may return fewer descriptions than
@@ -2804,6 +2891,7 @@ namespace Connectivity.Document.Services
         /// Service method to rollback the usage of file naming description values.
         /// </summary>
         /// <param name="fileNamingDescriptions">An array of FileNamingDescription objects to rollback</param>
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCreate)]
         public void RollbackFileNamingDescriptions(FileNamingDescription[] fileNamingDescriptions)
         {
             Files.RollbackFileNamingDescriptions(fileNamingDescriptions);

@@ -33,6 +33,7 @@ namespace Connectivity.Document.Services
 		/// Get the root folder in the knowledge vault this service interface is wrapping
 		/// </summary>
 		/// <returns>Folder.  The root folder</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public Connectivity.Document.Objects.Folder GetFolderRoot()
 		{
 			return Connectivity.Document.DataAccess.Folders.GetFolderRoot();
@@ -43,6 +44,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="folderId">identifier of the folder to get</param>
 		/// <returns>Folder.  Returns folder with specified id</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public Connectivity.Document.Objects.Folder GetFolderById(long folderId)
 		{
 			return Connectivity.Document.DataAccess.Folders.GetFolderById(folderId);
@@ -58,6 +60,7 @@ namespace Connectivity.Document.Services
 		/// <returns>ArrayList containing folders with with given ids in the same order as the 
 		/// ids in the security ids array.  Exceptions are thrown if any id in the array does not 
 		/// match an existing folder</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByIds(long[] folderIds)
 		{
 			// A null or empty id array is rejected here. The Find variant instead returns null for
@@ -82,6 +85,7 @@ namespace Connectivity.Document.Services
 		/// <returns>ArrayList containing folders with with given ids in the same order as the 
 		/// ids in the security ids array.  Null returned in arraylist for any id in the array 
 		/// that does not match an existing folder</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList FindFoldersByIds(long[] folderIds)
 		{
 			// Unlike GetFoldersByIds, a null or empty array yields null rather than an exception.
@@ -106,6 +110,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="path">path of the folder to get</param>
 		/// <returns>Folder.  Returns folder with specified path</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public Connectivity.Document.Objects.Folder GetFolderByPath(string path)
 		{
 			// A path that is empty or whitespace only is rejected before any lookup.
@@ -131,6 +136,7 @@ namespace Connectivity.Document.Services
 		/// <returns>ArrayList containing folders with with given paths in the same order as the 
 		/// paths in the security paths array.  Exceptions are thrown if any path in the array 
 		/// does not match an existing folder</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByPaths(string[] paths)
 		{
 			// The whole call fails on the first null or unknown path. Folders already found in
@@ -164,6 +170,7 @@ namespace Connectivity.Document.Services
 		/// <returns>ArrayList containing folders with with given paths in the same order as the 
 		/// paths in the security paths array.  Null returned in arraylist for any path in the 
 		/// array that does not match an existing folder</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList FindFoldersByPaths(string[] paths)
 		{
 			// Null path entries are not checked here and are passed straight to FindFolderByPath.
@@ -189,6 +196,7 @@ namespace Connectivity.Document.Services
 		/// <param name="parentId">identifier of the folder to base the listing on</param>
 		/// <param name="recurse">boolean indicating if all subfolders should be included, or just direct subfolders of the parent</param>
 		/// <returns>ArrayList containing folders in the given parent folder, recursing all subfolders is requested.</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByParentId(long parentId, bool recurse)
 		{
 			// FindFolderById is used so that a missing parent is reported as FOLDER_NOT_FOUND
@@ -226,6 +234,7 @@ namespace Connectivity.Document.Services
 		/// <returns>ArrayList containing arraylists of folders in the given parent folders in 
 		/// the same order as the ids in the security ids array, recursing all subfolders is 
 		/// requested.</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByParentIds(long[] parentIds, bool recurse)
 		{
 			// Each parent adds one inner list, so the outer list lines up index for index with
@@ -264,6 +273,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileMasterId">identifier of the file master to base the listing on</param>
 		/// <returns>ArrayList containing folders containing any iteration of the given file master.</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByFileMasterId(long fileMasterId)
 		{
 			// A null result means the lookup failed. An empty list is returned as is.
@@ -286,6 +296,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileMasterIds">identifiers of file masters to get folders for</param>
 		/// <returns>ArrayList containing ArrayLists of folders containing any iteration of the given file masters 
 		/// in the same order as the file master ids.</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFoldersByFileMasterIds(long[] fileMasterIds)
 		{
 			// Only null is rejected here, so an empty array gives an empty outer list. Each inner
@@ -318,6 +329,7 @@ namespace Connectivity.Document.Services
 		/// <param name="folderId">identifier of the folder to update</param>
 		/// <param name="uncPath">new UNC path to update this folder with</param>
 		/// <returns>Folder.  The instance of the updated folder object</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRename)]
 		public Connectivity.Document.Objects.Folder UpdateFolderUNCPath(long folderId, string uncPath)
 		{
 			// The new UNC path is stored exactly as given, with no validation of its format.
@@ -341,6 +353,7 @@ namespace Connectivity.Document.Services
 		/// <param name="folderId">identifier of the folder to update</param>
 		/// <param name="newFolderName">new name of to update this folder with</param>
 		/// <returns>Folder.  The instance of the updated folder object</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRename)]
 		public Connectivity.Document.Objects.Folder UpdateFolderName(long folderId, string newFolderName)
 		{
 			// BUGFIX (Nov. 2008): Folder name can NOT contain the following characters
@@ -503,6 +516,7 @@ namespace Connectivity.Document.Services
 		/// <param name="fileClass">classification of this file</param>
 		/// <param name="hidden">boolean indicating if this file should be hidden.  Applications use to show or hide non-parent files that can only be opened as attachments.</param>
 		/// <returns>File, with the new file added updated in the export table.</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCreate)]
 		public File AddFile(long folderId,
 			string filename, string comment, System.DateTime lastWrite,
 			long[] dependFileIterIds, string[] dependSources,
@@ -535,6 +549,7 @@ namespace Connectivity.Document.Services
 		/// <param name="hidden">boolean indicating if this file should be hidden.  Applications use to show or hide non-parent files that can only be opened as attachments.</param>
 		/// <param name="uploadIdentifier">identifier of the local temp file that contains the uploaded file.  This file is deleted after successfully uploading.</param>
 		/// <returns>File, with the new file added updated in the export table.</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCreate)]
 		public File AddUploadedFile(long folderId,
 			string filename, string comment, System.DateTime lastWrite,
 			long[] dependFileIterIds, string[] dependSources,
@@ -590,6 +605,7 @@ namespace Connectivity.Document.Services
 		/// <param name="isLibrary">boolean indicating if the folder is a library(will be visible 
 		/// in library view and searchable)</param>
 		/// <returns>Folder.  The instance of the new folder</returns>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderCreate)]
 		public Connectivity.Document.Objects.Folder AddFolder(string name, long parentId,
 			bool isLibrary)
 		{
@@ -660,6 +676,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId">identifier of the file to share</param>
 		/// <param name="projectId">identifier of the project to share the file into</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileCopy)]
 		public void ShareFile(long fileId, long projectId)
 		{
 			// The latest file is looked up only so that its name can be used in the duplicate name
@@ -721,6 +738,7 @@ namespace Connectivity.Document.Services
 		/// move</param>
 		/// <param name="destinationProjectId">identifier of the project to share the file 
 		/// into</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileMove)]
 		public void MoveFile(long fileId, long sourceProjectId, long destinationProjectId)
 		{
 			// As in ShareFile, the latest file is looked up only for its name in the duplicate
@@ -788,6 +806,7 @@ namespace Connectivity.Document.Services
 		/// latest revision of locked=0 and filemaster deleted!=true
 		/// </summary>
 		/// <param name="folderId">identifier of the folder to delete</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderDelete)]
 		public void DeleteFolder(long folderId)
 		{
 			// The folder's existence is checked first so that a missing id gives FOLDER_NOT_FOUND
@@ -834,6 +853,7 @@ namespace Connectivity.Document.Services
 		/// hierarchy
 		/// </summary>
 		/// <param name="folderId">identifier of the folder to delete</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderDelete)]
 		public void DeleteFolderUnconditional(long folderId)
 		{
 			Connectivity.Document.Objects.Folder folder = null;
@@ -874,6 +894,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId">identifier of the file to delete</param>
 		/// <param name="folderId">identifier of the folder to delete the file from</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileDeleteConditional)]
 		public void DeleteFileFromFolder(long fileId, long folderId)
 		{
 			Connectivity.Document.Objects.Folder folder = null;
@@ -925,6 +946,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIds">array of identifiers of the files to delete</param>
 		/// <param name="folderId">identifier of the folder to delete the files from</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileDeleteConditional)]
 		public void DeleteFilesFromFolder (long[] fileIds, long folderId)
 		{
 			// A null or empty id list is rejected before any lookup.
@@ -982,6 +1004,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileId">identifier of the file to delete</param>
 		/// <param name="folderId">identifier of the folder to delete the file from</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileDeleteUnconditional)]
 		public void DeleteFileFromFolderUnconditional(long fileId, long folderId)
 		{
 			Connectivity.Document.Objects.Folder folder = null;
@@ -1030,6 +1053,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="fileIds">array of identifiers of the files to delete</param>
 		/// <param name="folderId">identifier of the folder to delete the files from</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileDeleteUnconditional)]
 		public void DeleteFilesFromFolderUnconditional (long[] fileIds, long folderId)
 		{
 			if(fileIds == null || fileIds.Length == 0)
@@ -1081,6 +1105,7 @@ namespace Connectivity.Document.Services
 		/// <param name="folderId">identifier of the folder to get delete restrictions for</param>
 		/// <returns>ArrayList.  List of folders and files that the user does not have the 
 		/// required rights to delete</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFolderDeleteRestrictionsById(long folderId)
 		{
 			Connectivity.Document.Objects.Folder folder = null;
@@ -1107,6 +1132,7 @@ namespace Connectivity.Document.Services
 		/// for</param>
 		/// <returns>ArrayList containing ArrayLists for each folder in the list.  List of 
 		/// folders and files that the user does not have the required rights to delete</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public System.Collections.ArrayList GetFolderDeleteRestrictionsByIds (long[] folderIds)
 		{
 			// Only null is rejected here, so an empty array gives an empty list. One entry is
@@ -1140,6 +1166,7 @@ namespace Connectivity.Document.Services
 		/// </summary>
 		/// <param name="folderId">identifier of the folder to move</param>
 		/// <param name="newParentFolderId">identifier of the folder to move this folder into</param>
+		[ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRename)]
 		public void MoveFolder(long folderId, long newParentFolderId)
 		{
 			Connectivity.Document.Util.DocumentRestrictions restrictions = null;
@@ -1203,6 +1230,7 @@ namespace Connectivity.Document.Services
 		/// <param name="newParentFolderId">identifier of the folder to move this folder into</param>
 		/// <returns>DocumentRestrictions, a list of restrictions if the folder cannot be moved, 
 		/// null indicates no restrictions</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public Connectivity.Document.Util.DocumentRestrictions GetFolderMoveRestrictions(long folderId, 
 			long newParentFolderId)
 		{
@@ -1221,6 +1249,7 @@ namespace Connectivity.Document.Services
 		/// <param name="newFolderName">new folder name for the folder specified</param>
 		/// <returns>DocumentRestrictions, a list of restrictions if the folder cannot be 
 		/// renamed, null indicates no restrictions</returns>
+		[ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FolderRead)]
 		public Connectivity.Document.Util.DocumentRestrictions GetFolderRenameRestrictions(
 			long folderId, string newFolderName)
 		{

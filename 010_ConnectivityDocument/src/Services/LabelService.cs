@@ -32,6 +32,7 @@ namespace Connectivity.Document.Services {
         /// Get all labels
         /// </summary> 
         /// <returns></returns>      
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelRead)]
         public ArrayList GetAllLabels() {
             return Labels.GetLabels();        
         }
@@ -41,6 +42,7 @@ namespace Connectivity.Document.Services {
         /// </summary>
         /// <param name="labelName"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelRead)]
         public Label FindLabelByName(string labelName)
         {
             // Blank or whitespace-only names are rejected here, before any database lookup is
@@ -66,6 +68,7 @@ namespace Connectivity.Document.Services {
         /// </summary>
         /// <param name="labelNames"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelRead)]
         public ArrayList FindLabelsByNames(string[] labelNames)
         {
             if (labelNames == null || labelNames.Length == 0)
@@ -100,6 +103,7 @@ namespace Connectivity.Document.Services {
         /// <param name="labelName"></param>
         /// <param name="comment"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelCreate)]
         public Label AddLabel(long folderId, string labelName, string comment)
         {
             // The current user is read before any check and becomes the label's creator.
@@ -179,6 +183,7 @@ namespace Connectivity.Document.Services {
         /// Delete a label
         /// </summary>
         /// <param name="labelId"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelDelete)]
         public void DeleteLabel(long labelId)
         {
             Label label = Labels.GetLabelById(labelId);
@@ -198,6 +203,7 @@ namespace Connectivity.Document.Services {
         /// <param name="labelName"></param>
         /// <param name="comment"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.LabelCreate)]
         public Label UpdateLabel(long labelId, string labelName, string comment)
         {
             // Null is rejected, but an empty name only reaches the validity check below if it

@@ -70,6 +70,7 @@ namespace Connectivity.Document.Services
         /// <param name="fileVersionIds"></param>
         /// <param name="propertyListIDs"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList GetProperties(long[] fileVersionIds, long[] propertyListIDs)
 		{
             // Both lists must be non-null and non-empty. A null result from the data layer is
@@ -96,6 +97,7 @@ namespace Connectivity.Document.Services
         /// Gets all property definitions
         /// </summary>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList GetAllPropertyDefinitions()
         {
 			ArrayList ret = Connectivity.Core.DataAccess.PropertyDefinitions.GetPropertyDefinitions(EntityClass.File, PropertyDefinitions.GetOptions.IncludeNonActive);
@@ -107,6 +109,7 @@ namespace Connectivity.Document.Services
         /// Gets all property definitions
         /// </summary>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList GetAllPropertyDefinitionsExtended()
         {
 			ArrayList ret = Connectivity.Core.DataAccess.PropertyDefinitions.GetPropertyDefinitions(EntityClass.File, PropertyDefinitions.GetOptions.IncludeNonActive);
@@ -121,6 +124,7 @@ namespace Connectivity.Document.Services
         /// <param name="propIds"></param>
         /// <param name="dataTypes"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList FindPropertyDefinitionsByPropertySetIdsPropIdsAndDataTypes(string[] propertySetIds,
             string[] propIds, string[] dataTypes)
         {
@@ -164,6 +168,7 @@ namespace Connectivity.Document.Services
         /// <param name="propertyDefinitionId"></param>
         /// <param name="displayName"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public PropertyDefinition SetPropertyDefinitionDisplayName(long propertyDefinitionId, string displayName)
         {
             return PropertyDefinitions.SetPropertyDefDisplayName(propertyDefinitionId, displayName);
@@ -175,6 +180,7 @@ namespace Connectivity.Document.Services
         /// <param name="propertyDefinitionIds"></param>
         /// <param name="displayNames"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public ArrayList SetPropertyDefinitionsDisplayNames(long[] propertyDefinitionIds, string[] displayNames)
         {
             if ((propertyDefinitionIds == null) || (propertyDefinitionIds.Length == 0) || (displayNames == null) || (displayNames.Length == 0))
@@ -211,6 +217,7 @@ namespace Connectivity.Document.Services
         /// Gets all property groups
         /// </summary>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList GetAllPropertyGroups()
         {
             ArrayList ret = PropertyGroups.GetAllPropertyGroups(EntityClass.File);
@@ -226,6 +233,7 @@ namespace Connectivity.Document.Services
         /// <param name="state"></param>
         /// <param name="propertyDefIds"></param>
         /// <returns></returns>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public PropertyGroup AddPropertyGroup(string displayName, string documentColumnName, int state, long[] propertyDefIds)
         {
             if (propertyDefIds == null || propertyDefIds.Length == 0)
@@ -251,6 +259,7 @@ namespace Connectivity.Document.Services
         /// Updates a property group
         /// </summary>
         /// <param name="propertyGroup"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void UpdatePropertyGroup(Connectivity.Core.Objects.PropertyGroup propertyGroup)
         {
             if (propertyGroup == null)
@@ -268,6 +277,7 @@ namespace Connectivity.Document.Services
         /// Updates property groups
         /// </summary>
         /// <param name="propertyGroups"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void UpdatePropertyGroups(Connectivity.Core.Objects.PropertyGroup[] propertyGroups)
         {
             if ((propertyGroups == null) || (propertyGroups.Length == 0))
@@ -292,6 +302,7 @@ namespace Connectivity.Document.Services
         /// Deletes a property group
         /// </summary>
         /// <param name="propertyGroupId"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void DeletePropertyGroup(long propertyGroupId)
         {
             PropertyGroups.DeletePropertyGroup(propertyGroupId);
@@ -301,6 +312,7 @@ namespace Connectivity.Document.Services
         /// Deletes property groups
         /// </summary>
         /// <param name="propertyGroupIds"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void DeletePropertyGroups(long[] propertyGroupIds)
         {
             if ((propertyGroupIds == null) || (propertyGroupIds.Length == 0))
@@ -317,6 +329,7 @@ namespace Connectivity.Document.Services
         /// Voids property definitions
         /// </summary>
         /// <param name="propertyDefIds"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void VoidPropertyDefinitions(long[] propertyDefIds)
         {
             if ((propertyDefIds == null) || (propertyDefIds.Length == 0))
@@ -335,6 +348,7 @@ namespace Connectivity.Document.Services
         /// Unvoids property definitions
         /// </summary>
         /// <param name="propertyDefIds"></param>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void UnvoidPropertyDefinitions(long[] propertyDefIds)
         {
             if ((propertyDefIds == null) || (propertyDefIds.Length == 0))
@@ -352,6 +366,7 @@ namespace Connectivity.Document.Services
         /// The list is validated before the cast, so a null element or unknown operator is reported
         /// as a DocumentException rather than surfacing in the data layer.
         /// </summary>
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ArrayList FindFilesBySearchConditions(long[] folderIds, bool recurseFolders, ArrayList searchConditions, bool latestOnly, bool includeCheckedOutVersions)  {
             CheckSearchConditions(searchConditions);
             SearchCondition[] theConditions = (SearchCondition[])searchConditions.ToArray(typeof(SearchCondition));
@@ -359,6 +374,7 @@ namespace Connectivity.Document.Services
             return Document.DataAccess.PropertyItems.FindFilesBySearchConditions(folderIds, recurseFolders, theConditions, latestOnly, includeCheckedOutVersions);
         }
 
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public void FindFileFoldersBySearchConditions(long[] folderIds, bool recurseFolders, ArrayList searchConditions, bool latestOnly, bool includeCheckedOutVersions, out ArrayList svrFolders, out ArrayList svrFiles)  {
             CheckSearchConditions(searchConditions);
             SearchCondition[] theConditions = (SearchCondition[])searchConditions.ToArray(typeof(SearchCondition));
@@ -512,6 +528,7 @@ namespace Connectivity.Document.Services
             }
             return allCreated;
         }
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesRebuildIndex)]
         public void ReIndexProperties(OnProgressDelegate onProgress)
         {
             if (onProgress == null)
@@ -569,6 +586,7 @@ namespace Connectivity.Document.Services
             }
         }
 
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public ComponentPropertyInfo GetComponentProperties(long fileId, string uniqueId)
         {
             if (uniqueId == null)
@@ -578,6 +596,7 @@ namespace Connectivity.Document.Services
             return Document.DataAccess.PropertyItems.GetComponentProperties(fileId, uniqueId);
         }
 
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public PropertyDefinition AddComponentCustomPropertyDefinition(string name, string dataType)
         {
             // Blank or whitespace-only names and data types are rejected. The name is used as the
@@ -610,6 +629,7 @@ namespace Connectivity.Document.Services
             return result;
         }
 
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.PropertiesEdit)]
         public void DeleteComponentCustomPropertyDefinition(long propertyDefId)
         {
             PropertyDefinition pd = PropertyDefinitions.GetPropertyDefinition(propertyDefId);
@@ -620,7 +640,7 @@ namespace Connectivity.Document.Services
 
             // A definition is rejected only when it is neither a Component definition nor
             // user-defined; meeting either condition lets the delete go ahead.
-            if ((pd.EntityClassId != EntityClass.Component) && (pd.Source != PropertyDefSource.UserDefined))
+            if ((pd.EntityClassId != (long)EntityClass.Component) && (pd.Source != PropertyDefSource.UserDefined))
             {
                 throw new EncodableException(CorePropertyErrCodes.PropertyDefinitionNotFound, new string[1] { propertyDefId.ToString() });
             }
@@ -667,6 +687,7 @@ namespace Connectivity.Document.Services
             return ret;
         }
 
+        [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileRead)]
         public string GetFilterConfigXml()
         {
             return _getFilterConfigXml();

@@ -7,6 +7,11 @@ namespace Connectivity.Document.Util
 	/// </summary>
 	public class DependencyRestriction
 	{
+		// codes returned by GetFileAssociationRestrictions
+		public const int CircularDependency = 1;
+		public const int CheckoutNotPossible = 2;
+		public const int FileIterationLocked = 3;
+
 		private int				m_code;
 		private long			m_id;
 		private string			m_name;

@@ -11,6 +11,7 @@ namespace Connectivity.Document.Util
         public DocumentException(DocServiceErrCodes code) : base(code) { }
         public DocumentException(DocServiceErrCodes code, Exception e) : base(code, e) { }
         public DocumentException(DocServiceErrCodes code, string[] param) : base(code, param) { }
+        public DocumentException(DocServiceErrCodes code, string param) : base(code, new string[] { param }) { }
         public DocumentException(DocServiceErrCodes code, string[] param, Exception e) : base(code, param, e) { }
     }
 }
