@@ -2,10 +2,7 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using Connectivity.CVC.Interop;
-using Connectivity.Explorer.Controls;
 using Connectivity.Explorer.Framework;
-using Connectivity.CVC.Controller;
 
 namespace Connectivity.CVC.Forms
 {

@@ -13,8 +13,11 @@ namespace Connectivity.CVC.Forms
 		public static void FixFPU()
 		{
 			// The exception-mask bits are passed as the new value and _EM_INVALID as the mask, so
-			// only the invalid-operation setting is changed.
-			_controlfp(_MCW_EM,_EM_INVALID); 
+			// only the invalid-operation setting is changed. Off Windows the C runtime has no
+			// _controlfp, and there is nothing to fix.
+			try { _controlfp(_MCW_EM,_EM_INVALID); }
+			catch (System.DllNotFoundException) { }
+			catch (System.EntryPointNotFoundException) { }
 		}
 	}
 

@@ -30,7 +30,8 @@ namespace c
         {
             if (!m_bInitialized)
             {
-                InitializePromptManager();
+                m_PrefPrMgr.InitializePromptManager();
+                m_bInitialized = true;
             }
 
             // Prompt visibility is refreshed only when the server type actually changes; repeated

@@ -32,7 +32,7 @@ namespace Connectivity.Common
 			foreach (PromptItem item in m_promptManager.PromptItems)
 			{
 				m_answers[item.Id] = item.UserResponse;
-				ListViewItem row = new ListViewItem(new string[] { item.Context, item.Title, AnswerText(item.UserResponse) });
+				ListViewItem row = new ListViewItem(new string[] { item.Context, item.Text, AnswerText(item.UserResponse) });
 				row.Tag = item;
 				m_promptList.Items.Add(row);
 			}
