@@ -3,6 +3,7 @@ namespace Connectivity.Core.DataAccess
 	using System;
 	using System.Data;
 	using System.Data.SqlClient;
+	using System.Data.Common;
 	using System.IO;
 	using System.Xml;
 	using System.Collections;
@@ -42,7 +43,7 @@ namespace Connectivity.Core.DataAccess
 			// callers must handle a null ACL.
 			ACL acl = null;
 
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try
 			{
 				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_ACL_SP);
@@ -96,7 +97,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			SecurityRestrictions securityRestrictions = new SecurityRestrictions();
 			
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try
 			{
 				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_ACL_UPDATE_RESTRIC_SP);
@@ -137,7 +138,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			ACL acl = null;
 
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try
 			{
 				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(UPDATE_ACL_SP);
@@ -259,7 +260,7 @@ namespace Connectivity.Core.DataAccess
 
 		#region Helper Methods
 
-		private static SecurityRestriction BuildRestriction(SqlDataReader dr, long entityId)
+		private static SecurityRestriction BuildRestriction(DbDataReader dr, long entityId)
 		{
 			// Column 0 is the restriction code. Any further columns become its parameters in
 			// order, and the parameters stay null when there are none.

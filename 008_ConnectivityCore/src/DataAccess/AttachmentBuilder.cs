@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Objects;
 
 namespace Connectivity.Core.DataAccess
@@ -21,7 +22,7 @@ namespace Connectivity.Core.DataAccess
 		/// <param name="dr">SqlDataReader</param>
 		/// <param name="i">Index</param>
 		/// <returns></returns>
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(DbDataReader dr, ref int i)
 		{
 			// Consumes eight columns from i in a fixed order. The date is converted to local time,
 			// so the stored value is taken as UTC or unspecified.

@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Collections;
 
 namespace Connectivity.Core.DataAccess
@@ -16,7 +17,7 @@ namespace Connectivity.Core.DataAccess
 
         // build a single instance
         public abstract object Build(
-                    SqlDataReader dr,
+                    DbDataReader dr,
                     ref int i);
 
         // get the array of all the built instances

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Reflection;
 using System.Resources;
 
@@ -111,7 +112,7 @@ namespace Connectivity.Core.DataAccess
         private void UpdateFileSizes()
         {
             ArrayList files = new ArrayList();
-            SqlDataReader dr = null;
+            DbDataReader dr = null;
             try
             {
 				dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FILES_WITHOUT_FILESIZE_SP);

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data;
 using System.Reflection;
 using System.Resources;
@@ -219,7 +220,7 @@ namespace Connectivity.Core.DataAccess
 		private ArrayList GetUsersPasswords()
 		{
 			ArrayList users = new ArrayList();
-			SqlDataReader dr = null;
+			DbDataReader dr = null;
 
 			try
 			{
@@ -250,7 +251,7 @@ namespace Connectivity.Core.DataAccess
 		/// IMPORTANT: the order of the attributes must be the same in the database
 		/// </summary>
 		/// <returns>A user object built from a DataReader object</returns>
-		private static User BuildUser(SqlDataReader dr, out string salt, out string password)
+		private static User BuildUser(DbDataReader dr, out string salt, out string password)
 		{
 			// Columns are read by position, so the procedure's column order must match this
 			// sequence exactly.

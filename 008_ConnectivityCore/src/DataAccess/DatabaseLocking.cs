@@ -192,10 +192,10 @@ namespace Connectivity.Core.DataAccess
             //As a result, we force a transaction to NOT be used, and set the
             //active sqltransaction directly.  It HAS to have a transaction to
             //set the isolation level though, so we just commit it instead.
-            SqlConnection conn = TransactionBase.ActiveTransactionContext.Connection;
+            System.Data.Common.DbConnection conn = TransactionBase.ActiveTransactionContext.Connection;
             // The isolation level belongs to the connection, so it stays in force after this short
             // transaction commits.
-            SqlTransaction tran = conn.BeginTransaction(level);
+            System.Data.Common.DbTransaction tran = conn.BeginTransaction(level);
             tran.Commit();
         }
 

@@ -1,11 +1,12 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Collections;
 using System.Threading;
 
 using Connectivity.Core.Database;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Security;
 using Connectivity.Core.Util;
@@ -320,7 +321,7 @@ namespace Connectivity.Core.DataAccess
 		// the appropriate builder(s).
 		// Iterates thru resultsets, using by correspondingly index ordered associated builders, and then passes
 		// data up to each builder.
-		private void DelegateToBuilders( SqlDataReader dr )
+		private void DelegateToBuilders( DbDataReader dr )
 		{
 			int curResultSet = 0;
 			do 
@@ -377,7 +378,7 @@ namespace Connectivity.Core.DataAccess
 			}
 			else
 			{
-				using( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.Text, m_sqlCmdTxt ) )
+				using( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.Text, m_sqlCmdTxt ) )
 				{
 					DelegateToBuilders( dr );
 				}
@@ -411,7 +412,7 @@ namespace Connectivity.Core.DataAccess
 			}
 			else
 			{
-				using( SqlDataReader dr = 
+				using( DbDataReader dr = 
 						   SqlAccess.ExecuteReader( CommandType.StoredProcedure, m_sprocName, sqlSpParams) )
 				{
 					DelegateToBuilders( dr );
@@ -439,7 +440,7 @@ namespace Connectivity.Core.DataAccess
 				fail = permMap.failCase;
 			}
 
-			SqlDataReader dr = null;
+			DbDataReader dr = null;
 			long idCount = 0;
 			try
 			{

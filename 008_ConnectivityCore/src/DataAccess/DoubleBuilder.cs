@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.DataAccess;
 
 namespace Connectivity.Core.DataAccess
@@ -12,7 +13,7 @@ namespace Connectivity.Core.DataAccess
 		public DoubleBuilder()
 		{}
 
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             return dr.GetDouble(i++);
         }

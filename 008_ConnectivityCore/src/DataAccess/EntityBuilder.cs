@@ -2,8 +2,6 @@ using System.Security;
 using System.Data.SqlClient;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Database;
-using Connectivity.Core.Configuration;
-using Connectivity.Core.Logging;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Security;
 

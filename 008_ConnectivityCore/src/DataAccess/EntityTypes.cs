@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data;
 using System.Security;
 
@@ -110,7 +111,7 @@ namespace Connectivity.Core.DataAccess
                     throw new Exceptions.CoreException(Exceptions.CoreErrCodes.SystemTypeNotEditable);
                 }
 
-                SqlDataReader result = null;
+                DbDataReader result = null;
                 try
                 {
                     // Call thru to the data layer to delete the type.
@@ -175,7 +176,7 @@ namespace Connectivity.Core.DataAccess
         /// <returns>An array of type ids</returns>
         public static ArrayList GetEntityTypeIdsWherePropertyConstraintIsEffective(long propertyConstraintId)
         {
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
             ArrayList ids = new ArrayList();
 
             try
@@ -242,7 +243,7 @@ namespace Connectivity.Core.DataAccess
                 throw new Exceptions.EncodableException(Exceptions.CorePropertyErrCodes.DuplicateName);
             }
 
-            SqlDataReader result = null;
+            DbDataReader result = null;
 
             try
             {
@@ -282,7 +283,7 @@ namespace Connectivity.Core.DataAccess
         public static List<Objs.Iteration> GetAllTipIterationsByEntityTypeId(long entityTypeId)
         {
             List<Objs.Iteration> iterations = new List<Objs.Iteration>();
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
             try
             {
                 SqlParameter[] parameters = SqlParameterCache.GetSpParameterSet(GET_ALL_TIPITERATIONS_BY_TYPEID_SP);

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Diagnostics;
 
 using Connectivity.Core.Exceptions;
@@ -35,7 +36,7 @@ namespace Connectivity.Core.DataAccess
 		#endregion
 
 		#region Conversion Methods
-		private static SignaledEvent ConvertSQLDataReaderToEvent(SqlDataReader dr)
+		private static SignaledEvent ConvertSQLDataReaderToEvent(DbDataReader dr)
 		{
 			long id = dr.GetInt64(0);
 			// The category GUID is turned into an uppercase string, so callers comparing IDs must
@@ -65,7 +66,7 @@ namespace Connectivity.Core.DataAccess
 									databaseName, eventCategoryDescription, userAndPassword, signaledOn, nvPairs, userIDenvelope);
 		}
 
-		private static EventSubscription ConvertSQLDataReaderToEventSubscription(SqlDataReader dr)
+		private static EventSubscription ConvertSQLDataReaderToEventSubscription(DbDataReader dr)
 		{
 			long eventID = dr.GetInt64(0);
 			string eventCategoryID = dr.GetGuid(1).ToString().ToUpper();
@@ -242,7 +243,7 @@ namespace Connectivity.Core.DataAccess
 			spSqlParams[0].Value = new Guid(eventCategoryID);
 
 			// The reader is disposed when the method returns.
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SIGNALED_EVENTS_AND_MARK_SP, spSqlParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SIGNALED_EVENTS_AND_MARK_SP, spSqlParams))
 			{
 				ArrayList signaledEvents = new ArrayList();
 
@@ -268,7 +269,7 @@ namespace Connectivity.Core.DataAccess
 			SqlParameter[] spSqlParams = SqlParameterCache.GetSpParameterSet(GET_SIGNALED_SUBSCRIPTIONS_ANDMARK_SP);
 			spSqlParams[0].Value = new Guid(eventCategoryID);
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SIGNALED_SUBSCRIPTIONS_ANDMARK_SP, spSqlParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SIGNALED_SUBSCRIPTIONS_ANDMARK_SP, spSqlParams))
 			{
 				// fill up an array list with event subscriptions
 				while (dr.Read())

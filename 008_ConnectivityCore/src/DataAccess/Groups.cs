@@ -3,6 +3,7 @@ using System.Data.SqlTypes;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Database;
@@ -101,7 +102,7 @@ namespace Connectivity.Core.DataAccess
             // Set the parameters.
             sqlparams[0].Value = groupId;
 
-            SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+            DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
                 GET_GROUP_BY_ID_SP, sqlparams);
 
             using (dr)
@@ -132,7 +133,7 @@ namespace Connectivity.Core.DataAccess
             // Set the parameters.
             sqlparams[0].Value = groupName;
 
-            SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+            DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
                 GET_GROUP_BY_NAME_SP, sqlparams);
 
             using (dr)
@@ -220,7 +221,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			ArrayList groupArray = new ArrayList();
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
 				GET_ALL_GROUPS_SP))
 			{
 				while (dr.Read())
@@ -260,7 +261,7 @@ namespace Connectivity.Core.DataAccess
 
 			bool groupFound;
 
-            SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+            DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
                 UPDATE_GROUP_SP, sqlparams);
 
             using (dr)
@@ -464,7 +465,7 @@ namespace Connectivity.Core.DataAccess
             // Set the parameters.
             sqlparams[0].Value = groupId;
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
 				GET_CHILD_GROUPS_SP, sqlparams))
 			{
 				while (dr.Read())
@@ -487,7 +488,7 @@ namespace Connectivity.Core.DataAccess
             // Set the parameters.
             sqlparams[0].Value = groupId;
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
 				GET_PARENT_GROUPS_SP, sqlparams))
 			{
 				while (dr.Read())
@@ -513,7 +514,7 @@ namespace Connectivity.Core.DataAccess
             // Set the parameters.
             sqlparams[0].Value = groupId;
 
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
                 GET_CHILD_USERS_SP, sqlparams))
 			{
 				while (dr.Read())
@@ -583,7 +584,7 @@ namespace Connectivity.Core.DataAccess
 			// these again, we're going into an endless loop.
 			ArrayList subGroupIds = new ArrayList();
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure,
 				storedProc, sqlparams))
 			{
 				while (dr.Read())
@@ -687,7 +688,7 @@ namespace Connectivity.Core.DataAccess
 			}
 		}
 
-        private static Objects.Group BuildGroup(SqlDataReader dr)
+        private static Objects.Group BuildGroup(DbDataReader dr)
         {
             int i = 0;
             // The column order must match every procedure that feeds BuildGroup: id, name, system

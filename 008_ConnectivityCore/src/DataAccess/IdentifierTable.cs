@@ -1,4 +1,4 @@
-using Connectivity.Core.Objects.KnowledgeData;
+using static Connectivity.Core.Objects.KnowledgeData;
 using Connectivity.Core.Util;
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,5 @@
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Database;
 
@@ -14,7 +15,7 @@ namespace Connectivity.Core.DataAccess
 		{
 		}
 
-		public override object Build( SqlDataReader dr, ref int i)
+		public override object Build( DbDataReader dr, ref int i)
 		{
 			return dr.GetInt32(i++);
 		}

@@ -2,6 +2,7 @@ namespace Connectivity.Core.DataAccess
 {
     using System;
     using System.Data.SqlClient;
+    using System.Data.Common;
 
     /// <summary>
     /// Builds an Int64 value from the current column of a data reader.
@@ -16,7 +17,7 @@ namespace Connectivity.Core.DataAccess
         /// i is advanced past the consumed column so builders can be chained across one row. A
         /// DBNull column throws.
         /// </summary>
-        public override object Build(SqlDataReader dr, ref int i) 
+        public override object Build(DbDataReader dr, ref int i) 
         {
             return dr.GetInt64(i++);
         }

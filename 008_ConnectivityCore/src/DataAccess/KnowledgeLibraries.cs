@@ -4,6 +4,7 @@ namespace Connectivity.Core.DataAccess
 	using System.Collections;
 	using System.Data;
 	using System.Data.SqlClient;
+	using System.Data.Common;
 	using System.Net.Sockets;
 	using System.Runtime.InteropServices;
 	using System.Xml.Serialization;
@@ -90,7 +91,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		/// <param name="dr"></param>
 		/// <returns></returns>
-		private static KnowledgeLibrary ConvertSqlDataReaderToLibrary(SqlDataReader dr)
+		private static KnowledgeLibrary ConvertSqlDataReaderToLibrary(DbDataReader dr)
 		{
 			int i=0;
 			long id = dr.GetInt64(i++);
@@ -110,7 +111,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			// Build an array list with all the libraries
 			ArrayList arrCol = new ArrayList();
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_LIBRARIES_SP))
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_LIBRARIES_SP))
 			{
 				while(dr.Read())
 				{
@@ -132,7 +133,7 @@ namespace Connectivity.Core.DataAccess
 
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIBRARY_BY_ID_SP);
 			parms[0].Value = libid;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 					GET_LIBRARY_BY_ID_SP, parms))
 			{
 				if (dr.Read())
@@ -155,7 +156,7 @@ namespace Connectivity.Core.DataAccess
 
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIBRARY_BY_NAME_SP);
 			parms[0].Value = libraryName;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 					GET_LIBRARY_BY_NAME_SP, parms))
 			{
 				if (dr.Read())
@@ -173,7 +174,7 @@ namespace Connectivity.Core.DataAccess
 
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIBRARIES_BY_PARTITON_SP);
 			parms[0].Value = partitionId;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 					   GET_LIBRARIES_BY_PARTITON_SP, parms))
 			{
 				while(dr.Read())
@@ -198,7 +199,7 @@ namespace Connectivity.Core.DataAccess
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIBRARY_BY_GUID_SP);
 			parms[0].Value = libraryguid.ToString();
 			parms[1].Value = partitionId;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 				GET_LIBRARY_BY_GUID_SP, parms))
 			{
 				if (dr.Read())
@@ -243,7 +244,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			ArrayList response = new ArrayList();
 
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 					GET_ALL_LIB_PARTITIONS_SP,null))
 			{
 				Hashtable h = new Hashtable();
@@ -278,7 +279,7 @@ namespace Connectivity.Core.DataAccess
 
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIB_PARTITION_SP);
 			parms[0].Value = partitionId;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 				GET_LIB_PARTITION_SP, parms))
 			{
 				if (dr.Read())
@@ -307,7 +308,7 @@ namespace Connectivity.Core.DataAccess
 
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_LIB_PARTITION_FAMILY_SP);
 			parms[0].Value = partitionId;
-			using(SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
+			using(DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, 
 					   GET_LIB_PARTITION_FAMILY_SP, parms))
 			{
 				while(dr.Read())

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data.SqlTypes;
 using System.Threading;
 using System.Text;
@@ -123,7 +124,7 @@ namespace Connectivity.Core.DataAccess
 			paramArray[0].Value = optionName;
 
 			string result = string.Empty;
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_BIG_KNOWLEDGE_OPTION_SP, paramArray))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_BIG_KNOWLEDGE_OPTION_SP, paramArray))
 			{
 				if (reader.Read())
 				{
@@ -274,7 +275,7 @@ namespace Connectivity.Core.DataAccess
 				SqlAccess.ExecuteNonQuery(CommandType.StoredProcedure, DETACH_DB_SP, paramArray);
                 // Pooled connections can still point at the detached database. Clearing every pool
                 // stops them from being reused.
-                SqlConnection.ClearAllPools();
+                MySqlConnector.MySqlConnection.ClearAllPools();
 			}
 		}
 		#endregion
@@ -301,7 +302,7 @@ namespace Connectivity.Core.DataAccess
 				SqlAccess.ExecuteNonQuery(CommandType.Text, query);
                 // Pooled connections to the dropped database would fail if reused, so every pool
                 // is cleared.
-                SqlConnection.ClearAllPools();
+                MySqlConnector.MySqlConnection.ClearAllPools();
 			}
 		}
 		#endregion
@@ -481,7 +482,7 @@ namespace Connectivity.Core.DataAccess
 				//
 				string dbConnection = dbConfig.GetDatabaseConnectionString(dbConfig.SystemDatabaseServer, "master", user, pass);
 
-				using(SqlConnection cnn = new SqlConnection(dbConnection))
+				using(MySqlConnector.MySqlConnection cnn = new MySqlConnector.MySqlConnection(dbConnection))
 				{
 					cnn.Open();
 				}
@@ -533,7 +534,7 @@ namespace Connectivity.Core.DataAccess
 			// needed for the MOVE clauses below.
 			string query = "RESTORE FILELISTONLY FROM DISK = " + DataUtils.QuoteString(backuppath);
 
-			using (SqlDataReader filereader = SqlAccess.ExecuteReader(CommandType.Text, query) )
+			using (DbDataReader filereader = SqlAccess.ExecuteReader(CommandType.Text, query) )
 			{
 				string logicalFileType = string.Empty;
 				while(filereader.Read())
@@ -609,7 +610,7 @@ namespace Connectivity.Core.DataAccess
 		        // reader is still open would need a second active command on the same connection.
 		        ArrayList users = new ArrayList();
 		        
-                using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text,
+                using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text,
                     "select name from dbo.sysusers where hasdbaccess=1 and name<>'dbo' and uid not in (select uid from dbo.sysobjects)"))
                 {
                     while (reader.Read())
@@ -645,7 +646,7 @@ namespace Connectivity.Core.DataAccess
 
 			paramArray[0].Value = databaseName;
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, HELP_DB_SP, paramArray))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, HELP_DB_SP, paramArray))
 			{
 				// sp_helpdb returns the database summary first. The file list is the second result
 				// set, and its column 2 holds the physical file name.
@@ -675,7 +676,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			ArrayList dbs = new ArrayList();
 			
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_DBFILES, (SqlParameter[])null))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_DBFILES, (SqlParameter[])null))
 			{
 				do
 				{
@@ -736,7 +737,7 @@ namespace Connectivity.Core.DataAccess
 			paramArray[1].Value = (decimal)nLogicalFrag;
 			paramArray[2].Value = nPageCount;
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FRAGMENTED_INDEXES_SP, paramArray))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FRAGMENTED_INDEXES_SP, paramArray))
 			{
                 while (reader.Read())
                 {
@@ -780,7 +781,7 @@ namespace Connectivity.Core.DataAccess
 			StringBuilder SPBuilder = new StringBuilder();
 			StringBuilder ViewBuilder = new StringBuilder();
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
 			{
 				while(reader.Read())
 				{
@@ -857,7 +858,7 @@ namespace Connectivity.Core.DataAccess
 			string commandText =
 				"select * from dbo.sysobjects where id = object_id(@objectName) and OBJECTPROPERTY(id, @objectType) = 1";
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, paramArray) )
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, paramArray) )
 			{
 				return (reader.HasRows);
 			}
@@ -881,7 +882,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
             string commandText = "SELECT DATABASEPROPERTYEX(DB_NAME(), N'Collation')";
             
-            using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
+            using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
             {
                 if (!reader.Read())
                 {
@@ -947,7 +948,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			ArrayList prodarray = new ArrayList();
 			
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_PRODUCTS, (SqlParameter[])null) )
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_PRODUCTS, (SqlParameter[])null) )
 			{
 				while(reader.Read())
 				{
@@ -984,7 +985,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			ArrayList faclist = new ArrayList();
 			
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FACILITIES, (SqlParameter[])null) )
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FACILITIES, (SqlParameter[])null) )
 			{
 				while(reader.Read())
 				{
@@ -1025,7 +1026,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			ArrayList historyList = new ArrayList();
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_BACKUPHISTORY_SP, (SqlParameter[])null))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_BACKUPHISTORY_SP, (SqlParameter[])null))
 			{
 				while (reader.Read())
 				{
@@ -1109,7 +1110,7 @@ DBCC SHRINKDATABASE(@dbName)";
 				return incrementalBackupRestoreInfo;
 			}
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_INCREMENTAL_BACKUP_RESTORE_INFO_SP))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_INCREMENTAL_BACKUP_RESTORE_INFO_SP))
 			{
 				if (reader.Read())
 				{
@@ -1168,7 +1169,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			using (Transaction transaction = new Transaction(TransactionReqs.RequiresNone, DatabaseReqs.RequiresMaster, DatabaseUser.System))
 			{
-				Version version = new Version(((SqlConnection) Transaction.ActiveTransactionContext.Connection).ServerVersion);
+				Version version = new Version(((DbConnection) Transaction.ActiveTransactionContext.Connection).ServerVersion);
 
 				// Major version 8 and below lack these server permissions. The check passes and
 				// granting is skipped.
@@ -1185,7 +1186,7 @@ DBCC SHRINKDATABASE(@dbName)";
                                     ON f2.[permission_name] = 'VIEW ANY DEFINITION'
                                     WHERE f1.[permission_name] = 'VIEW SERVER STATE'";
 
-				using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, checkPermissionCommand))
+				using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, checkPermissionCommand))
 				{
 					return reader.HasRows;
 				}
@@ -1210,7 +1211,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			// Uses the active transaction's connection, so it must be called inside a Transaction
 			// scope.
-			Version version = new Version(((SqlConnection) Transaction.ActiveTransactionContext.Connection).ServerVersion);
+			Version version = new Version(((DbConnection) Transaction.ActiveTransactionContext.Connection).ServerVersion);
 
 			// Full "view server scan" permissions do not exist on 2000 servers, defer to public role check when invoked (we allow everyone).
 			if (version.Major <= 8)
@@ -1262,7 +1263,7 @@ DBCC SHRINKDATABASE(@dbName)";
 
 			string commandText = string.Format("DBCC CHECKPRIMARYFILE (N'{0}', 2)", mdfFile.FullName.Replace("'", "''"));
 
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
 			{
 				while(reader.Read())
 				{
@@ -1286,7 +1287,7 @@ DBCC SHRINKDATABASE(@dbName)";
 		{
 			string commandText = "SELECT DATABASEPROPERTY( 'master' , 'Version' )";
 			
-			using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
+			using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText))
 			{
 				if(reader.Read())
 				{
@@ -1312,7 +1313,7 @@ update #fixdrv set Name = Name + ':\'
 SELECT Name, Size FROM #fixdrv order by Name
 drop table #fixdrv";
 
-				using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, (SqlParameter[])null))
+				using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, (SqlParameter[])null))
 				{
 					while (reader.Read())
 					{
@@ -1342,7 +1343,7 @@ drop table #filetmp";
 				paramArray[0] = new SqlParameter("@parentFolder", SqlDbType.NVarChar, 260);
 				paramArray[0].Value = parentFolder;
 
-				using (SqlDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, paramArray))
+				using (DbDataReader reader = SqlAccess.ExecuteReader(CommandType.Text, commandText, paramArray))
 				{
 					while (reader.Read())
 					{

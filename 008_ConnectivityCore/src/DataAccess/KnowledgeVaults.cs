@@ -4,6 +4,7 @@ using System.Data;
 using System.Collections;
 using System.Data.SqlTypes;
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Security;
 using Connectivity.Core.Database;
@@ -60,7 +61,7 @@ namespace Connectivity.Core.DataAccess
 		/// Reads columns by position: id, name, description, guid as text, creation time, modified
 		/// value. Every procedure whose rows go through here must return exactly this column order.
 		/// </summary>
-		private static KnowledgeVault ConvertSqlDataReaderToVault(SqlDataReader dr)
+		private static KnowledgeVault ConvertSqlDataReaderToVault(DbDataReader dr)
 		{
 			int col = 0;
 			long id 		= dr.GetInt64(col++);
@@ -96,7 +97,7 @@ namespace Connectivity.Core.DataAccess
 			// vaults on different sites.
 			spParams[1].Value = Sites.GetSiteName();
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_NAME_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_NAME_SP, spParams))
 			{
 				// Only the first row is used. When nothing matches, the method returns null rather
 				// than throwing.
@@ -116,7 +117,7 @@ namespace Connectivity.Core.DataAccess
 			spParams[0].Value = vaultguid.ToString();
 			spParams[1].Value = Sites.GetSiteName();
             
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_GUID_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_GUID_SP, spParams))
 			{
 				if (dr.Read())
 				{
@@ -134,7 +135,7 @@ namespace Connectivity.Core.DataAccess
 			spParams[0].Value = vaultId;
 			spParams[1].Value = Sites.GetSiteName();
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_ID_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULT_BY_ID_SP, spParams))
 			{
 				if (dr.Read())
 				{
@@ -151,7 +152,7 @@ namespace Connectivity.Core.DataAccess
 			SqlParameter[] spParams = SqlParameterCache.GetSpParameterSet(GET_ALL_KNOWLEDGE_VAULTS_SP);
 			spParams[0].Value = Sites.GetSiteName();
 			
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_KNOWLEDGE_VAULTS_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_KNOWLEDGE_VAULTS_SP, spParams))
 			{
 				while (dr.Read())
 				{
@@ -275,7 +276,7 @@ namespace Connectivity.Core.DataAccess
 			spParams[0].Value = userGroupId;
 			spParams[1].Value = Sites.GetSiteName();
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_KNOWLEDGE_VAULTS_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_KNOWLEDGE_VAULTS_SP, spParams))
 			{
 				while (dr.Read())
 				{
@@ -345,7 +346,7 @@ namespace Connectivity.Core.DataAccess
 			spParams[0].Value = vault.Id;
 			spParams[1].Value = Sites.GetSiteName();
 			
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FULLCONTENT_INFO_SP, spParams))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_FULLCONTENT_INFO_SP, spParams))
 			{
 				if (dr.Read())
 				{

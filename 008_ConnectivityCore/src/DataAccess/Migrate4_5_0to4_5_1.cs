@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.IO;
 using System.Reflection;
 using System.Resources;
@@ -92,7 +93,7 @@ namespace Connectivity.Core.DataAccess
 			ArrayList resourceArray = new ArrayList();
 			// The reader is closed in finally so that a failed read does not keep the connection
 			// busy for the update calls below.
-			SqlDataReader reader = null;				
+			DbDataReader reader = null;				
 
 			try
 			{

@@ -1,4 +1,5 @@
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Objects;
 
@@ -6,7 +7,7 @@ namespace Connectivity.Core.DataAccess
 {
     public class PropertyConstraintBuilder : Builder
     {
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             long groupId = dr.GetInt64(i++);
             long propertyDefId = dr.GetInt64(i++);

@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Collections;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Database;
@@ -158,7 +159,7 @@ namespace Connectivity.Core.DataAccess
         /// <returns>A <c>PropertyConstraint</c> object defining the newly added constraint.</returns>
         public static PropertyConstraint AddPropertyConstraint(long propertyDefId, long entityTypeId, PropertyConstraintType constraintType, string expression)
         {
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
             PropertyConstraint constraint = null;
 
             try
@@ -423,7 +424,7 @@ namespace Connectivity.Core.DataAccess
         /// <returns>A list of <c>PropertyConstraintFailure</c> objects indicating the failures linked to the supplied master ids.</returns>
         public static ArrayList GetPropertyConstraintFailures(long[] masterIds)
         {
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
             ArrayList failures = new ArrayList();
 
             try
@@ -466,7 +467,7 @@ namespace Connectivity.Core.DataAccess
         /// <returns>A <c>PropertyConstraint</c> object defining the property constraint indicated by <c>propertyConstraintId</c> and containing the new built expression.</returns>
         public static PropertyConstraint UpdatePropertyConstraint(long propertyConstraintId, string expression)
         {
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
             PropertyConstraint constraint = null;
 
             try

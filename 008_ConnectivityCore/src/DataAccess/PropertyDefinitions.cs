@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Database;
 using Connectivity.Core.Objects;
@@ -61,7 +62,7 @@ namespace Connectivity.Core.DataAccess
                                           EntityClass entityClassId,
                                           PropertyDefSource source)
 		{
-		    SqlDataReader dataReader = null;
+		    DbDataReader dataReader = null;
 			long propertydefid = 0;
 			try
 			{
@@ -127,7 +128,7 @@ namespace Connectivity.Core.DataAccess
             string dataType,
             EntityClass entityClassId)
         {
-            SqlDataReader dataReader = null;
+            DbDataReader dataReader = null;
 
             try
             {

@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Exceptions;
 
@@ -16,7 +17,7 @@ namespace Connectivity.Core.DataAccess
         // {GroupId:{List of PropertyDefinition}}
         public Hashtable PropertyGroups = new Hashtable();
     
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             long propDefGroupId = dr.GetInt64(i++);
             long propDefId = dr.GetInt64(i++);

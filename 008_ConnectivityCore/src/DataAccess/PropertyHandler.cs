@@ -698,8 +698,8 @@ namespace Connectivity.Core.DataAccess
 			// Optional - Location-based search is through containment
 			if ( locationIds != null && locationIds.Length > 0 )
 			{
-				RelationshipClass[] rels = Relationships.GetRelationshipClasses(
-					RelationshipType.Containment, EntityClass.Folder, entityClassId);
+				RelationshipClass[] rels = (RelationshipClass[])Relationships.GetRelationshipClasses(
+					RelationshipType.Containment, EntityClass.Folder, entityClassId).ToArray(typeof(RelationshipClass));
 				foreach ( RelationshipClass rel in rels )
 				{
 					KnowledgeData relTable = Table.Knowledge.Make(rel

@@ -1,4 +1,5 @@
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data.SqlTypes;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Objects;
@@ -12,7 +13,7 @@ namespace Connectivity.Core.DataAccess
     /// </summary>
     public class PropertyInstanceBuilder : EntityBuilder
     {
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             // Returns null, without advancing, when there are no columns left or the property id
             // is null.
@@ -46,7 +47,7 @@ namespace Connectivity.Core.DataAccess
             return new PropertyInstance(iConfigProp, entId, propVal, dataType);
         }
 
-        protected static object ExtractValue(SqlDataReader dr, ref int col, string dataType)
+        protected static object ExtractValue(DbDataReader dr, ref int col, string dataType)
         {
             object ret = null;
             // Every case moves col past its columns even when the value is null, so the column

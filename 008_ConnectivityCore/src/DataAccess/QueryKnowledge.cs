@@ -1,6 +1,7 @@
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Database;
 using Connectivity.Core.Objects;
@@ -39,7 +40,7 @@ namespace Connectivity.Core.DataAccess
 									         long? sourceTableId,
 										     string sourceColumn)
 		{			
-            SqlDataReader dataReader = null;
+            DbDataReader dataReader = null;
             long newId = 0;
 
             try

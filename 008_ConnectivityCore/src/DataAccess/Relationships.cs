@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Database;
 using Connectivity.Core.Objects;
 
@@ -71,7 +72,7 @@ namespace Connectivity.Core.DataAccess
 			// Stays 0 when the procedure returns no row, so callers cannot tell a failed add from
 			// an ID of 0.
 			long relationshipClassId = 0;
-			SqlDataReader dr = null;
+			DbDataReader dr = null;
 			try
 			{
 				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(ADD_RELATIONSHIPCLASS_SP);
@@ -108,7 +109,7 @@ namespace Connectivity.Core.DataAccess
 		/// <param name="dr">SqlDataReader : could be obtained by shared methods</param>
 		/// <returns>Connectivity.Core.Objects.RelationshipClass</returns>
 		/// <remarks>Caller is responsible for cleaning up SqlDataReader</remarks>
-		private static RelationshipClass BuildRelationshipClass(SqlDataReader dr)
+		private static RelationshipClass BuildRelationshipClass(DbDataReader dr)
 		{
 			// Column order is fixed: ID, name, type, parent, child, view; only name and view may
 			// be NULL.
@@ -140,7 +141,7 @@ namespace Connectivity.Core.DataAccess
 			EntityClass? parentEntityClassId, EntityClass? childEntityClassId)
 		{
 			ArrayList arr = new ArrayList();
-			SqlDataReader dr = null;
+			DbDataReader dr = null;
 			try
 			{
 				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_RELATIONSHIPCLASS_SP);

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.IO;
 using System.Xml.Serialization;
 
@@ -577,7 +578,7 @@ namespace Connectivity.Core.DataAccess
             parms = SqlParameterCache.GetSpParameterSet(GET_ITERSITE_SP);
             parms[0].Value = iterid;
 
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(
+            using (DbDataReader dr = SqlAccess.ExecuteReader(
                     CommandType.StoredProcedure,
                     GET_ITERSITE_SP,
                     parms))
@@ -611,7 +612,7 @@ namespace Connectivity.Core.DataAccess
         {
             ArrayList recs = new ArrayList();
 
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(
+            using (DbDataReader dr = SqlAccess.ExecuteReader(
                     CommandType.StoredProcedure,
                     GET_RESOURCE_CHANGELOG_RECORDS_SP))
             {
@@ -649,7 +650,7 @@ namespace Connectivity.Core.DataAccess
         /// Column order read here is id, modification, resource id, version id, version, extension
         /// and write time; changing the procedure's result shape requires changing these indices.
         /// </summary>
-        private static ResourceChange ConvertSqlDataReaderToResourceChange(SqlDataReader dr)
+        private static ResourceChange ConvertSqlDataReaderToResourceChange(DbDataReader dr)
         {
             long id = dr.GetInt64(0);
             string modification = dr.IsDBNull(1) ? string.Empty : dr.GetSqlString(1).ToString();

@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data.SqlTypes;
 using System.Collections;
 
@@ -90,7 +91,7 @@ namespace Connectivity.Core.DataAccess
 			ArrayList permList = new ArrayList();
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( GET_ROLE_PERMISSIONS_SP );
 			sqlSpParams[0].Value = roleId;
-			using( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_PERMISSIONS_SP, sqlSpParams ) )
+			using( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_PERMISSIONS_SP, sqlSpParams ) )
 			{
 				while ( dr.Read() )
 				{
@@ -134,7 +135,7 @@ namespace Connectivity.Core.DataAccess
 			ArrayList roleList = new ArrayList();
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( GET_USER_ROLES_SP );
 			sqlSpParams[0].Value = userGroupId;
-			using( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_USER_ROLES_SP, sqlSpParams ) )
+			using( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_USER_ROLES_SP, sqlSpParams ) )
 			{
 				while ( dr.Read() )
 				{
@@ -158,7 +159,7 @@ namespace Connectivity.Core.DataAccess
 		public static ArrayList GetAllRoles()
 		{
 			ArrayList roleList = new ArrayList();
-			using(SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ALL_ROLES_SP ) )
+			using(DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ALL_ROLES_SP ) )
 			{
 				while ( dr.Read() )
 				{
@@ -182,7 +183,7 @@ namespace Connectivity.Core.DataAccess
 			Connectivity.Core.Objects.Role theRole = null;
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( GET_ROLE_BY_ID_SP );
 			sqlSpParams[0].Value = roleId;
-			using( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_BY_ID_SP, sqlSpParams ) )
+			using( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_BY_ID_SP, sqlSpParams ) )
 			{
 				if ( dr.Read() )
 				{
@@ -211,7 +212,7 @@ namespace Connectivity.Core.DataAccess
 			Connectivity.Core.Objects.Role theRole = null;
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( GET_ROLE_BY_SYS_NAME_SP );
 			sqlSpParams[0].Value = systemname;
-			using( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_BY_SYS_NAME_SP, sqlSpParams ) )
+			using( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_ROLE_BY_SYS_NAME_SP, sqlSpParams ) )
 			{
 				if ( dr.Read() )
 				{

@@ -1,4 +1,5 @@
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Objects;
 
@@ -18,7 +19,7 @@ namespace Connectivity.Core.DataAccess
         /// <param name="dr"></param>
         /// <param name="i"></param>
         /// <returns></returns>
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
 		{
             // Always reads column 0 and leaves the index unchanged, so this builder only suits
             // rows where the entity id comes first.

@@ -1,5 +1,6 @@
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 
 using Connectivity.Core.Database;
 using Connectivity.Core.Objects;
@@ -33,7 +34,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static Searchable GetSearchableEntityClass(EntityClass entityClassId)
 		{
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 			try
 			{
 				SqlParameter[] oParams = SqlParameterCache.GetSpParameterSet(GET_SEARCHABLE_ENTITYCLASS_SP);

@@ -388,19 +388,19 @@ namespace Connectivity.Core.DataAccess
 			switch(cur.DatabaseType)
 			{
 				case KnowledgeDatabaseType.Vault:
-					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeVault(cur.DatabaseName).Status != SiteStatus.None)
+					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeVault(cur.DatabaseName).Status != CompatibilityStatus.Compatible)
 					{
 						throw new EncodableException(SecurityErrCodes.IncompatibleKnowledgeVault, new string[] {cur.DatabaseName});
 					}
 					break;
 				case KnowledgeDatabaseType.Library:
-					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeLibrary(cur.DatabaseName).Status != SiteStatus.None)
+					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeLibrary(cur.DatabaseName).Status != CompatibilityStatus.Compatible)
 					{
 						throw new EncodableException(SecurityErrCodes.IncompatibleKnowledgeLibrary, new string[] {cur.DatabaseName});
 					}
 					break;
 				case KnowledgeDatabaseType.KnowledgeVaultMaster:
-					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeMaster().Status != SiteStatus.None)
+					if (SiteCompatibility.GetSiteCompatibilityWithKnowledgeMaster().Status != CompatibilityStatus.Compatible)
 					{
 						throw new EncodableException(SecurityErrCodes.IncompatibleKnowledgeMaster, new string[] {cur.DatabaseName});
 					}

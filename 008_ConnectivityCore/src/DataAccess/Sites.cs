@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Security;
 using System.Security.Cryptography;
 using System.Security.Cryptography.X509Certificates;
@@ -129,7 +130,7 @@ namespace Connectivity.Core.DataAccess
         {
             SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_SITE);
             parms[0].Value = server;
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SITE, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_SITE, parms))
             {
                 if (dr.Read())
                     return BuildSite(dr);
@@ -139,7 +140,7 @@ namespace Connectivity.Core.DataAccess
 
         public static ArrayList GetAllSites()
         {
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_SITES))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_SITES))
             {
                 ArrayList sites = new ArrayList();
                 while (dr.Read())
@@ -154,7 +155,7 @@ namespace Connectivity.Core.DataAccess
         /// <summary>
         /// Column order 0 to 6 must match the result of GetSite and GetAllSites.
         /// </summary>
-        private static Site BuildSite(SqlDataReader dr)
+        private static Site BuildSite(DbDataReader dr)
         {
             long id=dr.GetInt64(0);
             string server=dr.GetSqlString(1).ToString();
@@ -229,7 +230,7 @@ namespace Connectivity.Core.DataAccess
             SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_VAULTSITE);
             parms[0].Value = server;
             parms[1].Value = vaultguid.ToString();
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITE, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITE, parms))
             {
                 if (dr.Read())
                     return BuildVaultSite(dr);
@@ -242,7 +243,7 @@ namespace Connectivity.Core.DataAccess
             SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_VAULTSITEBYNAME);
             parms[0].Value = server;
             parms[1].Value = vaultname;
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITEBYNAME, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITEBYNAME, parms))
             {
                 if (dr.Read())
                     return BuildVaultSite(dr);
@@ -255,7 +256,7 @@ namespace Connectivity.Core.DataAccess
             SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_VAULTSITEBYFSPATH);
             parms[0].Value = server;
             parms[1].Value = fspath;
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITEBYFSPATH, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_VAULTSITEBYFSPATH, parms))
             {
                 if (dr.Read())
                     return BuildVaultSite(dr);
@@ -267,7 +268,7 @@ namespace Connectivity.Core.DataAccess
         {
             SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_ALL_VAULTSITES);
             parms[0].Value = server;
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_VAULTSITES, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_VAULTSITES, parms))
             {
                 ArrayList vaults = new ArrayList();
                 while (dr.Read())
@@ -283,7 +284,7 @@ namespace Connectivity.Core.DataAccess
         /// Column order must match the GetVaultSite* and GetAllVaultSites results; the guid arrives
         /// as a string and is parsed back.
         /// </summary>
-        private static VaultSite BuildVaultSite(SqlDataReader dr)
+        private static VaultSite BuildVaultSite(DbDataReader dr)
         {
             string server = dr.GetSqlString(0).ToString();
             Guid vaultguid = dr.GetSqlString(1).ToSqlGuid().Value;
@@ -350,7 +351,7 @@ namespace Connectivity.Core.DataAccess
             parms[0].Value = server;
             parms[1].Value = vaultguid.ToString();
             parms[2].Value = includeNonRecurring;
-            using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_REPLICATIONSCHEDULE, parms))
+            using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_REPLICATIONSCHEDULE, parms))
             {
                 List<Schedule> schedules = new List<Schedule>();
                 while (dr.Read())
@@ -370,7 +371,7 @@ namespace Connectivity.Core.DataAccess
             AddReplication(server, vaultguid, DateTime.Now, 0, validateOnly);
         }
 
-        private static Schedule BuildSchedule(SqlDataReader dr)
+        private static Schedule BuildSchedule(DbDataReader dr)
         {
             long rsid = dr.GetInt64(0);
             // Stored UTC converted to local time, matching the conversion done in AddReplication.

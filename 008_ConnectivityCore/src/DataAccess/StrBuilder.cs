@@ -1,4 +1,5 @@
 using System;
+using System.Data.Common;
 using System.Data.SqlTypes;
 
 namespace Connectivity.Core.DataAccess
@@ -7,7 +8,7 @@ namespace Connectivity.Core.DataAccess
     {
         public StrBuilder() { }
 
-        public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+        public override object Build(System.Data.Common.DbDataReader dr, ref int i)
         {
             // A DB null becomes null. Otherwise the value is converted to a string. Either way one
             // column is consumed.

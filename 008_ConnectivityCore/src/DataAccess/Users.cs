@@ -2,11 +2,12 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data.SqlTypes;
 using Connectivity.Core.Database;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 using Connectivity.Core.Security;
 namespace Connectivity.Core.DataAccess
 {
@@ -95,7 +96,7 @@ namespace Connectivity.Core.DataAccess
 			int retValue = 0;
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet( GET_ACTIVE_ADMINS_SP );
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ACTIVE_ADMINS_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ACTIVE_ADMINS_SP, parms))
 			{
 				// The procedure must return at least one row whose first column is an int count;
 				// if Read returns false, GetInt32 throws.
@@ -114,7 +115,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet( GET_ACTIVE_ADMINS_SP );
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ACTIVE_ADMINS_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ACTIVE_ADMINS_SP, parms))
 			{
 				dr.Read();
 				// With zero admins or more than one, this returns false without reading the second
@@ -142,7 +143,7 @@ namespace Connectivity.Core.DataAccess
 			string passwordHash = string.Empty;
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_USER_BY_NAME_SP);
 			parms[0].Value = userName;
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BY_NAME_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BY_NAME_SP, parms))
 			{
 				// Safe Read of data from Data Reader
 				if (dr.Read())
@@ -171,7 +172,7 @@ namespace Connectivity.Core.DataAccess
 			User user = null;
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_USER_BYID_SP);
 			parms[0].Value = userId;
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BYID_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BYID_SP, parms))
 			{
 				// Safe Read of data from Data Reader
 				if (dr.Read())
@@ -220,7 +221,7 @@ namespace Connectivity.Core.DataAccess
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet( GET_USER_BY_NAME_SP );
 			parms[0].Value = userName;
 
-			using ( SqlDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_USER_BY_NAME_SP, parms ) )
+			using ( DbDataReader dr = SqlAccess.ExecuteReader( CommandType.StoredProcedure, GET_USER_BY_NAME_SP, parms ) )
 			{
 				// Safe Read of data from Data Reader
 				if ( dr.Read() )
@@ -257,7 +258,7 @@ namespace Connectivity.Core.DataAccess
 			User user = null;
 			SqlParameter[] parms = SqlParameterCache.GetSpParameterSet(GET_USER_BY_SYS_NAME_SP);
 			parms[0].Value = systemName;
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BY_SYS_NAME_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USER_BY_SYS_NAME_SP, parms))
 			{
 				// Safe Read of data from Data Reader
 				if (dr.Read())
@@ -281,7 +282,7 @@ namespace Connectivity.Core.DataAccess
 
 			// Get all users from database
 			ArrayList users = new ArrayList();
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_USERS_BYID_SP))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_ALL_USERS_BYID_SP))
 			{
 				// Read user info from Data Reader
 
@@ -310,7 +311,7 @@ namespace Connectivity.Core.DataAccess
 			long sec = (long) permissionId;
 			parms[0].Value = sec;
 
-			using (SqlDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USERS_BYPERMISSION_SP, parms))
+			using (DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, GET_USERS_BYPERMISSION_SP, parms))
 			{
 				// Read user info from Data Reader
 				users = new ArrayList();
@@ -472,7 +473,7 @@ namespace Connectivity.Core.DataAccess
 			return Groups.GetEffectiveParentGroupIds( userId );
 		}
 
-		private static User BuildUser( SqlDataReader dr )
+		private static User BuildUser( DbDataReader dr )
 		{
 			string salt = string.Empty;
 			string password = string.Empty;
@@ -483,7 +484,7 @@ namespace Connectivity.Core.DataAccess
 		/// system name, name, hash, salt, a byte, active flag, first name, last name, create date,
 		/// creator id, super user flag, email.
 		/// </summary>
-		private static User BuildUser(SqlDataReader dr, out string salt, out string password)
+		private static User BuildUser(DbDataReader dr, out string salt, out string password)
 		{
 			int columnIndex = 0;
 			long id = dr.GetInt64(columnIndex++);

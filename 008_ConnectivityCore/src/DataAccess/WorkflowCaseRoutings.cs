@@ -1,5 +1,6 @@
 using System.Collections;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Database;
 using Connectivity.Core.Exceptions;
 using ObjectsCore = Connectivity.Core.Objects;
@@ -33,7 +34,7 @@ namespace Connectivity.Core.DataAccess
 
 		public static ObjectsCore.WorkflowCaseRouting GetWorkflowCaseRouting(long workflowCaseId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -84,7 +85,7 @@ namespace Connectivity.Core.DataAccess
 		public static ObjectsCore.WorkflowCaseRoutingMember GetWorkflowCaseRoutingMember(long workflowCaseId, long userId)
 		{
 			
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -126,7 +127,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static ArrayList GetWorkflowCaseRoutingMembers(long workflowCaseId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -168,7 +169,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static ObjectsCore.WorkflowCaseRoutingMember GetWorkflowCaseRoutingMember(long workflowCaseRoutingMemberId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -215,7 +216,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static ObjectsCore.WorkflowCaseRoutingMember AddWorkflowCaseRoutingMember(long workflowCaseId, long userId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -267,7 +268,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static void AddWorkflowCaseRoutingMemberRole(long workflowCaseId, long userId, string roleName)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -296,7 +297,7 @@ namespace Connectivity.Core.DataAccess
         /// </summary>
         public static void AddWorkflowCaseRoutingMemberRole(long workflowCaseId, long userId, long roleId)
         {
-            SqlDataReader reader = null;
+            DbDataReader reader = null;
 
             try
             {
@@ -331,7 +332,7 @@ namespace Connectivity.Core.DataAccess
 
 		public static void RemoveWorkflowCaseRoutingMemberRole(long workflowCaseId, long userId, long roleId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -372,7 +373,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static ObjectsCore.WorkflowRole GetWorkflowCaseRoutingMemberRole(long workflowCaseRoutingMemberId, long workflowRoleId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -413,7 +414,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static ArrayList GetWorkflowCaseRoutingMemberRoles(long workflowCaseRoutingMemberId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -458,7 +459,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			ObjectsCore.WorkflowCaseRoutingActivity workflowCaseRoutingActivity = null;
 			
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{

@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Data.SqlTypes;
 using System.Collections;
 
@@ -75,7 +76,7 @@ namespace Connectivity.Core.DataAccess
 		{
 			// Declared outside the try so the finally block can close the reader if reading or
 			// mapping throws before the explicit Close.
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			try
 			{
 				//-- Get the parameter set, from the metadata cache
@@ -129,7 +130,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static WorkflowCase ExecuteWorkflowCaseActivity(WorkflowCase workflowCase, WorkflowCaseRoutingMember routingMember, WorkflowActivity workflowActivity)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			try
 			{
 				//-- Get the parameter set, from the metadata cache
@@ -182,7 +183,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static WorkflowCase GetWorkflowCase(long workflowCaseId)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			try
 			{
 				//-- Get the parameter set, from the metadata cache
@@ -230,7 +231,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static WorkflowCase GetWorkflowCaseByEntityId(long entityId)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			try
 			{
 				//-- Get the parameter set, from the metadata cache
@@ -280,7 +281,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static WorkflowActivity GetWorkflowCaseActivity( WorkflowCase workflowCase, string activityName )
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			try
 			{
 				//-- Get the parameter set, from the metadata cache
@@ -333,7 +334,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseRoutingMemberActivities(WorkflowCase workflowCase, WorkflowCaseRoutingMember workflowCaseRoutingMember)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			// The capacity is only an initial size; the list grows for any number of rows and is
 			// empty, not null, when none come back.
 			ArrayList activities = new ArrayList(3);
@@ -384,7 +385,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseActiveMembers(WorkflowCase workflowCase)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			ArrayList caseMembers = new ArrayList();
 
 			try
@@ -433,7 +434,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseCurrentStateActivityHistory(WorkflowCase workflowCase)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			ArrayList workflowCaseActiveMemberHistory = null;
 
 			try
@@ -510,7 +511,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseActivityHistory(WorkflowCase workflowCase)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			ArrayList workflowCaseActiveMemberHistory = null;
 
 			try
@@ -585,7 +586,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseActivityHistory(WorkflowCase workflowCase, WorkflowState workflowState)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			ArrayList workflowCaseActiveMemberHistory = null;
 
 			try
@@ -658,7 +659,7 @@ namespace Connectivity.Core.DataAccess
 		//----------------------------------------------------------------------------------
 		public static ArrayList GetWorkflowCaseActivityTransitionHistory(WorkflowCase workflowCase, WorkflowState workflowState, bool mostRecentOnly)
 		{
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			ArrayList workflowCaseActiveMemberHistory = null;
 
 			try
@@ -741,7 +742,7 @@ namespace Connectivity.Core.DataAccess
 		//-----------------------------------------------------------------
 		public static ArrayList GetUserWorklist(long userId)
 		{	
-			SqlDataReader Reader = null;
+			DbDataReader Reader = null;
 			// Empty when the user has no pending items; the capacity is only an initial size.
 			ArrayList cases = new ArrayList(3);
 			

@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using System.Collections;
 
 using Connectivity.Core.Database;
@@ -119,7 +120,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="WorkflowException">Thrown if the stored procedure returns failure.</exception>
 		public static void DeleteWorkflowRouting(Workflow workflow, long workflowRoutingId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -174,7 +175,7 @@ namespace Connectivity.Core.DataAccess
 			// Return value.
 			bool isValid = false;
 
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try
 			{
 				// Get the parameters required for the SetWorkflowRoutingActive stored procedure.
@@ -229,7 +230,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRouting or SqlDataReader.</exception>
 		public static WorkflowRouting GetWorkflowRouting(Workflow workflow, string name)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try 
 			{
@@ -278,7 +279,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRoutingById or SqlDataReader.</exception>
 		public static WorkflowRouting GetWorkflowRouting(long workflowRoutingId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try 
 			{
@@ -323,7 +324,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetAllWorkflowRoutings or SqlDataReader.</exception>
 		public static ArrayList GetAllWorkflowRoutings(Workflow workflow)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			// The ArrayList of Workflow Routing objects.
 			ArrayList WorkflowRoutings = new ArrayList(3);
@@ -369,7 +370,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowRoutingActivity GetWorkflowRoutingActivity(long workflowRoutingId, long workflowActivityId)
 		{
 			WorkflowRoutingActivity data = null;
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try 
 			{
@@ -471,7 +472,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing CreateWorkflowRoutingMember or SqlDataReader.</exception>
 		public static WorkflowRoutingMember AddWorkflowRoutingMember(long workflowRoutingId, long userId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try 
 			{
@@ -516,7 +517,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing DeleteWorkflowRoutingMember or SqlDataReader.</exception>
 		public static void DeleteWorkflowRoutingMember(Workflow workflow, long workflowRoutingId, long workflowRoutingMemberId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try
 			{
@@ -562,7 +563,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRoutingMember or SqlDataReader.</exception>
 		public static WorkflowRoutingMember GetWorkflowRoutingMember(long routingId, long userId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try 
 			{
 				// Get the parameters required for the GetWorkflowRoutingMember stored procedure.
@@ -604,7 +605,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRoutingMembers or SqlDataReader.</exception>
 		public static ArrayList GetWorkflowRoutingMembersByRoutingId(long routingId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			ArrayList retVal = null;
 			try 
 			{
@@ -681,7 +682,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing DeleteWorkflowRoutingMemberRole or SqlDataReader.</exception>
 		public static void DeleteWorkflowRoutingMemberRole(Workflow workflow, long workflowRoutingId, long workflowRoutingMemberId, long workflowRoleId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 			try
 			{
 				SqlParameter [] SPParams = SqlParameterCache.GetSpParameterSet(DELETE_WORKFLOW_ROUTING_MEMBER_ROLE_SP);
@@ -728,7 +729,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRoutingMemberRole or SqlDataReader.</exception>
 		public static WorkflowRole GetWorkflowRoutingMemberRole(long workflowRoutingMemberId, long workflowRoleId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			try 
 			{
@@ -770,7 +771,7 @@ namespace Connectivity.Core.DataAccess
 		/// <exception cref="SqlException">All SQL exceptions caused by executing GetWorkflowRoutingMemberRoles or SqlDataReader.</exception>
 		public static ArrayList GetWorkflowRoutingMemberRoles(long workflowRoutingMemberId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			ArrayList retValue = null;
 
@@ -818,7 +819,7 @@ namespace Connectivity.Core.DataAccess
 		/// Other wise returns an empty ArrayList.</returns>
 		public static ArrayList GetMissingWorkflowRoutingMemberRoles(long workflowId, long workflowRoutingId)
 		{
-			SqlDataReader reader = null;
+			DbDataReader reader = null;
 
 			ArrayList retValue = null;
 

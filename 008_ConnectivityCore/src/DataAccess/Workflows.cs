@@ -2,9 +2,9 @@ using System;
 using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.Util;
 using Connectivity.Core.Database;
-using Connectivity.Core.Attributes;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
@@ -151,7 +151,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static Workflow GetWorkflow(string workflowName)
 		{
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 			Workflow retWorkflow = null;
 
 			try
@@ -189,7 +189,7 @@ namespace Connectivity.Core.DataAccess
 		/// </summary>
 		public static Workflow GetWorkflowById(long workflowId)
 		{
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 			Workflow retWorkflow = null;
 
 			try
@@ -226,7 +226,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowState GetWorkflowState(Workflow workflow, string stateName)
 		{
 			WorkflowState workflowState = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -262,7 +262,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowState GetWorkflowStateById(Workflow workflow, long workflowStateId)
 		{
 			WorkflowState workflowState = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -297,7 +297,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowRole GetWorkflowRole(Workflow workflow, string roleName)
 		{
 			WorkflowRole workflowRole = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -332,7 +332,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowRole GetWorkflowRole(long roleId)
 		{
 			WorkflowRole workflowRole = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -367,7 +367,7 @@ namespace Connectivity.Core.DataAccess
 		public static ArrayList GetWorkflowRolesByWorkflowId(long workflowId)
 		{
 			ArrayList result = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -412,7 +412,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowActivity GetWorkflowActivity(long workflowId, long activityId)
 		{
 			WorkflowActivity activity = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -448,7 +448,7 @@ namespace Connectivity.Core.DataAccess
 		public static WorkflowActivity GetWorkflowActivity(long workflowId, string activityName)
 		{
 			WorkflowActivity activity = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -501,7 +501,7 @@ namespace Connectivity.Core.DataAccess
 		public static ArrayList GetAllActiveWorkflows()
 		{
 			ArrayList workflowIdList = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -543,7 +543,7 @@ namespace Connectivity.Core.DataAccess
 			// Returns an empty list rather than null when the workflow has no states; the name is
 			// read from column 2.
 			ArrayList oWorkflowStateBriefs = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{
@@ -579,7 +579,7 @@ namespace Connectivity.Core.DataAccess
 		public static ArrayList GetWorkflowActivities(long workflowId)
 		{
 			ArrayList oWorkflowActivityBriefs = null;
-			SqlDataReader oReader = null;
+			DbDataReader oReader = null;
 
 			try
 			{

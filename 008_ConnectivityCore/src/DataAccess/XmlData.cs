@@ -7,10 +7,8 @@ using Connectivity.Core.Database;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using System.Web.Services.Protocols;
-using Connectivity.Core.Soap;
 using Connectivity.Core.Util;
 using System.Security.Principal;
-using MS.WebServices;
 
 namespace Connectivity.Core.DataAccess
 {

@@ -249,7 +249,7 @@ namespace Connectivity.Core.Database
 			{
 				TransactionContext tc = TransactionBase.ActiveTransactionContext;
 				// Only dbo contexts get a retry; other users see the original exception.
-				if(tc.DatabaseUser != DatabaseUserTypes.Dbo)
+				if(tc.DatabaseUser != DatabaseUser.Site)
 				{
 					throw;
 				}

@@ -1,6 +1,8 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
+using System.Data.Common;
+using MySqlConnector;
 using System.Runtime.Remoting.Messaging;
 
 using Connectivity.Core.Exceptions;
@@ -50,8 +52,8 @@ namespace Connectivity.Core.Database
         public static event EventHandler SiteAccessDenied;
         public static event EventHandler SiteLoginFailed;
 
-        private SqlConnection m_connection;
-        private SqlTransaction m_transaction;
+        private DbConnection m_connection;
+        private DbTransaction m_transaction;
         private TransactionState m_transactionState;
         private TransactionDatabase m_database;
         private DatabaseUser m_databaseUser;
@@ -73,7 +75,7 @@ namespace Connectivity.Core.Database
                 }
                 catch (SqlException error)
                 {
-                    SqlConnection.ClearPool(m_connection);
+                    MySqlConnection.ClearPool((MySqlConnection)m_connection);
                     OnSqlException(error);
                     m_connection.Open();
                 }
@@ -181,12 +183,12 @@ namespace Connectivity.Core.Database
             SiteLoginFailed(this, EventArgs.Empty);
         }
 
-        public SqlConnection Connection
+        public DbConnection Connection
         {
             get { return m_connection; }
         }
 
-        public SqlTransaction Transaction
+        public DbTransaction Transaction
         {
             get { return m_transaction; }
         }

@@ -18,7 +18,7 @@ namespace Connectivity.Core.Exceptions {
 		
 		public EncodableException(Enum code) : this(code, new string[]{}) {}
 		public EncodableException(Enum code, Exception e) : this(code, new string[]{}, e) {}
-		public EncodableException(Enum code, string[] parms) : base(code.ToString()) { pcode = code; eparams = parms; }
+		public EncodableException(Enum code, params string[] parms) : base(code.ToString()) { pcode = code; eparams = parms; }
 		public EncodableException(Enum code, string[] parms, Exception e) : base(code.ToString(), e) { pcode = code; eparams = parms;}
 
 		/// <summary>

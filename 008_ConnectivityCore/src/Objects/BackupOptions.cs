@@ -17,5 +17,6 @@ namespace Connectivity.Core.Objects
         Incremental = 1,
 
         Orphansallowed = 2,
+        OrphansAllowed = Orphansallowed,
     }
 }

@@ -11,5 +11,6 @@ namespace Connectivity.Core.Objects
         Site = 0,
         System = 1,
         Admin = 2,
+        Service = Site,
     }
 }

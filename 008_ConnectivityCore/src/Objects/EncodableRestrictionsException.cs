@@ -4,10 +4,8 @@ using System.Diagnostics;
 using System.Resources;
 
 using Connectivity.Core.Exceptions;
-using Connectivity.Core.Validation;
 using Connectivity.Core.Util;
 using Connectivity.Core.Security;
-using Connectivity.Core.Util.Trace;
 
 namespace Connectivity.Core.Objects
 {

@@ -11,6 +11,7 @@ namespace Connectivity.Core.Objects
         Unknown = -1,
         KnowledgeVaultMaster,
         Vault,
-        Library
+        Library,
+        Master = KnowledgeVaultMaster
     }
 }

@@ -9,7 +9,6 @@ using Connectivity.Core.Database;
 using System.Collections.Generic;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.Security.AccessControl;
 
 #region Objects
 namespace Connectivity.Core.Objects

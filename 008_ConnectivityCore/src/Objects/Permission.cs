@@ -147,7 +147,9 @@ namespace Connectivity.Core.Objects
 			AdministerDWFWatermarkDefinitions = 105,
 
             ReplicateSite = 110,
-            ManageSite = 111
+            ManageSite = 111,
+            VaultAdmin = AccessCloakedEntities,
+            FolderMaintenanceBypass = 114
 		}
     }
 }

@@ -4,9 +4,6 @@ using System.Threading;
 
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Database;
-using Connectivity.Core.Database.Proc;
-using Connectivity.Core.Proxies;
-using Connectivity.Core.Proxies.Utils;
 
 namespace Connectivity.Core.Objects
 {

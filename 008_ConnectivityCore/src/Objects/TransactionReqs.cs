@@ -14,6 +14,7 @@ namespace Connectivity.Core.Objects
 
         Requires,
 
-        Supported
+        Supported,
+        Unsupported
     }
 }

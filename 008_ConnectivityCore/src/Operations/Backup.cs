@@ -3,16 +3,10 @@ using System.Collections;
 using System.Data.SqlClient;
 using Connectivity.Core.Database;
 using Connectivity.Core.Util;
-using Connectivity.Core.Util.Trace;
-using Connectivity.Core.Validation;
 using Connectivity.Core.Security;
 using Connectivity.Core.Replication;
 using Connectivity.Core.Objects;
-using Connectivity.Core.EventDelivery;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.Xml;
-using Connectivity.Core.MessageDelivery;
-using Connectivity.Core.WorkflowRouting;
 using System.Net.Mail;
 using System.IO;
 using System.Collections.Generic;
@@ -198,7 +192,7 @@ namespace Connectivity.Core.Operations
             // whole file stores and needs none.
             if (Incremental)
             {
-                DataFile.ResourceChangeLog.Save(replicationLog, backupDir.FullName);
+                Util.DataFile.ResourceChangeLog.Save(replicationLog, backupDir.FullName);
             }
         }
         private void BackupKnowledgeLibraries(DirectoryInfo databasesDir, BackupContents contents)
@@ -339,7 +333,7 @@ namespace Connectivity.Core.Operations
                 CreateBackupHistoryFile();
             }
 
-            DataFile.BackupContents.Save(contents);
+            Util.DataFile.BackupContents.Save(contents);
         }
 
 	    private bool BackupAllowable(string knowledgeDb)

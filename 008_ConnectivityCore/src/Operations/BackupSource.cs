@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.ISOData;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Util;
 using Connectivity.Core.Security;

@@ -3,7 +3,6 @@ namespace Connectivity.Core.Operations
     using System.Collections;
 
     using Connectivity.Core.Util;
-    using Connectivity.Core.Util.Logging;
     using Connectivity.Core.Objects;
     using Connectivity.Core.DataAccess;
 

@@ -1,5 +1,4 @@
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.Metadata;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using Connectivity.Core.Util;

@@ -1,6 +1,5 @@
 using System.Diagnostics;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.Metadata;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using Connectivity.Core.Util;

@@ -1,8 +1,6 @@
 using System.Data.SqlClient;
-using Connectivity.Core.BusinessLogic;
 using Connectivity.Core.Database;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.ISOData;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using Connectivity.Core.Exceptions;

@@ -4,7 +4,6 @@ using System.Diagnostics;
 
 using Connectivity.Core.Util;
 using Connectivity.Core.Objects;
-using Connectivity.Core.Common;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Database;

@@ -10,7 +10,6 @@ namespace Connectivity.Core.Operations
 	using Connectivity.Core.DataAccess;
 	using Connectivity.Core.Exceptions;
 	using Connectivity.Core.Objects;
-    using Connectivity.Core.Diagnostics;
 
 
 

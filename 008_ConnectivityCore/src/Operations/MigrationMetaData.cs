@@ -3,7 +3,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using System.Collections;
 
-using Connectivity.Core.Common;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.DataAccess;

@@ -3,14 +3,12 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.IO;
-using Connectivity.Core.BusinessLogic;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Exceptions;
-using Connectivity.Core.ISOData;
 using Connectivity.Core.Operations;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Util;
-using Connectivity.Core.Util.IOUtil;
+using static Connectivity.Core.Util.IOUtil;
 using Connectivity.Core.Database;
 
 namespace Connectivity.Core.Operations

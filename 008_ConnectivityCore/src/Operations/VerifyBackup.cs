@@ -1,8 +1,6 @@
 using System;
 using Connectivity.Core.Database;
 using Connectivity.Core.Util;
-using Connectivity.Core.EventDelivery;
-using Connectivity.Core.WorkflowRouting;
 using System.IO;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;

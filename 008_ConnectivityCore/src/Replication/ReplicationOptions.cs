@@ -19,6 +19,11 @@ namespace Connectivity.Core.Replication
         /// <summary>
         /// OrphansAllowed option.  
         /// </summary>
-        OrphansAllowed = 2
+        OrphansAllowed = 2,
+        Source = 4,
+        Validation = ValidateOnly,
+        AllowOrphans = OrphansAllowed,
+        StubOrphans = OrphansAllowed,
+        Empty = Normal
     }
 }

@@ -6,7 +6,6 @@ using System.Security.Cryptography;
 using System.Collections.Generic;
 using System.Web.Services;
 using System.Web.Services.Protocols;
-using Microsoft.Web.Services3.Messaging;
 using Connectivity.Proxies.Utils;
 using Connectivity.Core.WorkflowDef;
 using Connectivity.Core.Objects;

@@ -1,5 +1,7 @@
 using System;
 using System.Data.SqlClient;
+using System.Data.Common;
+using MySqlConnector;
 using System.Threading;
 using System.Security;
 using System.Security.Principal;
@@ -217,7 +219,7 @@ namespace Connectivity.Core.Security
 		/// Database name
 		/// DatabaseUser
 		/// SqlConnection object
-		public SqlConnection GetDatabaseConnection(string databasename, DatabaseUser databaseuser)
+		public DbConnection GetDatabaseConnection(string databasename, DatabaseUser databaseuser)
 		{
 			DatabaseConfiguration configuration = DatabaseConfiguration.Instance();
 			string user;
@@ -250,7 +252,7 @@ namespace Connectivity.Core.Security
 					throw new ApplicationException();
 			}
 
-			return new SqlConnection(configuration.GetDatabaseConnectionString(configuration.SystemDatabaseServer, databasename, user, password));
+			return new MySqlConnection(configuration.GetDatabaseConnectionString(configuration.SystemDatabaseServer, databasename, user, password));
 		}
 
 		#region IPrincipal Members

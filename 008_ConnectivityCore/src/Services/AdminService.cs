@@ -3,7 +3,7 @@ using System.Collections;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Objects;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 using Connectivity.Core.Security;
 
 namespace Connectivity.Core.Services

@@ -15,13 +15,9 @@ using Connectivity.Core.DataAccess;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
-using Connectivity.Core.Security.Objects;
 using Connectivity.Core.Util;
-using Connectivity.Core.Migration;
 using Connectivity.Core.Services;
 using Connectivity.Core.Operations;
-using Connectivity.Core.Objects.FieldDefinition;
-using Connectivity.Core.Objects.EventSubscription;
 using System.Net.NetworkInformation;
 
 namespace Connectivity.Core.Services

@@ -5,13 +5,10 @@ using System.Security.Principal;
 
 using Connectivity.Core;
 using Connectivity.Core.DataAccess;
-using Connectivity.Core.DataAccess.ChangeManagement;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
-using Connectivity.Core.Security.Objects;
 using Connectivity.Core.Util;
-using Connectivity.Core.Migration;
 
 namespace Connectivity.Core.Services
 {

@@ -10,7 +10,6 @@ using Connectivity.Core.Objects;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Database;
 using Connectivity.Core.Security;
-using Connectivity.Core.Messaging;
 using Connectivity.Core.Operations;
 using Connectivity.Core.Util;
 

@@ -3,7 +3,7 @@ using System.IO;
 using Connectivity.Core.Security;
 using Connectivity.Core.Objects;
 using System.Collections;
-using Connectivity.Core.Util.IOUtil;
+using static Connectivity.Core.Util.IOUtil;
 using Connectivity.Core.Operations;
 using Connectivity.Core.Util;
 using Connectivity.Core.Database;
@@ -66,7 +66,7 @@ namespace Connectivity.Core.Services
 				throw new CoreException(CoreErrCodes.IllegalNullParam);
 			}
 
-			SqlConnection.ClearAllPools();
+			MySqlConnector.MySqlConnection.ClearAllPools();
 			// Calling CreateSQLLogin to make sure to create the database user denoted by KVMSystem connection
 			// string. 
 			KnowledgeMasters.CreateSQLLogin(DatabaseUser.System);
@@ -239,7 +239,7 @@ namespace Connectivity.Core.Services
 			// Clearing pool because in earlier cases the installation would skip 
 			// KM creation if a knowlege vault exists on another database. This 
 			// may have caused the decryption issue due to the disconnected database connection.
-			SqlConnection.ClearAllPools();
+			MySqlConnector.MySqlConnection.ClearAllPools();
 			// Calling CreateSQLLogin to make sure to create the database user denoted by KVMSystem connection
 			// string. 
 			KnowledgeMasters.CreateSQLLogin(DatabaseUser.System);
@@ -271,7 +271,7 @@ namespace Connectivity.Core.Services
 			}
 
 			//Clear SQL Connections to provide latest information from SQL Server to the ORMapper
-			SqlConnection.ClearAllPools();
+			MySqlConnector.MySqlConnection.ClearAllPools();
 			// Calling CreateSQLLogin to make sure to create the database user denoted by KVMSystem connection
 			// string. 
 			KnowledgeMasters.CreateSQLLogin(DatabaseUser.System);
@@ -700,7 +700,7 @@ namespace Connectivity.Core.Services
 			if (string.Compare(server, Sites.GetSiteName(), true) != 0)
 			{
 				if(SystemIdentity.CurrentIdentity == null ||
-					!SystemIdentity.CurrentIdentity.HasPermission(SystemPermission.ManageSite))
+					!SystemIdentity.CurrentIdentity.HasPermission((long)SystemPermission.ManageSite))
 				{
 					throw new EncodableException(SecurityErrCodes.PermissionDenied);
 				}

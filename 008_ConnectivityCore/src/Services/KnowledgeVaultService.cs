@@ -14,7 +14,7 @@ using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Web;
 using System.Web.Services;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 
 
 namespace Connectivity.Core.Services
@@ -662,7 +662,7 @@ namespace Connectivity.Core.Services
                     {
 						//the database is not accessible
                         validate.Add(new VaultError
-                            ((long)VaultErrorCode.DatabaseNotAccessible, 
+                            ((long)VaultErrorCodes.DatabaseNotAccessible, 
                              vault.Id, vault.DatabaseName));
                     }
                 }

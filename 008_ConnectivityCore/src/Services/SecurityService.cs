@@ -33,8 +33,8 @@ namespace Connectivity.Core.Services
                 throw new CoreException(CoreErrCodes.IllegalNullParam);
             }
 
-            SiteCompatibilityResult result = SiteCompatibility.GetSiteCompatibilityWithKnowledgeVault(knowledgeVaultName);
-            if (result.Status != SiteCompatibilityStatus.KnowledgeVaultIsCompatibleVersion)
+            CompatibilityData result = SiteCompatibility.GetSiteCompatibilityWithKnowledgeVault(knowledgeVaultName);
+            if (result.Status != CompatibilityStatus.Compatible)
             {
                 throw new EncodableException(SecurityErrCodes.IncompatibleKnowledgeVault);
             }

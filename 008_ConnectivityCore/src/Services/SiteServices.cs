@@ -1,18 +1,14 @@
 using System;
 using System.IO;
-using Microsoft.Web.Services3;
-using Microsoft.Web.Services3.Messaging;
 using System.Web.Services;
 using System.Web;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Util;
-using Connectivity.Core.Configuration;
-using Connectivity.Core.Logging;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.DataAccess;
 using Connectivity.Core.Security;
 using Connectivity.Core.Database;
-using Connectivity.Core.Objects.Permission;
+using static Connectivity.Core.Objects.Permission;
 
 namespace Connectivity.Core.Services
 {

@@ -7,6 +7,7 @@ namespace Connectivity.Core.Util
         /// </summary>
         LessThanSystem = -1,
         EqualToSystem = 0,
-        GreaterThanSystem = 1
+        GreaterThanSystem = 1,
+        Compatible = EqualToSystem
     }
 }

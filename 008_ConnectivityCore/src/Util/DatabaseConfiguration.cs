@@ -368,13 +368,34 @@ namespace Connectivity.Core.Util
         /// </summary>
         public string GetDatabaseConnectionString(string server, string database, string user, string password)
         {
-            var connectionBuilder = new SqlConnectionStringBuilder
+            // The database server is MariaDB: "host", "host,port" or "host:port", with an optional
+            // protocol prefix ("tcp:") and an instance name ("host\\instance") that MariaDB has no use for.
+            string host = server == null ? string.Empty : server.Trim();
+            uint port = 3306;
+            System.Text.RegularExpressions.Match prefix = System.Text.RegularExpressions.Regex.Match(host, @"^(tcp|np|lpc|admin):", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+            if (prefix.Success)
+                host = host.Substring(prefix.Length);
+            int portSeparator = host.LastIndexOfAny(new char[] { ',', ':' });
+            if (portSeparator >= 0)
             {
-                DataSource = server,
-                InitialCatalog = database,
+                port = uint.Parse(host.Substring(portSeparator + 1).Trim());
+                host = host.Substring(0, portSeparator);
+            }
+            int instanceSeparator = host.IndexOf('\\');
+            if (instanceSeparator >= 0)
+                host = host.Substring(0, instanceSeparator);
+
+            var connectionBuilder = new MySqlConnector.MySqlConnectionStringBuilder
+            {
+                Server = host,
+                Port = port,
+                Database = database,
                 UserID = user,
                 Password = password,
-                ConnectTimeout = Timeouts.Connection
+                ConnectionTimeout = (uint)Timeouts.Connection,
+                AllowUserVariables = true,
+                IgnoreCommandTransaction = true,
+                ConvertZeroDateTime = true
             };
 
             return connectionBuilder.ConnectionString;

@@ -5,8 +5,6 @@ namespace Connectivity.Core.Util
 
     using Connectivity.Core.Objects;
     using Connectivity.Core.Exceptions;
-    using Connectivity.Core.Service;
-    using Connectivity.Core.Diagnostics;
 
     public class ResourceInfoHandler
     {

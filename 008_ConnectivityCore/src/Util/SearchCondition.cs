@@ -20,7 +20,8 @@ namespace Connectivity.Core.Util
       GreaterThanOrEqualTo = 7,
       LessThan = 8,
       LessThanOrEqualTo = 9,
-      NotEqualTo = 10
+      NotEqualTo = 10,
+      EqualsOperator = IsExactly
     }
  
     public enum CombiningOption

@@ -8,5 +8,6 @@ namespace Connectivity.Core.Util
         DbFileNotInFileStore = 1,
         FileNotInDb = 2,
         DatabaseNotAttached = 3,
+        DatabaseNotAccessible = 4,
     }
 }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Specialized;
 using System.Data.SqlClient;
+using System.Data.Common;
 using Connectivity.Core.DataAccess;
 
 namespace Connectivity.Core.DataAccess.Builders
@@ -74,7 +75,7 @@ namespace Connectivity.Core.DataAccess.Builders
         }
 
         // build the object (defined here for easier passing off to the real sub-builder)
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             // The group id must come before the entity's own columns, because i moves past it
             // before the real builder reads.

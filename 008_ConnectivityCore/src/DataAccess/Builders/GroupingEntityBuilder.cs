@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Collections.Specialized;
 using System.Data.SqlClient;
+using System.Data.Common;
 
 namespace Connectivity.Core.DataAccess.Builders
 {
@@ -88,7 +89,7 @@ namespace Connectivity.Core.DataAccess.Builders
             ((EntityBuilder)hdBuilders[groupBy]).MakeCloaked(subIndex);
         }
 
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(DbDataReader dr, ref int i)
         {
             // The first column read is the group value. The ref index moves past it before the
             // group's own builder reads its columns.

@@ -1,0 +1,258 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Data.Common;
+using System.Data.SqlClient;
+using System.Data.SqlTypes;
+using System.Text.RegularExpressions;
+
+using MySqlConnector;
+
+using Connectivity.Core.Util;
+
+namespace Connectivity.Core.Database
+{
+	/// <summary>
+	/// Runs commands on the connection (and transaction) of the active TransactionContext.
+	/// The database is MariaDB: the SqlParameter arrays the code builds are handed to the provider
+	/// as they are, a stored procedure parameter @Foo being the MariaDB parameter p_Foo and the
+	/// return value the last parameter OUT p_RETURN_VALUE (0 when the procedure has none).
+	/// </summary>
+	public static class SqlAccess
+	{
+		private const string PARAMETER_PREFIX = "p_";
+		private const string RETURN_VALUE_PARAMETER = "p_RETURN_VALUE";
+
+		// T-SQL runs a bare procedure name sent as text; so does this.
+		private static readonly Regex s_bareProcedureName = new Regex(@"^\s*[A-Za-z_][A-Za-z0-9_]*\s*$");
+
+		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
+		{
+			return ExecuteReader(commandType, commandText, (SqlParameter[])null);
+		}
+
+		/// <summary>
+		/// With output parameters the rows are read first (the values arrive after the last row)
+		/// and handed back from memory.
+		/// </summary>
+		public static DbDataReader ExecuteReader(CommandType commandType, string commandText, params SqlParameter[] commandParameters)
+		{
+			List<KeyValuePair<SqlParameter, DbParameter>> outputs;
+			DbCommand command = CreateCommand(commandType, commandText, DefaultTimeout, commandParameters, out outputs);
+			if (outputs.Count == 0)
+			{
+				return command.ExecuteReader();
+			}
+			DataSet set = Fill(command);
+			CopyOutputs(outputs);
+			return set.CreateDataReader();
+		}
+
+		public static int ExecuteNonQuery(CommandType commandType, string commandText)
+		{
+			return ExecuteNonQuery(commandType, commandText, DefaultTimeout, (SqlParameter[])null);
+		}
+
+		public static int ExecuteNonQuery(CommandType commandType, string commandText, int timeout)
+		{
+			return ExecuteNonQuery(commandType, commandText, timeout, (SqlParameter[])null);
+		}
+
+		public static int ExecuteNonQuery(CommandType commandType, string commandText, params SqlParameter[] commandParameters)
+		{
+			return ExecuteNonQuery(commandType, commandText, DefaultTimeout, commandParameters);
+		}
+
+		public static int ExecuteNonQuery(CommandType commandType, string commandText, int timeout, params SqlParameter[] commandParameters)
+		{
+			List<KeyValuePair<SqlParameter, DbParameter>> outputs;
+			using (DbCommand command = CreateCommand(commandType, commandText, timeout, commandParameters, out outputs))
+			{
+				int result = command.ExecuteNonQuery();
+				CopyOutputs(outputs);
+				return result;
+			}
+		}
+
+		public static object ExecuteScalar(CommandType commandType, string commandText)
+		{
+			return ExecuteScalar(commandType, commandText, (SqlParameter[])null);
+		}
+
+		public static object ExecuteScalar(CommandType commandType, string commandText, params SqlParameter[] commandParameters)
+		{
+			List<KeyValuePair<SqlParameter, DbParameter>> outputs;
+			using (DbCommand command = CreateCommand(commandType, commandText, DefaultTimeout, commandParameters, out outputs))
+			{
+				object result = command.ExecuteScalar();
+				CopyOutputs(outputs);
+				return result;
+			}
+		}
+
+		/// <summary>
+		/// Runs the stored procedure with the values given in the order of its parameters.
+		/// </summary>
+		public static object ExecuteScalar(string spName, params object[] parameterValues)
+		{
+			SqlParameter[] commandParameters = SqlParameterCache.GetSpParameterSet(spName);
+			if (parameterValues != null)
+			{
+				for (int i = 0; i < commandParameters.Length && i < parameterValues.Length; i++)
+				{
+					commandParameters[i].Value = parameterValues[i];
+				}
+			}
+			return ExecuteScalar(CommandType.StoredProcedure, spName, commandParameters);
+		}
+
+		public static DataSet ExecuteDataset(CommandType commandType, string commandText)
+		{
+			return ExecuteDataset(commandType, commandText, (SqlParameter[])null);
+		}
+
+		public static DataSet ExecuteDataset(CommandType commandType, string commandText, params SqlParameter[] commandParameters)
+		{
+			List<KeyValuePair<SqlParameter, DbParameter>> outputs;
+			using (DbCommand command = CreateCommand(commandType, commandText, DefaultTimeout, commandParameters, out outputs))
+			{
+				DataSet set = Fill(command);
+				CopyOutputs(outputs);
+				return set;
+			}
+		}
+
+		private static int DefaultTimeout
+		{
+			get
+			{
+				try
+				{
+					return DatabaseConfiguration.Instance().Timeouts.DefaultCommand;
+				}
+				catch (Exception)
+				{
+					return 100;
+				}
+			}
+		}
+
+		private static DataSet Fill(DbCommand command)
+		{
+			DataSet set = new DataSet();
+			set.EnforceConstraints = false;
+			using (MySqlDataAdapter adapter = new MySqlDataAdapter((MySqlCommand)command))
+			{
+				adapter.Fill(set);
+			}
+			return set;
+		}
+
+		private static DbCommand CreateCommand(CommandType commandType, string commandText, int timeout,
+			SqlParameter[] commandParameters, out List<KeyValuePair<SqlParameter, DbParameter>> outputs)
+		{
+			TransactionContext context = TransactionBase.ActiveTransactionContext;
+			if (context == null)
+			{
+				throw new InvalidOperationException("No active transaction context for " + commandText);
+			}
+
+			if (commandType == CommandType.Text && s_bareProcedureName.IsMatch(commandText))
+			{
+				commandType = CommandType.StoredProcedure;
+				commandText = commandText.Trim();
+			}
+
+			DbCommand command = context.Connection.CreateCommand();
+			command.Transaction = context.Transaction;
+			command.CommandType = commandType;
+			command.CommandText = commandText;
+			command.CommandTimeout = timeout;
+
+			outputs = new List<KeyValuePair<SqlParameter, DbParameter>>();
+			if (commandParameters != null)
+			{
+				foreach (SqlParameter parameter in commandParameters)
+				{
+					if (parameter == null)
+						continue;
+					DbParameter providerParameter = command.CreateParameter();
+					providerParameter.ParameterName = ProviderName(parameter, commandType);
+					if (parameter.Direction == ParameterDirection.ReturnValue)
+					{
+						providerParameter.Direction = ParameterDirection.Output;
+						providerParameter.Value = 0;
+					}
+					else
+					{
+						providerParameter.Direction = parameter.Direction;
+						providerParameter.Value = ToProviderValue(parameter.Value);
+					}
+					command.Parameters.Add(providerParameter);
+					if (parameter.Direction != ParameterDirection.Input)
+					{
+						outputs.Add(new KeyValuePair<SqlParameter, DbParameter>(parameter, providerParameter));
+					}
+				}
+			}
+			return command;
+		}
+
+		private static string ProviderName(SqlParameter parameter, CommandType commandType)
+		{
+			string name = parameter.ParameterName == null ? string.Empty : parameter.ParameterName.TrimStart('@');
+			if (commandType != CommandType.StoredProcedure)
+			{
+				return "@" + name;
+			}
+			if (parameter.Direction == ParameterDirection.ReturnValue)
+			{
+				return RETURN_VALUE_PARAMETER;
+			}
+			return PARAMETER_PREFIX + name;
+		}
+
+		private static void CopyOutputs(List<KeyValuePair<SqlParameter, DbParameter>> outputs)
+		{
+			foreach (KeyValuePair<SqlParameter, DbParameter> output in outputs)
+			{
+				object value = output.Value.Value;
+				output.Key.Value = value == null ? DBNull.Value : value;
+			}
+		}
+
+		/// <summary>
+		/// The value as the provider takes it: SqlTypes unwrapped (their nulls become DBNull),
+		/// enums as their numbers, a char as a one-letter string.
+		/// </summary>
+		internal static object ToProviderValue(object value)
+		{
+			if (value == null)
+				return DBNull.Value;
+			INullable nullable = value as INullable;
+			if (nullable != null)
+			{
+				if (nullable.IsNull)
+					return DBNull.Value;
+				if (value is SqlString) return ((SqlString)value).Value;
+				if (value is SqlDateTime) return ((SqlDateTime)value).Value;
+				if (value is SqlInt64) return ((SqlInt64)value).Value;
+				if (value is SqlInt32) return ((SqlInt32)value).Value;
+				if (value is SqlInt16) return ((SqlInt16)value).Value;
+				if (value is SqlByte) return ((SqlByte)value).Value;
+				if (value is SqlBoolean) return ((SqlBoolean)value).Value;
+				if (value is SqlGuid) return ((SqlGuid)value).Value;
+				if (value is SqlDouble) return ((SqlDouble)value).Value;
+				if (value is SqlSingle) return ((SqlSingle)value).Value;
+				if (value is SqlDecimal) return ((SqlDecimal)value).Value;
+				if (value is SqlMoney) return ((SqlMoney)value).Value;
+				if (value is SqlBinary) return ((SqlBinary)value).Value;
+			}
+			if (value is Enum)
+				return Convert.ChangeType(value, Enum.GetUnderlyingType(value.GetType()));
+			if (value is char)
+				return value.ToString();
+			return value;
+		}
+	}
+}
