@@ -22,6 +22,8 @@ namespace Connectivity.Core.Database
 	{
 		private const string PARAMETER_PREFIX = "p_";
 		private const string RETURN_VALUE_PARAMETER = "p_RETURN_VALUE";
+		private const string MASTER_DATABASE = "master";
+		private const string PARAMS_ROWSET_PROCEDURE = "sp_procedure_params_rowset";
 
 		// T-SQL runs a bare procedure name sent as text; so does this.
 		private static readonly Regex s_bareProcedureName = new Regex(@"^\s*[A-Za-z_][A-Za-z0-9_]*\s*$");
@@ -161,6 +163,14 @@ namespace Connectivity.Core.Database
 			{
 				commandType = CommandType.StoredProcedure;
 				commandText = commandText.Trim();
+			}
+
+			// SQL Server finds a system procedure (sp_...) from any database; here they live in master.
+			if (commandType == CommandType.StoredProcedure && commandText.StartsWith("sp_", StringComparison.OrdinalIgnoreCase) &&
+				commandText.IndexOf('.') < 0 && !commandText.Equals(PARAMS_ROWSET_PROCEDURE, StringComparison.OrdinalIgnoreCase) &&
+				!MASTER_DATABASE.Equals(context.Connection.Database, StringComparison.OrdinalIgnoreCase))
+			{
+				commandText = MASTER_DATABASE + "." + commandText;
 			}
 
 			DbCommand command = context.Connection.CreateCommand();
