@@ -1,0 +1,1 @@
+-- Workflow definitions and cases live in the system database (WorkflowMasterSchema.sql); a vault needs no workflow tables.

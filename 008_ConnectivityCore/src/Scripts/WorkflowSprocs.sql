@@ -1,0 +1,1 @@
+-- Workflow procedures live in the system database (WorkflowMasterSprocs.sql); a vault needs none.
