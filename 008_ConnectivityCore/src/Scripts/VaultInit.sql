@@ -1,0 +1,1 @@
+-- A new vault needs no rows beyond those its install code writes (PropertyDefinitionSource, PropertyConstraints, Relationships, QueryKnowledge, MetadataState).
