@@ -6,8 +6,10 @@ ROOT="$(cd "$(dirname "$0")/.." && pwd)"
 PORT="${BACKEND_DB_PORT:-3330}"
 DATA="${BACKEND_DB_DATA:-$ROOT/.data/mariadb-$PORT}"
 SOCK="$DATA/mysqld.sock"
-if mariadb-admin --protocol=tcp -h127.0.0.1 -P"$PORT" -uroot ping >/dev/null 2>&1 || \
-   mariadb-admin -S "$SOCK" -uroot ping >/dev/null 2>&1; then exit 0; fi
+# SQL Server's own `master` database and system routines (sp_helpdb, DATABASEPROPERTYEX ...) the code calls.
+master_db() { mariadb -S "$SOCK" -uroot < "$ROOT/008_ConnectivityCore/src/Scripts/MasterSystem.sql"; }
+if mariadb-admin -S "$SOCK" -uroot ping >/dev/null 2>&1; then master_db; exit $?; fi
+if mariadb-admin --protocol=tcp -h127.0.0.1 -P"$PORT" -uroot ping >/dev/null 2>&1; then exit 0; fi
 if [ ! -d "$DATA/mysql" ]; then
   mkdir -p "$DATA"
   mariadb-install-db --no-defaults --datadir="$DATA" --user=root --auth-root-authentication-method=normal >"$DATA.install.log" 2>&1
@@ -16,7 +18,7 @@ nohup mariadbd --no-defaults --datadir="$DATA" --socket="$SOCK" --port="$PORT" -
   --user=root --pid-file="$DATA/mysqld.pid" --log-error="$DATA/error.log" --log-bin-trust-function-creators=1 \
   --lower-case-table-names=1 >/dev/null 2>&1 &
 for i in $(seq 1 60); do
-  mariadb-admin -S "$SOCK" -uroot ping >/dev/null 2>&1 && exit 0
+  mariadb-admin -S "$SOCK" -uroot ping >/dev/null 2>&1 && { master_db; exit $?; }
   sleep 0.5
 done
 echo "MariaDB did not start; see $DATA/error.log" >&2
