@@ -1,0 +1,202 @@
+using System;
+using System.Collections;
+using System.Data;
+using System.Data.SqlClient;
+using System.IO;
+using System.Security.Cryptography;
+using System.Web.Services.Protocols;
+using System.Xml;
+
+using MySqlConnector;
+using Xunit;
+
+using Connectivity.Core.DataAccess;
+using Connectivity.Core.Database;
+using Connectivity.Core.Exceptions;
+using Connectivity.Core.Objects;
+using Connectivity.Core.Security;
+using Connectivity.Core.Util;
+
+namespace Connectivity.Core.Tests
+{
+	/// <summary>
+	/// A database of its own on the private MariaDB (scripts/db.sh), filled through SQLScript with
+	/// sp_procedure_params_rowset and the test procedures; dropped at the end.
+	/// </summary>
+	public class CoreDatabase : IDisposable
+	{
+		public readonly string Name = "coretest_" + Guid.NewGuid().ToString("N").Substring(0, 12);
+
+		private static string AdminConnectionString
+		{
+			get { return "Server=127.0.0.1;Port=" + (Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330") + ";User ID=root;Password="; }
+		}
+
+		public CoreDatabase()
+		{
+			Run("CREATE DATABASE " + Name);
+			string folder = AppDomain.CurrentDomain.BaseDirectory;
+			using (SystemPrincipal.Assign(Name))
+			using (Transaction transaction = new Transaction(TransactionReqs.Requires, DatabaseReqs.RequiresLibrary))
+			{
+				SQLScript.ExecuteScript(Path.Combine(folder, Path.Combine("Scripts", "ParamsRowset.sql")));
+				SQLScript.ExecuteScript(Path.Combine(folder, "CoreTest.sql"));
+				transaction.SetComplete();
+			}
+		}
+
+		public void Dispose()
+		{
+			Run("DROP DATABASE IF EXISTS " + Name);
+		}
+
+		private static void Run(string sql)
+		{
+			using (MySqlConnection connection = new MySqlConnection(AdminConnectionString))
+			{
+				connection.Open();
+				using (MySqlCommand command = new MySqlCommand(sql, connection))
+				{
+					command.ExecuteNonQuery();
+				}
+			}
+		}
+	}
+
+	public class DatabaseTests : IClassFixture<CoreDatabase>
+	{
+		private readonly CoreDatabase m_database;
+
+		public DatabaseTests(CoreDatabase database)
+		{
+			m_database = database;
+		}
+
+		[Fact]
+		public void DirectorReadsEachResultSetWithItsBuilder()
+		{
+			Int64Builder ids = new Int64Builder();
+			StrBuilder names = new StrBuilder();
+			using (SystemPrincipal.Assign(m_database.Name))
+			using (new Transaction(TransactionReqs.Supported, DatabaseReqs.RequiresLibrary))
+			{
+				Director director = new Director("CoreTest_TwoSets", new object[] { 2L });
+				director.AddResultSetBuilder(ids);
+				director.AddResultSetBuilder(names);
+				director.Execute(Director.Options.NoObjectBasedSecurity);
+			}
+
+			// The row after the script's GO line is there too.
+			Assert.Equal(new object[] { 2L, 3L, 4L }, ids.Array.ToArray());
+			Assert.Equal(new object[] { "two", "three", "four" }, names.Array.ToArray());
+		}
+
+		[Fact]
+		public void CachedParameterSetCarriesOutputAndReturnValue()
+		{
+			using (SystemPrincipal.Assign(m_database.Name))
+			using (new Transaction(TransactionReqs.Supported, DatabaseReqs.RequiresLibrary))
+			{
+				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet("CoreTest_Count", true);
+				Assert.Equal(new[] { "@RETURN_VALUE", "@MinId", "@Total" }, Array.ConvertAll(parms, p => p.ParameterName));
+				Assert.Equal(ParameterDirection.ReturnValue, parms[0].Direction);
+				Assert.Equal(ParameterDirection.InputOutput, parms[2].Direction);
+
+				parms[1].Value = 3L;
+				SqlAccess.ExecuteNonQuery(CommandType.StoredProcedure, "CoreTest_Count", parms);
+				Assert.Equal(2, parms[2].Value);
+				Assert.Equal(0, parms[0].Value);
+
+				parms = SqlParameterCache.GetSpParameterSet("CoreTest_Count", true);
+				parms[1].Value = 10L;
+				SqlAccess.ExecuteNonQuery(CommandType.StoredProcedure, "CoreTest_Count", parms);
+				Assert.Equal(0, parms[2].Value);
+				Assert.Equal(1, parms[0].Value);
+			}
+		}
+
+		[Fact]
+		public void ScriptBatchesFollowDelimiterAndGoLines()
+		{
+			var batches = SQLScript.SplitBatches("SELECT 1; SELECT 2;\n-- note;\nDELIMITER $$\nCREATE PROCEDURE P()\nBEGIN\n  SELECT 1;\nEND$$\nDELIMITER ;\nSELECT 3\nGO\n");
+			Assert.Equal(new[] { "SELECT 1; SELECT 2;", "CREATE PROCEDURE P()\nBEGIN\n  SELECT 1;\nEND", "SELECT 3" }, batches.ToArray());
+		}
+	}
+
+	public class SecurityTests
+	{
+		private static Token NewToken()
+		{
+			User user = new User(7, "tester", "tester", false, "Test", "Er", "tester@localhost", DateTime.Now, 1, true);
+			return new Token(user, new long[] { (long)Permission.SystemPermission.UserRead, (long)Permission.SystemPermission.VaultBackup });
+		}
+
+		[Fact]
+		public void TicketRoundTrip()
+		{
+			Token back = Token.Decrypt(Token.Encrypt(NewToken()));
+			Assert.Equal(7, back.User.Id);
+			Assert.Equal(new long[] { 41, 62 }, back.Permissions);
+		}
+
+		[Fact]
+		public void TamperedTicketIsRefused()
+		{
+			byte[] ticket = Convert.FromBase64String(Token.Encrypt(NewToken()));
+			ticket[3] ^= 0x01;
+			Assert.Throws<CryptographicException>(() => Token.Decrypt(Convert.ToBase64String(ticket)));
+		}
+	}
+
+	public class ExceptionAndSearchTests
+	{
+		[Fact]
+		public void CoreExceptionBecomesSoapFaultWithItsCode()
+		{
+			SoapException fault = new ExceptionEncoder(new CoreException(CoreErrCodes.DatabaseLocked, "vault1"))
+				.ToSoapException("http://localhost/Services/AdminService.asmx", false);
+
+			Assert.Equal(((int)CoreErrCodes.DatabaseLocked).ToString(), fault.Message);
+			XmlNamespaceManager ns = new XmlNamespaceManager(fault.Detail.OwnerDocument.NameTable);
+			ns.AddNamespace("sl", "http://faults.example/faultschema");
+			Assert.Equal("201", fault.Detail.SelectSingleNode(".//sl:errorcode", ns).InnerText);
+			Assert.Equal("vault1", fault.Detail.SelectSingleNode(".//sl:param", ns).InnerText);
+		}
+
+		[Fact]
+		public void SearchConditionBuildsItsClause()
+		{
+			SearchCondition contains = new SearchCondition(0, string.Empty, string.Empty, "nvarchar",
+				(long)SearchCondition.SearchOperatorEnum.Contains, "bolt", SearchCondition.PropertySearchType.SingleProperty);
+			Assert.Equal("P.Value LIKE N'%bolt%'", contains.ConstructSQLClause("P.Value"));
+
+			SearchCondition either = new SearchCondition(0, string.Empty, string.Empty, "nvarchar",
+				(long)SearchCondition.SearchOperatorEnum.Contains, "bolt OR nut", SearchCondition.PropertySearchType.SingleProperty);
+			Assert.Equal("(P.Value LIKE N'%bolt%' OR P.Value LIKE N'%nut%')", either.ConstructSQLClause("P.Value"));
+
+			SearchCondition pattern = new SearchCondition(0, string.Empty, string.Empty, "nvarchar",
+				(long)SearchCondition.SearchOperatorEnum.IsExactly, "M?_1", SearchCondition.PropertySearchType.SingleProperty);
+			Assert.Equal("P.Value LIKE N'M_\\_1' ESCAPE '\\'", pattern.ConstructSQLClause("P.Value"));
+
+			SearchCondition number = new SearchCondition(0, string.Empty, string.Empty, "bigint",
+				(long)SearchCondition.SearchOperatorEnum.GreaterThan, "12", SearchCondition.PropertySearchType.SingleProperty);
+			Assert.Equal("P.Size > 12", number.ConstructSQLClause("P.Size"));
+		}
+	}
+
+	public class FacilityTests
+	{
+		[Fact]
+		public void FacilityWithoutItsKeyIsRefused()
+		{
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml("<facilities><facility name=\"ObjectBasedSecurity\" displayname=\"Object security\" key=\"guess\" /></facilities>");
+
+			Exception refused = Assert.Throws<Exception>(() => new FacilityConfiguration().Create(null, null, doc.DocumentElement));
+			Assert.Equal("Invalid key for ObjectBasedSecurity facility.", refused.Message);
+
+			Assert.False(FacilityConfiguration.Instance().CheckFacility("ObjectBasedSecurity"));
+			Assert.Equal(0, FacilityConfiguration.Instance().Count);
+		}
+	}
+}
