@@ -1,5 +1,4 @@
 using System.Drawing;
-using Microsoft.VisualBasic.Compatibility.VB6;
 using Inventor;
 
 namespace Connectivity.InventorAddin.EdmAddin
@@ -31,9 +30,9 @@ namespace Connectivity.InventorAddin.EdmAddin
 
         private static stdole.IPictureDisp IconToPicture(System.Drawing.Icon icon)
         {
-            // Inventor takes icons only as COM picture objects, so the Windows Forms icon is
-            // converted through the VB6 compatibility support.
-            return(stdole.IPictureDisp) Support.IconToIPicture(icon);
+            // Inventor takes icons only as picture objects, so the Windows Forms icon is wrapped
+            // in one (the VB6 compatibility conversion is not in Mono).
+            return(stdole.IPictureDisp) new IconPicture(icon);
         }
         /// <summary>
         /// All three buttons use this overload, so each is a query-only command under the add-in's

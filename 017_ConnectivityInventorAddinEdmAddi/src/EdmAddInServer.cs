@@ -8,8 +8,9 @@ namespace Connectivity.InventorAddin.EdmAddin
 {
 	internal class EdmAddInServer
 	{
-        // settings to enable/disable transcripts
-        public static readonly bool kSupportTranscripting = true;
+        // settings to enable/disable transcripts (off: the native transcript helper
+        // EdmTranscriptWrapper.dll is not available here)
+        public static readonly bool kSupportTranscripting = false;
         public static readonly Guid AddinGuid = new Guid("FFFFFFFF-87FB-40FB-BC8E-F397C40B59F1");
         public static readonly string kAddinGUID_RegFormat = AddinGuid.ToString("B").ToUpper();
         private static ResourceUtil m_resourceUtil = new ResourceUtil(System.Reflection.Assembly.GetExecutingAssembly());
@@ -126,7 +127,8 @@ namespace Connectivity.InventorAddin.EdmAddin
                 m_statusChangeDefiniton.CreateChangeDefinition(status_buttonInternalName, status_buttonDisplayName);
 
                 //Necessary only for transcript support
-                CreateChangeProcessorWrapper();
+                if (kSupportTranscripting)
+                    CreateChangeProcessorWrapper();
             }
             catch (System.Exception)
             {
@@ -215,10 +217,12 @@ namespace Connectivity.InventorAddin.EdmAddin
             m_environmentsFileMenu = null;
             m_dmserverPopUpCmdBar = null;
 
-            DeleteChangeProcessorWrapper();
+            if (kSupportTranscripting)
+                DeleteChangeProcessorWrapper();
 
 			//Release references
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_InventorApplication);
+            if (System.Runtime.InteropServices.Marshal.IsComObject(m_InventorApplication))
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_InventorApplication);
 			m_InventorApplication = null;
 
 			//Perform garbage collection to make sure Inventor actually unloads this module. 

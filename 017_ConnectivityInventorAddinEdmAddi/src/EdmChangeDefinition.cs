@@ -14,6 +14,17 @@ namespace Connectivity.InventorAddin.EdmAddin
         }
 
         /// <summary>
+        /// Creates the host change definition under the add-in's client id and hooks its replay
+        /// event to OnReplay; Detach unhooks it again.
+        /// </summary>
+        public void CreateChangeDefinition(string internalName, string displayName)
+        {
+            m_changeDef = m_inventorApp.ChangeManager.Add(EdmAddInServer.kAddinGUID_RegFormat).Add(internalName, displayName);
+            ReplayHandler = new Inventor.ChangeDefinitionSink_OnReplayEventHandler(OnReplay);
+            ((Inventor.ChangeDefinitionSink_Event)m_changeDef).OnReplay += ReplayHandler;
+        }
+
+        /// <summary>
         /// Generic implementation down at the request level.
         /// Request are created by the Deriving/concrete definitions. 
         /// </summary>
