@@ -33,5 +33,15 @@ namespace Connectivity.Proxies.Utils
 		{
 			get { return m_remoteHost; }
 		}
+
+		/// <summary>
+		/// Takes over the values of another context (a new sign-in), so holders of this instance see them.
+		/// </summary>
+		public void Update(SecurityContext context)
+		{
+			m_userId = context.m_userId;
+			m_ticket = context.m_ticket;
+			m_remoteHost = context.m_remoteHost;
+		}
 	}
 }

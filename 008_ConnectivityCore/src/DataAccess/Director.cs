@@ -77,7 +77,7 @@ namespace Connectivity.Core.DataAccess
 			BuildPermissionMap();
 		}
 
-		public Director( string sprocName, object[] sprocParams )
+		public Director( string sprocName, params object[] sprocParams )
 			: this( null, sprocName, sprocParams )
 		{
 		}
@@ -203,7 +203,7 @@ namespace Connectivity.Core.DataAccess
 			m_builders.Add( new Builder[1]{ builder } );
 		}
 
-		public void AddResultSetBuilder( Builder[] builders )
+		public void AddResultSetBuilder( params Builder[] builders )
 		{
 			m_builders.Add( builders );
 		}
