@@ -12,5 +12,13 @@ namespace InventorVault.Search {
             this.m_pParentDlg = pParent;
         }
 
+        /// <summary>
+        /// Hooked to the advanced search form's AcceptClosing. The result goes to the owning
+        /// native dialog, whose part is out of the build, so the form closes as asked.
+        /// </summary>
+        public void OnAcceptClosing(object sender, System.ComponentModel.CancelEventArgs e)
+        {
+        }
+
     }
 }
