@@ -37,12 +37,18 @@ namespace Connectivity.Core.DataAccess
 
 		public static ArrayList GetFacilities()
 		{
-			return KnowledgeMasters.GetFacilities();
+			using (new LegacyTransaction(TransactionReqs.Supported))
+			{
+				return KnowledgeMasters.GetFacilities();
+			}
 		}
 
 		public static ArrayList GetProducts()
 		{
-			return KnowledgeMasters.GetProducts();
+			using (new LegacyTransaction(TransactionReqs.Supported))
+			{
+				return KnowledgeMasters.GetProducts();
+			}
 		}
 
 		/// <summary>
