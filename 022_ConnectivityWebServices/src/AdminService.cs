@@ -80,7 +80,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				return User.ToArray(adminService.GetAllUsers());
+				return Objects.User.ToArray(adminService.GetAllUsers());
 			}
 			catch(Exception e)
 			{

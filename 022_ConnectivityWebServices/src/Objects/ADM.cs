@@ -127,7 +127,7 @@ namespace Connectivity.Web.Services.Objects
 		/// with the type's full name.
 		/// </summary>
 		public XmlSerializeException(System.Type t)
-			: base(Connectivity.Core.Exceptions.SerializeErrCodes.TypeToSerializeIsNull, new string[1])
+			: base(Connectivity.Core.Exceptions.SerializeErrCodes.SerializeNullObject, new string[1])
 		{
 			this.Params[0] = t.FullName;
 		}

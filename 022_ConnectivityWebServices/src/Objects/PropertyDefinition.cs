@@ -89,7 +89,7 @@ namespace Connectivity.Web.Services.Objects
 			m_active = srvSidePropDef.Active;
 			m_defaultValue = srvSidePropDef.DefaultValue;
 			m_valueList	= srvSidePropDef.ValueList;
-			m_source				= srvSidePropDef.Source;
+			m_source				= (PropertyDefSource)srvSidePropDef.Source;
 			m_moniker = srvSidePropDef.Moniker;
 			m_usageCount = srvSidePropDef.UsageCount;
 		}
@@ -156,7 +156,7 @@ namespace Connectivity.Web.Services.Objects
 					ret[i] = new Connectivity.Core.Objects.PropertyDefinition(
 						webobjs[i].m_ID,
 						null,
-						webobjs[i].m_source,
+						(Connectivity.Core.Objects.PropertyDefSource)webobjs[i].m_source,
 						webobjs[i].m_propertyIdentifier,
 						webobjs[i].m_propertySetID,
 						webobjs[i].m_displayName,

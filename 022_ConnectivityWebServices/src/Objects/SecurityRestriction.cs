@@ -41,7 +41,7 @@ namespace Connectivity.Web.Services.Objects
 		/// </summary>
 		public SecurityRestriction(Connectivity.Core.Objects.SecurityRestriction restriction)
 		{
-			m_code = restriction.Code;
+			m_code = (SecurityRestrictionCodes)restriction.Code;
 			m_parameters = restriction.Parameters;
 		}
 

@@ -40,7 +40,9 @@ namespace WebHost
 			Directory.SetCurrentDirectory(site);
 
 			CopyHostToBin(site);
-			Host host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), vpath, site);
+			s_site = site;
+			s_vpath = vpath;
+			s_host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), vpath, site);
 
 			HttpListener listener = new HttpListener();
 			listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
@@ -55,14 +57,32 @@ namespace WebHost
 				try { context = listener.GetContext(); }
 				catch (HttpListenerException) { break; }
 				catch (ObjectDisposedException) { break; }
-				ThreadPool.QueueUserWorkItem(delegate { Serve(host, context); });
+				ThreadPool.QueueUserWorkItem(delegate { Serve(context); });
 			}
-			host.Stop();
+			s_host.Stop();
 			return 0;
 		}
 
+		static string s_site, s_vpath;
+		static Host s_host;
+		static readonly object s_hostLock = new object();
+
+		// ASP.NET unloads the site's domain when web.config or bin/ change: a new one takes over.
+		static Host Renew(Host unloaded)
+		{
+			lock (s_hostLock)
+			{
+				if (s_host == unloaded)
+				{
+					CopyHostToBin(s_site);
+					s_host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), s_vpath, s_site);
+				}
+				return s_host;
+			}
+		}
+
 		// Hands one request to the site's application domain and writes its answer back.
-		static void Serve(Host host, HttpListenerContext context)
+		static void Serve(HttpListenerContext context)
 		{
 			HttpListenerRequest request = context.Request;
 			HttpListenerResponse response = context.Response;
@@ -87,7 +107,10 @@ namespace WebHost
 					data.Body = body.ToArray();
 				}
 
-				ResponseData answer = host.Process(data);
+				Host host = s_host;
+				ResponseData answer;
+				try { answer = host.Process(data); }
+				catch (AppDomainUnloadedException) { answer = Renew(host).Process(data); }
 
 				response.StatusCode = answer.Status;
 				if (!string.IsNullOrEmpty(answer.StatusDescription))
