@@ -18,6 +18,18 @@ BEGIN
   SET p_RETURN_VALUE = IF(p_Total > 0, 0, 1);
 END$$
 
+-- No parameters: Director runs it from its bare name given as text.
+CREATE PROCEDURE CoreTest_All()
+BEGIN
+  SELECT Id FROM CoreTestItem ORDER BY Id;
+END$$
+
+-- Hands back what it was given, to see how the code's values arrive.
+CREATE PROCEDURE CoreTest_Echo(IN p_Text VARCHAR(50), IN p_When DATETIME, IN p_Kind CHAR(1), IN p_Class BIGINT, IN p_Flag TINYINT(1))
+BEGIN
+  SELECT p_Text, p_When, p_Kind, p_Class, p_Flag;
+END$$
+
 DELIMITER ;
 GO
 INSERT INTO CoreTestItem VALUES (4, 'four');

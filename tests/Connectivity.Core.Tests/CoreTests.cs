@@ -92,6 +92,44 @@ namespace Connectivity.Core.Tests
 		}
 
 		[Fact]
+		public void DirectorRunsBareProcedureNameGivenAsText()
+		{
+			Int64Builder ids = new Int64Builder();
+			using (SystemPrincipal.Assign(m_database.Name))
+			using (new Transaction(TransactionReqs.Supported, DatabaseReqs.RequiresLibrary))
+			{
+				Director director = new Director("CoreTest_All");
+				director.AddResultSetBuilder(ids);
+				director.Execute(Director.Options.NoObjectBasedSecurity);
+			}
+			Assert.Equal(new object[] { 1L, 2L, 3L, 4L }, ids.Array.ToArray());
+		}
+
+		[Fact]
+		public void SqlTypesCharsAndEnumsReachTheProcedure()
+		{
+			using (SystemPrincipal.Assign(m_database.Name))
+			using (new Transaction(TransactionReqs.Supported, DatabaseReqs.RequiresLibrary))
+			{
+				SqlParameter[] parms = SqlParameterCache.GetSpParameterSet("CoreTest_Echo");
+				parms[0].Value = System.Data.SqlTypes.SqlString.Null;
+				parms[1].Value = new System.Data.SqlTypes.SqlDateTime(2020, 5, 17, 8, 30, 0);
+				parms[2].Value = 'C';
+				parms[3].Value = EntityClass.Folder;
+				parms[4].Value = true;
+				using (System.Data.Common.DbDataReader dr = SqlAccess.ExecuteReader(CommandType.StoredProcedure, "CoreTest_Echo", parms))
+				{
+					Assert.True(dr.Read());
+					Assert.True(dr.GetSqlString(0).IsNull);
+					Assert.Equal(new DateTime(2020, 5, 17, 8, 30, 0), dr.GetDateTime(1));
+					Assert.Equal("C", dr.GetSqlString(2).Value);
+					Assert.Equal((long)EntityClass.Folder, dr.GetInt64(3));
+					Assert.True(dr.GetSqlBoolean(4).Value);
+				}
+			}
+		}
+
+		[Fact]
 		public void CachedParameterSetCarriesOutputAndReturnValue()
 		{
 			using (SystemPrincipal.Assign(m_database.Name))
