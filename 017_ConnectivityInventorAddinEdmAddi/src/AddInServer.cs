@@ -67,12 +67,12 @@ namespace Connectivity.InventorAddin.EdmAddin
             // longer call into it once its fields are nulled below.
             SecurityServiceMethods.ReSignInCompleted -= m_instance.m_ReSignInHandler;
             m_instance.m_ReSignInHandler = null;
-            // After this, m_instance still refers to the same object with null fields. Any later
-            // member access, such as RegisteredAddinsCount or a sign-in, will throw until a new
-            // instance exists.
+            // The old object keeps null fields, so a reference still held elsewhere throws on
+            // use; the next Instance call makes a new instance (a reactivated add-in needs one).
             m_instance.m_registeredAddins = null;
             m_instance.m_edmCommonAppProvider = null;
             m_instance.m_InventorApp = null;
+            m_instance = null;
         }
 
         /// <summary>
