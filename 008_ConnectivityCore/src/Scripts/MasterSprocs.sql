@@ -279,6 +279,8 @@ BEGIN
   INSERT INTO KnowledgeVault (Name, Description, VaultGuid, KernelVersion, CreateDate, CreateUserId)
   VALUES (p_Name, '', p_VaultGuid, p_KernelVersion, UTC_TIMESTAMP(), p_UserId);
   SET v_id = LAST_INSERT_ID();
+  INSERT IGNORE INTO KnowledgeVaultUserGroup (VaultId, UserGroupId, CreateUserId, CreateDate)
+    SELECT v_id, UserGroupId, p_UserId, UTC_TIMESTAMP() FROM UserGroup WHERE UserGroupId = p_UserId;
   SELECT v_id;
 END$$
 
