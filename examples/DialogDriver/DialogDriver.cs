@@ -13,6 +13,10 @@ public class DialogDriver
     private readonly string m_shotsFolder;
     private int m_shot;
     private bool m_busy;
+    private readonly List<Form> m_answered = new List<Form>();
+
+    /// <summary>The exception of the step that failed, if one did.</summary>
+    public Exception Failure;
 
     public DialogDriver(string shotsFolder)
     {
@@ -42,20 +46,45 @@ public class DialogDriver
             m_timer.Stop();
             return;
         }
-        Form top = TopForm();
-        // A dialog that has been answered may still be on the list for a moment.
-        if (top == null || !top.Visible || (top.Modal && top.DialogResult != DialogResult.None))
+        Form top = TopForm(m_answered);
+        if (top == null)
             return;
         Action<Form> step = m_steps.Dequeue();
         m_busy = true;
         // Run after this tick returns: a step that opens a dialog blocks until that dialog closes.
-        top.BeginInvoke(new Action(() => { m_busy = false; try { step(top); } catch (Exception ex) { Console.WriteLine("step failed: " + ex); } }));
+        top.BeginInvoke(new Action(() =>
+        {
+            m_busy = false;
+            try
+            {
+                step(top);
+                m_answered.Add(top);
+            }
+            catch (Exception ex)
+            {
+                // Stop here and close the dialog, so the caller's ShowDialog returns.
+                Failure = ex;
+                Console.WriteLine("step failed: " + ex);
+                m_steps.Clear();
+                top.Close();
+            }
+        }));
     }
 
-    public static Form TopForm()
+    /// <summary>
+    /// The last shown form that is still open; a dialog a step has answered may still be on the
+    /// list for a moment, and is passed over.
+    /// </summary>
+    private static Form TopForm(List<Form> answered)
     {
         FormCollection forms = Application.OpenForms;
-        return forms.Count == 0 ? null : forms[forms.Count - 1];
+        for (int i = forms.Count - 1; i >= 0; i--)
+        {
+            Form form = forms[i];
+            if (form.Visible && !(answered.Contains(form) && form.DialogResult != DialogResult.None))
+                return form;
+        }
+        return null;
     }
 
     public static T Find<T>(Form form, string name) where T : Control
