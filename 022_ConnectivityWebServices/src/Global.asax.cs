@@ -52,7 +52,10 @@ namespace Connectivity.Web.Services
 				// Runs as the system principal. Exceptions are caught and dropped, so a failed
 				// enable or disable leaves the flag unchanged.
 				SystemPrincipal.Assign();
-				new Connectivity.Core.Services.KnowledgeMasterService().EnableCurrentSite(benable);
+				// Called through a variable: Mono sends a call made straight on "new" past the
+				// service's context sink (no transaction, no checks).
+				Connectivity.Core.Services.KnowledgeMasterService knowledgeMaster = new Connectivity.Core.Services.KnowledgeMasterService();
+				knowledgeMaster.EnableCurrentSite(benable);
 				// Storing null makes CurrentsiteEnabled false after a disable.
 				Application[ADMSEnabled] = benable ? ADMSEnabled : null;
 			}
