@@ -186,6 +186,22 @@ namespace Connectivity.Core.Tests
 		}
 	}
 
+	public class ServiceCallTests
+	{
+		[Fact]
+		public void ServiceRefusesAnonymousCallerAndHandsBackTheCode()
+		{
+			// Called through a variable, as the web services do (see Transaction.AssignPrincipal).
+			Connectivity.Core.Services.ConfigService service = new Connectivity.Core.Services.ConfigService();
+			using (SystemPrincipal.Assign())
+			{
+				// The sink refuses before the call; the exception comes back across the context intact.
+				CoreException refused = Assert.Throws<CoreException>(() => service.GetConnectionParameter());
+				Assert.Equal(CoreErrCodes.TransactionInvalidPrincipal, refused.Code);
+			}
+		}
+	}
+
 	public class ExceptionAndSearchTests
 	{
 		[Fact]

@@ -96,7 +96,9 @@ namespace Connectivity.Core.Database
 		/// </summary>
 		DatabaseReqs AssignPrincipal(KnowledgeVault vault)
 		{
-			Token token = new SecurityService().SignIntoVault(vault.DatabaseName);
+			// Called through a variable: Mono's JIT calls new X().M() directly, past the service sink.
+			SecurityService securityService = new SecurityService();
+			Token token = securityService.SignIntoVault(vault.DatabaseName);
 			temporaryPrincipal = SystemPrincipal.Assign(token, SystemPrincipal.CurrentPrincipal.KnowledgeLibrary);
 			return DatabaseReqs.RequiresVault;
 		}

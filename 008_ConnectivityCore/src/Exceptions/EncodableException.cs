@@ -12,6 +12,7 @@ namespace Connectivity.Core.Exceptions {
 	/// Exception that carries an enum code and string parameters, keeps both across serialization,
 	/// and can render them as a SOAP fault detail.
 	/// </summary>
+	[Serializable]
 	public class EncodableException : ApplicationException {
 		private string[] eparams;
 		private Enum pcode;

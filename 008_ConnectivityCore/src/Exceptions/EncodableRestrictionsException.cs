@@ -4,6 +4,7 @@ using System.Resources;
 
 namespace Connectivity.Core.Exceptions
 {
+	[Serializable]
 	public class Restriction : IComparable
 	{
 		public long Code = 0;
@@ -29,6 +30,7 @@ namespace Connectivity.Core.Exceptions
 			return 0;
 		}
 	}
+	[Serializable]
 	public class Restrictions : IEnumerable
 	{
 		private ArrayList m_restrictions = new ArrayList();

@@ -6,8 +6,14 @@ namespace Connectivity.Core.Exceptions
 	/// Carries a workflow error code plus optional message parameters and an inner exception, all
 	/// passed to EncodableException.
 	/// </summary>
+	[Serializable]
 	public class WorkflowException : EncodableException
 	{
+		protected WorkflowException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+			: base(info, context)
+		{
+		}
+
 		public WorkflowException(WorkflowErrCodes ce)
 			: base(ce)
 		{

@@ -12,6 +12,7 @@ namespace Connectivity.Core.Objects
 	/// <summary>
 	/// Hides the base Code with a typed view of the same numeric value.
 	/// </summary>
+	[Serializable]
 	public class SecurityRestriction : Restriction
 	{
 		public SecurityRestriction(SecurityRestrictionCodes code, long offendingEntityId, params object[] paramList)
@@ -27,6 +28,7 @@ namespace Connectivity.Core.Objects
 		}
 	}
 
+	[Serializable]
 	public class SecurityRestrictions : Restrictions
 	{
 		public SecurityRestrictions()
@@ -37,6 +39,7 @@ namespace Connectivity.Core.Objects
 
 namespace Connectivity.Core.Exceptions
 {
+	[Serializable]
 	public abstract class EncodableRestrictionsException : EncodableException
 	{
 		public Restrictions m_restrictions;
@@ -44,6 +47,17 @@ namespace Connectivity.Core.Exceptions
 			: base(errCode)
 		{
 			m_restrictions = restrictions;
+		}
+		// A service call hands its exception back serialized (Mono remoting), restrictions included.
+		protected EncodableRestrictionsException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+			: base(info, context)
+		{
+			m_restrictions = (Restrictions)info.GetValue("_restrictions", typeof(Restrictions));
+		}
+		public override void GetObjectData(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+		{
+			base.GetObjectData(info, context);
+			info.AddValue("_restrictions", m_restrictions);
 		}
 		protected override void WriteSoapDetailEncodedXml(System.Diagnostics.TraceSwitch traceSwitch, System.Xml.XmlTextWriter wtr)
 		{
@@ -75,10 +89,15 @@ namespace Connectivity.Core.Exceptions
 
 namespace Connectivity.Core.Objects
 {
+	[Serializable]
 	public class EncodableSecurityRestrictionsException : EncodableRestrictionsException
 	{
 		public EncodableSecurityRestrictionsException(SecurityRestrictions restrictions)
 			: base(SecurityErrCodes.RestrictionsOccurred, restrictions)
+		{
+		}
+		protected EncodableSecurityRestrictionsException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+			: base(info, context)
 		{
 		}
 	}

@@ -590,8 +590,10 @@ namespace Connectivity.Core.Services
 			}
 
             // Blocked database
+			// Called through a variable: Mono's JIT calls new X().M() directly, past the service sink.
+			SecurityService securityService = new SecurityService();
 			using(SystemPrincipal principal =  
-				SystemPrincipal.Assign(new SecurityService().SignIntoVault(vaultName)))
+				SystemPrincipal.Assign(securityService.SignIntoVault(vaultName)))
 			{
 				// A global lock on the vault database keeps other work out while the schema is
 				// migrated, and is released on exit even if migration throws.

@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using System.Net;
-using System.Runtime.Remoting.Messaging;
+using System.Collections.Generic;
 using System.Web;
 
 namespace Connectivity.Core.Util
@@ -11,27 +11,38 @@ namespace Connectivity.Core.Util
 	/// </summary>
 	public static class Utilities
 	{
+		// The data of the call running on this thread, one slot per type. Kept per thread rather
+		// than in the remoting CallContext: a call into a [Service] object is dispatched with the
+		// call context captured when it was made, so what its sink sets there would not reach it.
+		[ThreadStatic]
+		private static Dictionary<Type, object> s_callData;
+
 		/// <summary>
-		/// Reads the value of type T kept in the logical call context (one slot per type).
+		/// Reads the value of type T kept for the current call (one slot per type).
 		/// </summary>
 		public static T GetCallcontextData<T>()
 		{
-			object data = CallContext.LogicalGetData(typeof(T).FullName);
-			return data == null ? default(T) : (T)data;
+			object data;
+			if (s_callData == null || !s_callData.TryGetValue(typeof(T), out data))
+				return default(T);
+			return (T)data;
 		}
 
 		/// <summary>
-		/// Keeps the value of type T in the logical call context; a null value empties the slot.
+		/// Keeps the value of type T for the current call; a null value empties the slot.
 		/// </summary>
 		public static void SetCallcontextData<T>(T data)
 		{
 			if (data == null)
 			{
-				CallContext.FreeNamedDataSlot(typeof(T).FullName);
+				if (s_callData != null)
+					s_callData.Remove(typeof(T));
 			}
 			else
 			{
-				CallContext.LogicalSetData(typeof(T).FullName, data);
+				if (s_callData == null)
+					s_callData = new Dictionary<Type, object>();
+				s_callData[typeof(T)] = data;
 			}
 		}
 
