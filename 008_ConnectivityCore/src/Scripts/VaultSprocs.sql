@@ -58,6 +58,18 @@ BEGIN
     ON DUPLICATE KEY UPDATE FriendlyName = p_FriendlyName, SystemName = p_ColumnName, DataType = p_DataType, Intrinsic = 1;
 END$$
 
+CREATE OR REPLACE PROCEDURE migrate_GetFilesWithoutFileSize()
+BEGIN
+  SELECT i.MasterId, f.FileIterationId, i.IterationNumber, f.FileName
+    FROM FileIteration f JOIN Iteration i ON i.IterationId = f.FileIterationId
+   WHERE f.FileSize IS NULL OR f.FileSize = 0;
+END$$
+
+CREATE OR REPLACE PROCEDURE migrate_UpdateFileSize(IN p_VersionId BIGINT, IN p_FileSize BIGINT)
+BEGIN
+  UPDATE FileIteration SET FileSize = p_FileSize WHERE FileIterationId = p_VersionId;
+END$$
+
 CREATE OR REPLACE PROCEDURE AddorUpdateCustomPropertyDef(IN p_EntityClassId BIGINT, IN p_Name VARCHAR(255), IN p_DataType VARCHAR(64),
   IN p_Active TINYINT(1), IN p_UpdateId BIGINT, OUT p_RETURN_VALUE INT)
 BEGIN
