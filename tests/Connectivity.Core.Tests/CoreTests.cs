@@ -27,7 +27,7 @@ namespace Connectivity.Core.Tests
 	{
 		public readonly string Name = "coretest_" + Guid.NewGuid().ToString("N").Substring(0, 12);
 
-		private static string AdminConnectionString
+		internal static string AdminConnectionString
 		{
 			get { return "Server=127.0.0.1;Port=" + (Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330") + ";User ID=root;Password="; }
 		}
@@ -50,7 +50,7 @@ namespace Connectivity.Core.Tests
 			Run("DROP DATABASE IF EXISTS " + Name);
 		}
 
-		private static void Run(string sql)
+		internal static void Run(string sql)
 		{
 			using (MySqlConnection connection = new MySqlConnection(AdminConnectionString))
 			{
@@ -150,6 +150,28 @@ namespace Connectivity.Core.Tests
 				SqlAccess.ExecuteNonQuery(CommandType.StoredProcedure, "CoreTest_Count", parms);
 				Assert.Equal(0, parms[2].Value);
 				Assert.Equal(1, parms[0].Value);
+			}
+		}
+
+		[Fact]
+		public void GivenTextSqlWithBracketNamesRuns()
+		{
+			// KnowledgeMasters.DropDatabase sends "DROP DATABASE [name]" from the master database.
+			string doomed = m_database.Name + "_drop";
+			CoreDatabase.Run("CREATE DATABASE IF NOT EXISTS master");
+			CoreDatabase.Run("CREATE DATABASE " + doomed);
+			using (SystemPrincipal.Assign())
+			{
+				KnowledgeMasters.DropDatabase(doomed);
+			}
+			// The procedures still run as written afterwards (default sql_mode for them).
+			DirectorRunsBareProcedureNameGivenAsText();
+			using (MySqlConnection connection = new MySqlConnection(CoreDatabase.AdminConnectionString))
+			{
+				connection.Open();
+				MySqlCommand count = new MySqlCommand("SELECT COUNT(*) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = @name", connection);
+				count.Parameters.AddWithValue("@name", doomed);
+				Assert.Equal(0L, Convert.ToInt64(count.ExecuteScalar()));
 			}
 		}
 

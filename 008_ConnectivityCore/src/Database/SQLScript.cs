@@ -39,7 +39,7 @@ namespace Connectivity.Core.Database
 		{
 			foreach (string batch in SplitBatches(File.ReadAllText(path)))
 			{
-				SqlAccess.ExecuteNonQuery(CommandType.Text, batch, timeout, CloneParameters(parameters));
+				SqlAccess.ExecuteNonQuery(CommandType.Text, batch, timeout, true, CloneParameters(parameters));
 			}
 		}
 

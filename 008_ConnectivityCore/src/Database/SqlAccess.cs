@@ -4,6 +4,7 @@ using System.Data;
 using System.Data.Common;
 using System.Data.SqlClient;
 using System.Data.SqlTypes;
+using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
 
 using MySqlConnector;
@@ -24,6 +25,12 @@ namespace Connectivity.Core.Database
 		private const string RETURN_VALUE_PARAMETER = "p_RETURN_VALUE";
 		private const string MASTER_DATABASE = "master";
 		private const string PARAMS_ROWSET_PROCEDURE = "sp_procedure_params_rowset";
+
+		// SQL text the code builds runs in MariaDB's MSSQL mode ([name] quoting, "..." names);
+		// scripts and procedures run in the server's default mode. The connections in MSSQL mode:
+		private static readonly ConditionalWeakTable<DbConnection, object> s_mssqlMode = new ConditionalWeakTable<DbConnection, object>();
+		private const string SET_MSSQL_MODE = "SET SESSION sql_mode = CONCAT_WS(',', NULLIF(@@SESSION.sql_mode, ''), 'MSSQL')";
+		private const string SET_DEFAULT_MODE = "SET SESSION sql_mode = @@GLOBAL.sql_mode";
 
 		// T-SQL runs a bare procedure name sent as text; so does this.
 		private static readonly Regex s_bareProcedureName = new Regex(@"^\s*[A-Za-z_][A-Za-z0-9_]*\s*$");
@@ -67,8 +74,16 @@ namespace Connectivity.Core.Database
 
 		public static int ExecuteNonQuery(CommandType commandType, string commandText, int timeout, params SqlParameter[] commandParameters)
 		{
+			return ExecuteNonQuery(commandType, commandText, timeout, false, commandParameters);
+		}
+
+		/// <summary>
+		/// A batch of a script (SQLScript) runs in the server's default sql_mode, as the script was written.
+		/// </summary>
+		internal static int ExecuteNonQuery(CommandType commandType, string commandText, int timeout, bool script, params SqlParameter[] commandParameters)
+		{
 			List<KeyValuePair<SqlParameter, DbParameter>> outputs;
-			using (DbCommand command = CreateCommand(commandType, commandText, timeout, commandParameters, out outputs))
+			using (DbCommand command = CreateCommand(commandType, commandText, timeout, commandParameters, out outputs, script))
 			{
 				int result = command.ExecuteNonQuery();
 				CopyOutputs(outputs);
@@ -153,6 +168,12 @@ namespace Connectivity.Core.Database
 		private static DbCommand CreateCommand(CommandType commandType, string commandText, int timeout,
 			SqlParameter[] commandParameters, out List<KeyValuePair<SqlParameter, DbParameter>> outputs)
 		{
+			return CreateCommand(commandType, commandText, timeout, commandParameters, out outputs, false);
+		}
+
+		private static DbCommand CreateCommand(CommandType commandType, string commandText, int timeout,
+			SqlParameter[] commandParameters, out List<KeyValuePair<SqlParameter, DbParameter>> outputs, bool script)
+		{
 			TransactionContext context = TransactionBase.ActiveTransactionContext;
 			if (context == null)
 			{
@@ -172,6 +193,8 @@ namespace Connectivity.Core.Database
 			{
 				commandText = MASTER_DATABASE + "." + commandText;
 			}
+
+			SetSqlMode(context, commandType == CommandType.Text && !script);
 
 			DbCommand command = context.Connection.CreateCommand();
 			command.Transaction = context.Transaction;
@@ -206,6 +229,23 @@ namespace Connectivity.Core.Database
 				}
 			}
 			return command;
+		}
+
+		private static void SetSqlMode(TransactionContext context, bool mssql)
+		{
+			object marker;
+			if (s_mssqlMode.TryGetValue(context.Connection, out marker) == mssql)
+				return;
+			using (DbCommand command = context.Connection.CreateCommand())
+			{
+				command.Transaction = context.Transaction;
+				command.CommandText = mssql ? SET_MSSQL_MODE : SET_DEFAULT_MODE;
+				command.ExecuteNonQuery();
+			}
+			if (mssql)
+				s_mssqlMode.Add(context.Connection, context);
+			else
+				s_mssqlMode.Remove(context.Connection);
 		}
 
 		private static string ProviderName(SqlParameter parameter, CommandType commandType)
