@@ -42,5 +42,21 @@ namespace Connectivity.Web.Services.Tests
 			// CoreErrCodes.TransactionInvalidPrincipal: the anonymous principal may not call it.
 			Assert.Equal("106", Text(answer, "faultstring"));
 		}
+
+		[Fact]
+		public void EntityDataCommandRequest_sends_the_command_file_for_the_query()
+		{
+			HttpStatusCode status;
+			string acr = m_host.Get("EntityDataCommandRequest.aspx?Vault=Vault1&ObjectType=File&ObjectID=12,13&Command=Open", out status);
+
+			Assert.Equal(HttpStatusCode.OK, status);
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml(acr);
+			Assert.Equal(new System.Uri(m_host.BaseUrl).Authority, Text(doc, "Server"));
+			Assert.Equal("Vault1", Text(doc, "Vault"));
+			Assert.Equal("File", doc.SelectSingleNode("//*[local-name()='Operation']/@ObjectType").Value);
+			Assert.Equal("12,13", Text(doc, "ObjectID"));
+			Assert.Equal("Open", Text(doc, "Command"));
+		}
 	}
 }
