@@ -509,7 +509,7 @@ BEGIN
   INSERT INTO QueryKnowledge (JoinTable, JoinTableAlias, JoinColumn, SourceTableId, SourceColumn)
   VALUES (p_JoinTable, '', p_JoinColumn, p_SourceTableId, p_SourceColumn);
   SET v_id = LAST_INSERT_ID();
-  UPDATE QueryKnowledge SET JoinTableAlias = CONCAT('qk', v_id) WHERE QueryKnowledgeId = v_id;
+  UPDATE QueryKnowledge SET JoinTableAlias = CONCAT('a', v_id) WHERE QueryKnowledgeId = v_id;
   SELECT v_id;
 END$$
 
