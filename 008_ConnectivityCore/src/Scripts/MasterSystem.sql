@@ -124,6 +124,33 @@ BEGIN
                        AND GRANTEE = CONCAT(QUOTE(SUBSTRING_INDEX(CURRENT_USER(), '@', 1)), '@', QUOTE(SUBSTRING_INDEX(CURRENT_USER(), '@', -1)))), 1, 0);
 END$$
 
+CREATE OR REPLACE PROCEDURE master.sp_revokedbaccess(IN p_name_in_db VARCHAR(128))
+BEGIN
+  DECLARE v_host VARCHAR(255);
+  DECLARE v_done INT DEFAULT 0;
+  DECLARE c_hosts CURSOR FOR SELECT Host FROM mysql.db WHERE Db = DATABASE() AND User = p_name_in_db;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_done = 1;
+  OPEN c_hosts;
+  hosts: LOOP
+    FETCH c_hosts INTO v_host;
+    IF v_done = 1 THEN
+      LEAVE hosts;
+    END IF;
+    SET @kv_stmt = CONCAT('REVOKE ALL PRIVILEGES ON `', REPLACE(DATABASE(), '`', '``'), '`.* FROM ', QUOTE(p_name_in_db), '@', QUOTE(v_host));
+    PREPARE kv_st FROM @kv_stmt;
+    EXECUTE kv_st;
+    DEALLOCATE PREPARE kv_st;
+  END LOOP;
+  CLOSE c_hosts;
+END$$
+
+CREATE OR REPLACE PROCEDURE master.sp_droprolemember(IN p_rolename VARCHAR(128), IN p_membername VARCHAR(128))
+BEGIN
+  IF LOWER(p_rolename) = 'db_owner' THEN
+    CALL master.sp_revokedbaccess(p_membername);
+  END IF;
+END$$
+
 CREATE OR REPLACE PROCEDURE master.sp_helpdb(IN p_dbname VARCHAR(64))
 BEGIN
   SELECT s.SCHEMA_NAME AS name,
@@ -143,3 +170,19 @@ BEGIN
 END$$
 
 DELIMITER ;
+
+CREATE OR REPLACE VIEW master.sysdatabases AS
+  SELECT SCHEMA_NAME AS name, master.DB_ID(SCHEMA_NAME) AS dbid FROM information_schema.SCHEMATA;
+
+CREATE OR REPLACE VIEW master.syslogins AS
+  SELECT DISTINCT User AS name, User AS loginname FROM mysql.user WHERE User <> '';
+
+CREATE OR REPLACE VIEW master.sysprocesses AS
+  SELECT ID AS spid, master.DB_ID(DB) AS dbid, USER AS loginame, DB AS dbname FROM information_schema.PROCESSLIST;
+
+CREATE OR REPLACE SQL SECURITY INVOKER VIEW master.fn_my_permissions AS
+  SELECT 'SERVER' AS entity_name, '' AS subentity_name,
+         CASE PRIVILEGE_TYPE WHEN 'PROCESS' THEN 'VIEW SERVER STATE' WHEN 'SHOW VIEW' THEN 'VIEW ANY DEFINITION'
+                             WHEN 'SUPER' THEN 'CONTROL SERVER' ELSE PRIVILEGE_TYPE END AS permission_name
+    FROM information_schema.USER_PRIVILEGES
+   WHERE GRANTEE = CONCAT(QUOTE(SUBSTRING_INDEX(CURRENT_USER(), '@', 1)), '@', QUOTE(SUBSTRING_INDEX(CURRENT_USER(), '@', -1)));

@@ -68,6 +68,62 @@ BEGIN
   DROP TEMPORARY TABLE tmp_procedure_params_rowset;
 END$$
 
+CREATE OR REPLACE FUNCTION object_id(p_Name VARCHAR(255)) RETURNS BIGINT
+  READS SQL DATA
+BEGIN
+  RETURN (SELECT MIN(id) FROM sysobjects
+           WHERE name = REPLACE(REPLACE(REPLACE(REPLACE(p_Name, '[dbo].', ''), 'dbo.', ''), '[', ''), ']', ''));
+END$$
+
+CREATE OR REPLACE FUNCTION OBJECTPROPERTY(p_Id BIGINT, p_Property VARCHAR(64)) RETURNS INT
+  READS SQL DATA
+BEGIN
+  DECLARE v_name VARCHAR(255);
+  DECLARE v_type VARCHAR(2);
+  SELECT MIN(name), MIN(xtype) INTO v_name, v_type FROM sysobjects WHERE id = p_Id;
+  IF v_name IS NULL THEN
+    RETURN NULL;
+  END IF;
+  CASE LOWER(p_Property)
+    WHEN 'isprocedure' THEN RETURN v_type = 'P';
+    WHEN 'isview' THEN RETURN v_type = 'V';
+    WHEN 'isusertable' THEN RETURN v_type = 'U';
+    WHEN 'isscalarfunction' THEN RETURN v_type = 'FN';
+    WHEN 'isinlinefunction' THEN RETURN 0;
+    WHEN 'istablefunction' THEN RETURN 0;
+    WHEN 'ismsshipped' THEN RETURN LOWER(v_name) IN ('sysobjects', 'sysusers', 'sysfiles', 'object_id', 'objectproperty')
+                                   OR LOWER(v_name) LIKE 'sp\_%';
+    ELSE RETURN NULL;
+  END CASE;
+END$$
+
+CREATE OR REPLACE PROCEDURE sp_revokedbaccess(IN p_name_in_db VARCHAR(128))
+BEGIN
+  DECLARE v_host VARCHAR(255);
+  DECLARE v_done INT DEFAULT 0;
+  DECLARE c_hosts CURSOR FOR SELECT Host FROM mysql.db WHERE Db = DATABASE() AND User = p_name_in_db;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_done = 1;
+  OPEN c_hosts;
+  hosts: LOOP
+    FETCH c_hosts INTO v_host;
+    IF v_done = 1 THEN
+      LEAVE hosts;
+    END IF;
+    SET @kv_stmt = CONCAT('REVOKE ALL PRIVILEGES ON `', REPLACE(DATABASE(), '`', '``'), '`.* FROM ', QUOTE(p_name_in_db), '@', QUOTE(v_host));
+    PREPARE kv_st FROM @kv_stmt;
+    EXECUTE kv_st;
+    DEALLOCATE PREPARE kv_st;
+  END LOOP;
+  CLOSE c_hosts;
+END$$
+
+CREATE OR REPLACE PROCEDURE sp_droprolemember(IN p_rolename VARCHAR(128), IN p_membername VARCHAR(128))
+BEGIN
+  IF LOWER(p_rolename) = 'db_owner' THEN
+    CALL sp_revokedbaccess(p_membername);
+  END IF;
+END$$
+
 CREATE OR REPLACE PROCEDURE GetKnowledgeOption(IN p_OptionName VARCHAR(255), OUT p_OptionValue VARCHAR(4000))
 BEGIN
   SET p_OptionValue = (SELECT OptionValue FROM KnowledgeOption WHERE OptionName = p_OptionName);
