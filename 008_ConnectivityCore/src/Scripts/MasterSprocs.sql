@@ -288,6 +288,8 @@ CREATE OR REPLACE PROCEDURE DeleteKnowledgeVault(IN p_VaultId BIGINT)
 BEGIN
   DELETE FROM KnowledgeVaultUserGroup WHERE VaultId = p_VaultId;
   DELETE FROM FullContentInfo WHERE VaultId = p_VaultId;
+  DELETE s FROM VaultSite s JOIN KnowledgeVault v ON v.VaultGuid = s.VaultGuid WHERE v.VaultId = p_VaultId;
+  DELETE r FROM ReplicationSchedule r JOIN KnowledgeVault v ON v.VaultGuid = r.VaultGuid WHERE v.VaultId = p_VaultId;
   DELETE FROM KnowledgeVault WHERE VaultId = p_VaultId;
 END$$
 
