@@ -73,13 +73,22 @@ namespace Autodesk.AutoCAD.LayerManager
                 if(dataGrid_ != null)
                     dataGrid_.Focus();
 
-                if(Focused)
+                // On Mono a message box shown by the refusal leaves the box still the form's
+                // active control but without focus; it is given focus back.
+                if(Focused || FindForm().ActiveControl == this)
+                {
+                    Focus();
                     return false;
+                }
             }
             
             // The grid reference is dropped on every successful end, so a second EndEdit has no
             // grid to refocus.
             Hide();
+            // Mono keeps a hidden box as the form's active control; the grid takes it over, as
+            // on Windows, so a later focus change does not validate a finished edit again.
+            if(FindForm() != null && FindForm().ActiveControl == this)
+                FindForm().ActiveControl = Parent;
             dataGrid_ = null;
             return true;
         }

@@ -1,0 +1,111 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using Autodesk.AutoCAD.DatabaseServices;
+using Xunit;
+using static AcLayer.Tests.LayerDialog;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace AcLayer.Tests
+{
+	// Layer jobs of the manager opened by `layer` in the host stand-in, on layers 0, Defpoints,
+	// Walls (in use), Doors and Windows.
+	public class LayerTests
+	{
+		[Fact]
+		public void LayerOpensTheManagerListingEveryLayer()
+		{
+			string[] rows = null;
+			string status = null, current = null;
+			Run("", On("MainForm", f =>
+			{
+				rows = Rows(Grid(f));
+				status = ((StatusBar)Get(f, "statusBarOverall_")).Panels[0].Text;
+				current = ((StatusBar)Get(f, "statusBar_")).Panels[0].Text;
+				Press(f, "btnCancel_");
+			}));
+			Assert.Equal(new[] { "0", "Defpoints", "Doors", "Walls", "Windows" }, rows);
+			Assert.Equal("All: 5 layers displayed of 5 total layers", status);
+			Assert.Equal("Current layer: 0", current);
+		}
+
+		[Fact]
+		public void NewLayerIsNamedInTheGridAndRenameKeepsItsSettings()
+		{
+			string output = Run("LAYERS\n", On("MainForm", f =>
+			{
+				DataGrid grid = Grid(f);
+				Click(f, "ID_MENUITEM_LISTCTX_NEWLAYER_Click");
+				Type(grid, "Name", "Stairs");
+				Rename(grid, "Doors");
+				Type(grid, "Name", "Gates");
+				Press(f, "btnOK_");
+			}));
+			Assert.Contains(" Stairs on thawed unlocked", output);
+			Assert.Contains(" Gates on thawed unlocked", output);
+			Assert.DoesNotContain(" Doors ", output);
+		}
+
+		[Fact]
+		public void DuplicateOrInvalidNameIsRefusedWithItsMessage()
+		{
+			string duplicate = null, invalid = null;
+			string output = Run("LAYERS\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					Rename(grid, "Doors");
+					Type(grid, "Name", "walls");
+					Type(grid, "Name", "Do<ors");
+					Escape(grid, "Name");
+					Press(f, "btnOK_");
+				}),
+				On("MessageBoxForm", box => duplicate = Answer(box, DialogResult.OK)),
+				On("MessageBoxForm", box => invalid = Answer(box, DialogResult.OK)));
+			Assert.Equal("A layer with this name already exists.", duplicate);
+			Assert.Equal("A layer name cannot contain these characters: <>/\\\":;?*|=`", invalid);
+			Assert.Contains(" Doors on thawed", output);
+		}
+
+		[Fact]
+		public void DeleteMarksTheSelectedLayerAndRefusesLayerZero()
+		{
+			string refused = null;
+			string output = Run("LAYERS\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					Select(grid, "Doors");
+					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
+					Select(grid, "0");
+					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
+					Press(f, "btnOK_");
+				}),
+				On("MessageBoxForm", box => refused = Answer(box, DialogResult.OK)));
+			Assert.StartsWith("The selected layer was not deleted.", refused);
+			Assert.DoesNotContain(" Doors ", output);
+			Assert.Contains("*0 on", output);
+			Assert.Contains(" Windows on", output);
+		}
+
+		[Fact]
+		public void SetCurrentMakesTheLayerCurrentButNotAFrozenOne()
+		{
+			string refused = null;
+			string output = Run(Setup + "LAYERSET\nWindows\nFreeze\n", "LAYERS\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					Select(grid, "Windows");
+					Click(f, "ID_MENUITEM_LISTCTX_MAKECURRENT_Click");
+					Select(grid, "Doors");
+					Click(f, "ID_MENUITEM_LISTCTX_MAKECURRENT_Click");
+					Press(f, "btnOK_");
+				}),
+				On("MessageBoxForm", box => refused = Answer(box, DialogResult.OK)));
+			Assert.Equal("A frozen, deleted or external-reference layer cannot be made current.", refused);
+			Assert.Contains("*Doors on", output);
+		}
+	}
+}
