@@ -130,6 +130,30 @@ namespace Connectivity.Core.Scripts.Tests
 		}
 
 		[Fact]
+		public void NewVaultsCreatorIsItsMemberAndDeletingTheVaultFreesItsFilestorePath()
+		{
+			using (SystemPrincipal.Assign(Databases.System))
+			using (new Transaction(TransactionReqs.Requires, DatabaseReqs.RequiresLibrary))
+			{
+				User admin = Users.GetUser("Administrator");
+				User other = Users.AddUser(admin.Id, "vbob", null, "pw", false, true, "Bob", "B", "", null, null, null);
+				Guid guid = Guid.NewGuid();
+				KnowledgeVaults.AddToKnowledgeMaster(admin.Id, guid, "vault_a");
+				KnowledgeVault vault = KnowledgeVaults.GetKnowledgeVault("vault_a");
+				Sites.SetVaultSite(Sites.GetSiteName(), guid, "/fs/vault_a", VaultSiteOptions.Disable);
+
+				Assert.Equal(guid, vault.VaultGuid);
+				Assert.True(KnowledgeVaults.UserIsMember(admin, vault));
+				Assert.False(KnowledgeVaults.UserIsMember(other, vault));
+				Assert.NotNull(Sites.GetVaultSiteByFSPath(Sites.GetSiteName(), "/fs/vault_a"));
+
+				KnowledgeVaults.RemoveFromKnowledgeMaster(vault);
+				Assert.Null(KnowledgeVaults.GetKnowledgeVault("vault_a"));
+				Assert.Null(Sites.GetVaultSiteByFSPath(Sites.GetSiteName(), "/fs/vault_a"));
+			}
+		}
+
+		[Fact]
 		public void VaultPropertyDefinitionsKeepTheirTypesAndRefuseDuplicateNames()
 		{
 			using (SystemPrincipal.Assign(Databases.Vault))
