@@ -254,19 +254,6 @@ BEGIN
    WHERE rp.RoleId = p_RoleId ORDER BY p.PermissionId;
 END$$
 
-CREATE OR REPLACE PROCEDURE GetUserEffectivePermissions(IN p_UserGroupId BIGINT)
-BEGIN
-  WITH RECURSIVE anc (GroupId) AS (
-    SELECT p_UserGroupId
-    UNION
-    SELECT gm.GroupId FROM anc a JOIN GroupMember gm ON gm.MemberId = a.GroupId
-  )
-  SELECT DISTINCT p.PermissionId, p.Name FROM anc a
-    JOIN UserGroupRole ur ON ur.UserGroupId = a.GroupId
-    JOIN RolePermission rp ON rp.RoleId = ur.RoleId
-    JOIN Permission p ON p.PermissionId = rp.PermissionId;
-END$$
-
 CREATE OR REPLACE PROCEDURE migrate_DeletePermissionFromRole(IN p_SystemRoleName VARCHAR(255), IN p_PermissionId BIGINT)
 BEGIN
   DELETE rp FROM RolePermission rp JOIN Role r ON r.RoleId = rp.RoleId
@@ -693,17 +680,6 @@ BEGIN
   SELECT v;
 END$$
 
-CREATE OR REPLACE PROCEDURE GetSignaledEvents(IN p_EventCategoryId CHAR(36))
-BEGIN
-  SELECT se.SignaledEventId, se.EventCategoryId, se.EventId, se.EntityId, se.DatabaseId, se.SignalDate, se.EntityName, se.EntityType,
-         se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), NULL, NULL, IFNULL(v.Name, '')
-    FROM SignaledEvent se
-    LEFT JOIN Event e ON e.EventId = se.EventId AND e.EventCategoryId = se.EventCategoryId
-    LEFT JOIN KnowledgeVault v ON v.VaultId = se.DatabaseId
-   WHERE se.EventCategoryId = p_EventCategoryId AND se.Marked = 0
-   ORDER BY se.SignaledEventId;
-END$$
-
 CREATE OR REPLACE PROCEDURE GetSignaledEventsAndMark(IN p_EventCategoryId CHAR(36))
 BEGIN
   DROP TEMPORARY TABLE IF EXISTS tmp_sig;
@@ -717,17 +693,6 @@ BEGIN
    ORDER BY se.SignaledEventId;
   UPDATE SignaledEvent se JOIN tmp_sig t ON t.SignaledEventId = se.SignaledEventId SET se.Marked = 1;
   DROP TEMPORARY TABLE tmp_sig;
-END$$
-
-CREATE OR REPLACE PROCEDURE GetSignaledSubscriptions(IN p_EventCategoryId CHAR(36))
-BEGIN
-  SELECT s.EventId, s.EventCategoryId, s.EntityId, s.DatabaseId, s.UserId, IFNULL(v.Name, ''), se.EntityName, se.EntityType, e.Name, s.SubscriptionId
-    FROM EventSubscription s
-    JOIN SignaledEvent se ON se.EventCategoryId = s.EventCategoryId AND se.EventId = s.EventId
-                         AND se.EntityId = s.EntityId AND se.DatabaseId = s.DatabaseId AND se.Marked = 0
-    LEFT JOIN Event e ON e.EventId = s.EventId AND e.EventCategoryId = s.EventCategoryId
-    LEFT JOIN KnowledgeVault v ON v.VaultId = s.DatabaseId
-   WHERE s.EventCategoryId = p_EventCategoryId;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetSignaledSubscriptionsAndMark(IN p_EventCategoryId CHAR(36))
