@@ -214,7 +214,7 @@ END$$
 
 CREATE OR REPLACE PROCEDURE GetAllDBFiles()
 BEGIN
-  SELECT SCHEMA_NAME, SCHEMA_NAME, CAST(0 AS UNSIGNED) = 1 AS IsReadOnly
+  SELECT SCHEMA_NAME, SCHEMA_NAME, 0 AS IsReadOnly
     FROM information_schema.SCHEMATA
    WHERE SCHEMA_NAME NOT IN ('information_schema', 'mysql', 'performance_schema', 'sys', 'master');
 END$$
