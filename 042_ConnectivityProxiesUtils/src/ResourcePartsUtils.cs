@@ -19,6 +19,43 @@ namespace Connectivity.Proxies.Utils
 			get { return 4L * 1024 * 1024; }
 		}
 
+		/// <summary>
+		/// Size of one uploaded piece (1 MB).
+		/// </summary>
+		public static long FileReadBufferSizeInBytes
+		{
+			get { return 1024L * 1024; }
+		}
+
+		/// <summary>
+		/// A new, empty directory for the parts of one transfer.
+		/// </summary>
+		public static string GetChunkingTempDir()
+		{
+			string dir = Path.Combine(Path.GetTempPath(), "chunks-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(dir);
+			return dir;
+		}
+
+		/// <summary>
+		/// The next count bytes of the stream from its current position (fewer at its end).
+		/// </summary>
+		public static byte[] GetFileBytes(FileStream stream, long count)
+		{
+			byte[] bytes = new byte[count];
+			int read = 0;
+			while (read < count)
+			{
+				int n = stream.Read(bytes, read, (int)(count - read));
+				if (n <= 0)
+					break;
+				read += n;
+			}
+			if (read < count)
+				Array.Resize(ref bytes, read);
+			return bytes;
+		}
+
 		public static string BuildChunkFileName(int partNumber)
 		{
 			return CHUNK_FILE_PREFIX + partNumber.ToString("D6");

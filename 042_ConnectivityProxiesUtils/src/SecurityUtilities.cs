@@ -47,5 +47,13 @@ namespace Connectivity.Proxies.Utils
 			Directory.CreateDirectory(dir);
 			File.WriteAllBytes(Path.Combine(dir, fileName), data == null ? new byte[0] : data);
 		}
+
+		/// <summary>
+		/// The whole content of the file at path.
+		/// </summary>
+		public static byte[] GetFileStream(string path)
+		{
+			return File.ReadAllBytes(path);
+		}
 	}
 }
