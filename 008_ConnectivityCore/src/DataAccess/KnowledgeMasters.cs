@@ -512,7 +512,7 @@ namespace Connectivity.Core.DataAccess
 
 			paramArray[0].Value = databaseName;
 
-			int count = (int)SqlAccess.ExecuteScalar(CommandType.Text, commandText, paramArray);
+			int count = Convert.ToInt32(SqlAccess.ExecuteScalar(CommandType.Text, commandText, paramArray));
 
 			return (count > 0);
 		}

@@ -25,7 +25,9 @@ namespace Connectivity.Core.DataAccess
 		public static string DetermineKVMName()
 		{
 			string name = DatabaseConfiguration.Instance().SystemDatabase.Name;
-			using (new AdhocTransaction(TransactionReqs.Supported, "information_schema"))
+			// The caller's connection when it has one (before the master exists the System login
+			// may not exist either, and the create/exist calls run as the database administrator).
+			using (TransactionBase.ActiveTransactionContext == null ? new AdhocTransaction(TransactionReqs.Supported, "information_schema") : null)
 			{
 				SqlParameter[] parms = { new SqlParameter("@databaseName", SqlDbType.NVarChar, 128) };
 				parms[0].Value = name;

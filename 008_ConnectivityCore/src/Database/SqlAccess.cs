@@ -5,6 +5,7 @@ using System.Data.Common;
 using System.Data.SqlClient;
 using System.Data.SqlTypes;
 using System.Runtime.CompilerServices;
+using System.Text;
 using System.Text.RegularExpressions;
 
 using MySqlConnector;
@@ -34,6 +35,12 @@ namespace Connectivity.Core.Database
 
 		// T-SQL runs a bare procedure name sent as text; so does this.
 		private static readonly Regex s_bareProcedureName = new Regex(@"^\s*[A-Za-z_][A-Za-z0-9_]*\s*$");
+
+		// SQL Server dialect in the code's SQL text and its MariaDB form (see MapDialect).
+		private static readonly Regex s_dboSchema = new Regex(@"(?<![\w\]`])\[?dbo\]?\.", RegexOptions.IgnoreCase);
+		private static readonly Regex s_myPermissions = new Regex(@"\bfn_my_permissions\s*\(\s*null\s*,\s*'server'\s*\)", RegexOptions.IgnoreCase);
+		private static readonly Regex s_ifExistsBlock = new Regex(@"^\s*if\s+(not\s+)?exists\s*(\(.*\))\s*BEGIN\s+(.*?)\s*END\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+		private static readonly Regex s_grantServerPermission = new Regex(@"\bGRANT\s+VIEW\s+(SERVER\s+STATE|ANY\s+DEFINITION)\s+TO\s+", RegexOptions.IgnoreCase);
 
 		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
 		{
@@ -194,6 +201,11 @@ namespace Connectivity.Core.Database
 				commandText = MASTER_DATABASE + "." + commandText;
 			}
 
+			if (commandType == CommandType.Text && !script)
+			{
+				commandText = MapDialect(commandText);
+			}
+
 			SetSqlMode(context, commandType == CommandType.Text && !script);
 
 			DbCommand command = context.Connection.CreateCommand();
@@ -229,6 +241,39 @@ namespace Connectivity.Core.Database
 				}
 			}
 			return command;
+		}
+
+		/// <summary>
+		/// The SQL Server dialect of the code's SQL text in its MariaDB form: the schema dbo is left
+		/// out (master.dbo.X is master.X, where the system views live), fn_my_permissions(null, 'server')
+		/// is the view master.fn_my_permissions, a batch "if [not] exists (...) BEGIN ... END" (one
+		/// statement a line) is a compound statement, and the server permissions VIEW SERVER STATE and
+		/// VIEW ANY DEFINITION are MariaDB's PROCESS and SHOW VIEW on *.*.
+		/// </summary>
+		internal static string MapDialect(string commandText)
+		{
+			string text = s_dboSchema.Replace(commandText, string.Empty);
+			text = s_myPermissions.Replace(text, MASTER_DATABASE + ".fn_my_permissions");
+			text = s_grantServerPermission.Replace(text, delegate(Match match)
+			{
+				string permission = match.Groups[1].Value.StartsWith("SERVER", StringComparison.OrdinalIgnoreCase) ? "PROCESS" : "SHOW VIEW";
+				return "GRANT " + permission + " ON *.* TO ";
+			});
+			Match block = s_ifExistsBlock.Match(text);
+			if (block.Success)
+			{
+				StringBuilder compound = new StringBuilder("BEGIN NOT ATOMIC IF ");
+				compound.Append(block.Groups[1].Success ? "NOT " : string.Empty).Append("EXISTS ").Append(block.Groups[2].Value).Append(" THEN");
+				foreach (string line in block.Groups[3].Value.Split('\n'))
+				{
+					string statement = line.Trim().TrimEnd(';');
+					if (statement.Length > 0)
+						compound.Append(' ').Append(statement).Append(';');
+				}
+				compound.Append(" END IF; END");
+				text = compound.ToString();
+			}
+			return text;
 		}
 
 		private static void SetSqlMode(TransactionContext context, bool mssql)
