@@ -14,9 +14,10 @@ if [ ! -d "$DATA/mysql" ]; then
   mkdir -p "$DATA"
   mariadb-install-db --no-defaults --datadir="$DATA" --user=root --auth-root-authentication-method=normal >"$DATA.install.log" 2>&1
 fi
+# The server reports its plain numeric version (e.g. 10.11.19; the code parses it with System.Version).
 nohup mariadbd --no-defaults --datadir="$DATA" --socket="$SOCK" --port="$PORT" --bind-address=127.0.0.1 \
   --user=root --pid-file="$DATA/mysqld.pid" --log-error="$DATA/error.log" --log-bin-trust-function-creators=1 \
-  --lower-case-table-names=1 >/dev/null 2>&1 &
+  --lower-case-table-names=1 --version="$(mariadbd --version | sed -n 's/.*Ver \([0-9.]*\).*/\1/p')" >/dev/null 2>&1 &
 for i in $(seq 1 60); do
   mariadb-admin -S "$SOCK" -uroot ping >/dev/null 2>&1 && { master_db; exit $?; }
   sleep 0.5
