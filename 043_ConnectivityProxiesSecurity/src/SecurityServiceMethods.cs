@@ -37,7 +37,8 @@ namespace Connectivity.Proxies.Security
 		}
 
 		/// <summary>
-		/// Signs in to the vault on host ("server" or "server:port") and returns the session's context.
+		/// Signs in to the vault on host ("server" or "server:port"), or to the server alone when no
+		/// vault is given, and returns the session's context.
 		/// </summary>
 		static public SecurityContext SignIn(string host, string userName, string password, string knowledgeVault)
 		{
@@ -89,7 +90,10 @@ namespace Connectivity.Proxies.Security
 			SecurityService service = new SecurityService();
 			service.Url = SecurityUtilities.AdjustWebMethodUrlHostName(service.Url, host);
 			service.Timeout = SecurityUtilities.GetWebMethodTimeout(service.Timeout);
-			service.SignIn(userName, password, knowledgeVault);
+			if (String.IsNullOrEmpty(knowledgeVault))
+				service.SignIn2(userName, password);
+			else
+				service.SignIn(userName, password, knowledgeVault);
 			return new SecurityContext(service.SecurityHeaderValue.UserId, service.SecurityHeaderValue.Ticket, host);
 		}
 

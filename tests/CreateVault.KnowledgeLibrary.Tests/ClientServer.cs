@@ -1,0 +1,132 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
+using MySqlConnector;
+
+namespace ClientLibraries.Tests
+{
+	// A server of its own for the client tests: a copy of the site whose web.config names a fresh
+	// system database (clienttest_*) on the private MariaDB (BACKEND_DB_PORT, default 3330) and a
+	// temporary file store, served by the web host on a free port; its system database is made
+	// through KnowledgeVaultService.CreateKnowledgeVaultMaster. The databases are dropped at the end.
+	public sealed class ClientServer : IDisposable
+	{
+		readonly Process m_process;
+		readonly StringBuilder m_output = new StringBuilder();
+		readonly string m_dir;
+		readonly string m_dbPort;
+
+		public string Root { get; private set; }
+		public string Host { get; private set; }
+		public string SystemDatabase { get; private set; }
+
+		public ClientServer()
+		{
+			string root = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(root, "BackEnd.slnx")))
+				root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
+			Root = root;
+			m_dbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
+			SystemDatabase = "clienttest_" + Guid.NewGuid().ToString("N").Substring(0, 8);
+			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
+			string site = Path.Combine(m_dir, "site");
+			Copy(Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
+			string config = File.ReadAllText(Path.Combine(site, "web.config"));
+			config = config.Replace("\"KnowledgeVaultMaster\"", "\"" + SystemDatabase + "\"")
+				.Replace("\"127.0.0.1,3330\"", "\"127.0.0.1," + m_dbPort + "\"")
+				.Replace("\"../../.data/filestore\"", "\"" + Path.Combine(m_dir, "filestore") + "\"")
+				.Replace("\"../../", "\"" + root + "/");
+			File.WriteAllText(Path.Combine(site, "web.config"), config);
+
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+			probe.Stop();
+			ProcessStartInfo start = new ProcessStartInfo("mono",
+				"\"" + Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe") + "\" --site \"" + site + "\" --port " + port);
+			start.UseShellExecute = false;
+			start.RedirectStandardOutput = true;
+			start.RedirectStandardError = true;
+			m_process = Process.Start(start);
+			ManualResetEvent ready = new ManualResetEvent(false);
+			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
+			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
+			m_process.BeginOutputReadLine();
+			m_process.BeginErrorReadLine();
+			if (!ready.WaitOne(60000))
+				throw new Exception("web host did not start: " + Output);
+			Host = "127.0.0.1:" + port;
+			string answer = Soap("KnowledgeVaultService.asmx", "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/", "CreateKnowledgeVaultMaster",
+				"<dbUser>root</dbUser><dbPassword></dbPassword>");
+			if (answer.Contains("Fault>"))
+				throw new Exception("no system database: " + answer + Output);
+		}
+
+		public string Output
+		{
+			get { lock (m_output) return m_output.ToString(); }
+		}
+
+		// Posts a SOAP 1.1 request; returns the answer's envelope (a fault too).
+		public string Soap(string service, string ns, string method, string bodyXml, string headerXml = "")
+		{
+			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
+				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
+				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
+			HttpWebRequest request = (HttpWebRequest)WebRequest.Create("http://" + Host + "/AutodeskDM/Services/" + service);
+			request.Method = "POST";
+			request.ContentType = "text/xml; charset=utf-8";
+			request.Headers.Add("SOAPAction", "\"" + ns + method + "\"");
+			request.Timeout = 300000;
+			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
+			using (Stream s = request.GetRequestStream())
+				s.Write(bytes, 0, bytes.Length);
+			HttpWebResponse response;
+			try { response = (HttpWebResponse)request.GetResponse(); }
+			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
+			using (response)
+			using (StreamReader reader = new StreamReader(response.GetResponseStream()))
+				return reader.ReadToEnd();
+		}
+
+		static void Copy(string from, string to)
+		{
+			Directory.CreateDirectory(to);
+			foreach (string file in Directory.GetFiles(from))
+				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+			foreach (string dir in Directory.GetDirectories(from))
+				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
+		}
+
+		public void Dispose()
+		{
+			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
+			m_process.WaitForExit(10000);
+			try
+			{
+				using (MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + m_dbPort + ";User ID=root;Database=mysql"))
+				{
+					connection.Open();
+					MySqlCommand list = new MySqlCommand("SELECT Name FROM `" + SystemDatabase + "`.KnowledgeVault", connection);
+					System.Collections.Generic.List<string> databases = new System.Collections.Generic.List<string>();
+					try
+					{
+						using (MySqlDataReader reader = list.ExecuteReader())
+							while (reader.Read())
+								databases.Add(reader.GetString(0));
+					}
+					catch (MySqlException) { }
+					databases.Add(SystemDatabase);
+					foreach (string database in databases)
+						new MySqlCommand("DROP DATABASE IF EXISTS `" + database + "`", connection).ExecuteNonQuery();
+				}
+			}
+			catch (Exception) { }
+			try { Directory.Delete(m_dir, true); } catch (Exception) { }
+		}
+	}
+}
