@@ -288,7 +288,7 @@ namespace Connectivity.Core.DataAccess
                     else
                     {
                         // any database exceptions translate directly to general database errors
-                        if (mrm.Exception is SqlException)
+                        if (mrm.Exception is System.Data.Common.DbException)
                         {
                             // Throwing here replaces the method's own return message. SQL and IO
                             // failures reach the caller as CoreExceptions, while other exceptions

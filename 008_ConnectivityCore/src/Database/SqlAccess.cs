@@ -40,6 +40,8 @@ namespace Connectivity.Core.Database
 		private static readonly Regex s_dboSchema = new Regex(@"(?<![\w\]`])\[?dbo\]?\.", RegexOptions.IgnoreCase);
 		private static readonly Regex s_myPermissions = new Regex(@"\bfn_my_permissions\s*\(\s*null\s*,\s*'server'\s*\)", RegexOptions.IgnoreCase);
 		private static readonly Regex s_ifExistsBlock = new Regex(@"^\s*if\s+(not\s+)?exists\s*(\(.*\))\s*BEGIN\s+(.*?)\s*END\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+		private static readonly Regex s_useDatabase = new Regex(@"^\s*use\s+(\[[^\]]+\]|\S+)\s+(?=\S)", RegexOptions.IgnoreCase);
+		private static readonly Regex s_execProcedure = new Regex(@"^EXEC(?:UTE)?\s+([\w.]+)\s*(.*)$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 		private static readonly Regex s_grantServerPermission = new Regex(@"\bGRANT\s+VIEW\s+(SERVER\s+STATE|ANY\s+DEFINITION)\s+TO\s+", RegexOptions.IgnoreCase);
 
 		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
@@ -246,8 +248,9 @@ namespace Connectivity.Core.Database
 		/// <summary>
 		/// The SQL Server dialect of the code's SQL text in its MariaDB form: the schema dbo is left
 		/// out (master.dbo.X is master.X, where the system views live), fn_my_permissions(null, 'server')
-		/// is the view master.fn_my_permissions, a batch "if [not] exists (...) BEGIN ... END" (one
-		/// statement a line) is a compound statement, and the server permissions VIEW SERVER STATE and
+		/// is the view master.fn_my_permissions, a batch "[use db] if [not] exists (...) BEGIN ... END" (one
+		/// statement a line, EXEC sp args being CALL sp(args)) is a compound statement (after USE db),
+		/// and the server permissions VIEW SERVER STATE and
 		/// VIEW ANY DEFINITION are MariaDB's PROCESS and SHOW VIEW on *.*.
 		/// </summary>
 		internal static string MapDialect(string commandText)
@@ -259,6 +262,13 @@ namespace Connectivity.Core.Database
 				string permission = match.Groups[1].Value.StartsWith("SERVER", StringComparison.OrdinalIgnoreCase) ? "PROCESS" : "SHOW VIEW";
 				return "GRANT " + permission + " ON *.* TO ";
 			});
+			string use = string.Empty;
+			Match useMatch = s_useDatabase.Match(text);
+			if (useMatch.Success)
+			{
+				use = "USE " + useMatch.Groups[1].Value + ";\n";
+				text = text.Substring(useMatch.Length);
+			}
 			Match block = s_ifExistsBlock.Match(text);
 			if (block.Success)
 			{
@@ -267,13 +277,16 @@ namespace Connectivity.Core.Database
 				foreach (string line in block.Groups[3].Value.Split('\n'))
 				{
 					string statement = line.Trim().TrimEnd(';');
+					Match exec = s_execProcedure.Match(statement);
+					if (exec.Success)
+						statement = "CALL " + exec.Groups[1].Value + "(" + exec.Groups[2].Value.Trim() + ")";
 					if (statement.Length > 0)
 						compound.Append(' ').Append(statement).Append(';');
 				}
 				compound.Append(" END IF; END");
 				text = compound.ToString();
 			}
-			return text;
+			return use + text;
 		}
 
 		private static void SetSqlMode(TransactionContext context, bool mssql)

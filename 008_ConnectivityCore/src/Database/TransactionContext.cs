@@ -73,7 +73,7 @@ namespace Connectivity.Core.Database
                 {
                     m_connection.Open();
                 }
-                catch (SqlException error)
+                catch (MySqlException error)
                 {
                     MySqlConnection.ClearPool((MySqlConnection)m_connection);
                     OnSqlException(error);
@@ -130,10 +130,12 @@ namespace Connectivity.Core.Database
         /// For Site users, login and access failures raise events instead of throwing. Other users
         /// get a CoreException, and unmapped errors are rethrown, which resets their stack trace.
         /// </summary>
-        public void OnSqlException(SqlException e)
+        public void OnSqlException(MySqlException e)
         {
+            int number = SqlServerErrorNumber(e);
+
             // site store does special error handling.		
-            if (e.Number == INVALID_LOGIN_SQL_CODE)
+            if (number == INVALID_LOGIN_SQL_CODE)
             {
                 switch (m_databaseUser)
                 {
@@ -153,9 +155,9 @@ namespace Connectivity.Core.Database
             // site store does speical error handling.
             if (m_databaseUser == DatabaseUser.Site)
             {
-                if (e.Number == INVALID_USER_SQL_CODE ||
-                    e.Number == INSUFFICIENT_PERMISSIONS ||
-                    e.Number == STOREDPROC_NOT_FOUND)
+                if (number == INVALID_USER_SQL_CODE ||
+                    number == INSUFFICIENT_PERMISSIONS ||
+                    number == STOREDPROC_NOT_FOUND)
                 {
                     OnSiteAccessDenied();
                     return;
@@ -164,13 +166,38 @@ namespace Connectivity.Core.Database
 
             // The server you're talking to is of the wrong version.
             // raise a common error.
-            if (e.Number == INCORRECT_DBVERSION ||
-                e.Number == TOO_MANY_BACKUPDEVICES)
+            if (number == INCORRECT_DBVERSION ||
+                number == TOO_MANY_BACKUPDEVICES)
             {
                 throw new CoreException(CoreErrCodes.DatabaseServerNotCompatible);
             }
 
             throw e;
+        }
+
+        /// <summary>
+        /// The SQL Server error number of a MariaDB error that OnSqlException tests for (a login
+        /// refused, a database unknown or not granted, a command not granted, a procedure missing),
+        /// else MariaDB's own number.
+        /// </summary>
+        internal static int SqlServerErrorNumber(MySqlException e)
+        {
+            switch (e.ErrorCode)
+            {
+                case MySqlErrorCode.AccessDenied:
+                    return INVALID_LOGIN_SQL_CODE;
+                case MySqlErrorCode.UnknownDatabase:
+                case MySqlErrorCode.DatabaseAccessDenied:
+                    return INVALID_USER_SQL_CODE;
+                case MySqlErrorCode.TableAccessDenied:
+                case MySqlErrorCode.ColumnAccessDenied:
+                case MySqlErrorCode.PrecedureAccessDenied:
+                    return INSUFFICIENT_PERMISSIONS;
+                case MySqlErrorCode.StoredProcedureDoesNotExist:
+                    return STOREDPROC_NOT_FOUND;
+                default:
+                    return e.Number;
+            }
         }
 
         internal void OnSiteAccessDenied()
