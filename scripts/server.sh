@@ -14,5 +14,8 @@ if [ -z "$BACKEND_NO_BUILD" ]; then
   done
 fi
 scripts/db.sh
+# The site reaches the database through connectivity.core/database/server in its web.config.
+grep -q "value=\"127.0.0.1,${BACKEND_DB_PORT:-3330}\"" "$SITE/web.config" || \
+  echo "warning: $SITE/web.config names another database port than ${BACKEND_DB_PORT:-3330}" >&2
 echo "Base URL: http://127.0.0.1:$PORT/AutodeskDM/Services/"
 exec mono stubs/WebHost/bin/Debug/WebHost.exe --site "$SITE" --port "$PORT"
