@@ -37,6 +37,10 @@ namespace InventorHost
             try
             {
                 m_out.WriteLine("dialog: " + dialog.Text);
+                // A message box draws its text itself (Mono keeps it in a private field).
+                System.Reflection.FieldInfo text = dialog.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+                if (text != null)
+                    m_out.WriteLine("  " + text.GetValue(dialog));
                 Print(dialog, "  ");
                 string line = m_in.ReadLine();
                 if (line == null)
