@@ -127,6 +127,10 @@ namespace Autodesk.AutoCAD.LayerManager
 
     protected override bool Commit(CurrencyManager dataSource, int rowNum)
     {
+      // Mono's grid ends the edit when a row is selected; the grid holds IgnoreEndEdit around
+      // such selects, so the edit goes on, as on Windows.
+      if (DataGrid != null && DataGrid.IgnoreEndEdit)
+        return true;
       // rowBeingEdited_ is cleared before the write, so a setter that throws still leaves the
       // column out of edit mode.
       if (RowBeingEdited == rowNum && rowNum != -1)

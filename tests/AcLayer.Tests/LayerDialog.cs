@@ -4,6 +4,7 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Threading;
 using System.Windows.Forms;
 using AutoCADHost;
 using Autodesk.AutoCAD.DatabaseServices;
@@ -49,7 +50,7 @@ namespace AcLayer.Tests
 			// work (status texts, menu states) has been done.
 			HashSet<Form> seen = new HashSet<Form>();
 			int ticks = 0;
-			Timer timer = new Timer { Interval = 50 };
+			System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 50 };
 			timer.Tick += (s, e) =>
 			{
 				// A dialog nothing answers would wait for ever: after a while everything is cancelled.
@@ -71,6 +72,9 @@ namespace AcLayer.Tests
 			TextWriter oldOut = HostConsole.Out;
 			bool oldEcho = HostConsole.Echo, oldDialogs = HostConsole.DialogsFromConsole;
 			StringWriter output = new StringWriter();
+			// An exception in an event of the forms is a failure (Mono would otherwise close every form).
+			ThreadExceptionEventHandler thrown = (s, e) => { errors.Add(e.Exception); };
+			Application.ThreadException += thrown;
 			timer.Start();
 			try
 			{
@@ -88,6 +92,7 @@ namespace AcLayer.Tests
 			finally
 			{
 				timer.Stop();
+				Application.ThreadException -= thrown;
 				HostConsole.In = oldIn;
 				HostConsole.Out = oldOut;
 				HostConsole.Echo = oldEcho;
@@ -101,7 +106,7 @@ namespace AcLayer.Tests
 		static void CloseAll()
 		{
 			foreach (Form f in Application.OpenForms.Cast<Form>().Reverse().ToList())
-				f.BeginInvoke((Action)(() => { f.DialogResult = DialogResult.Cancel; f.Close(); }));
+				f.BeginInvoke((Action)(() => f.DialogResult = DialogResult.Cancel));
 		}
 
 		const BindingFlags All = BindingFlags.Instance | BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.FlattenHierarchy;
@@ -185,6 +190,25 @@ namespace AcLayer.Tests
 			{
 				LayerTable table = (LayerTable)t.GetObject(db.LayerTableId, OpenMode.ForRead);
 				return table.Has(name) ? (LayerTableRecord)t.GetObject(table[name], OpenMode.ForRead) : null;
+			}
+		}
+
+		public static DBObject Open(ObjectId id)
+		{
+			using (Transaction t = id.Database.TransactionManager.StartTransaction())
+				return t.GetObject(id, OpenMode.ForRead);
+		}
+
+		public static void AddLinetype(Database db, string name)
+		{
+			using (Transaction t = db.TransactionManager.StartTransaction())
+			{
+				LinetypeTable table = (LinetypeTable)t.GetObject(db.LinetypeTableId, OpenMode.ForWrite);
+				LinetypeTableRecord lt = new LinetypeTableRecord();
+				lt.Name = name;
+				table.Add(lt);
+				t.AddNewlyCreatedDBObject(lt, true);
+				t.Commit();
 			}
 		}
 

@@ -107,5 +107,46 @@ namespace AcLayer.Tests
 			Assert.Equal("A frozen, deleted or external-reference layer cannot be made current.", refused);
 			Assert.Contains("*Doors on", output);
 		}
+
+		[Fact]
+		public void PropertiesChangeThroughTheGridAndTheHostPickers()
+		{
+			string refused = null;
+			// A drawing with named plot styles (PlotStyleMode off), where layers take plot style names.
+			Run(Setup, db => { AddLinetype(db, "DASHED"); db.PlotStyleMode = false; }, "",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					ClickCell(grid, Row(grid, "Windows"), Column(grid, "IsOn"));
+					ClickCell(grid, Row(grid, "Windows"), Column(grid, "IsFrozen"));
+					ClickCell(grid, Row(grid, "Doors"), Column(grid, "IsLocked"));
+					ClickCell(grid, Row(grid, "Doors"), Column(grid, "IsPlottable"));
+					ClickCell(grid, Row(grid, "0"), Column(grid, "IsFrozen"));
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "Color"));
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "LinetypeName"));
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "LineWeight"));
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "PlotStyleName"));
+					Click(f, "ID_MENUITEM_LISTCTX_CHANGEDESCRIPTION_Click");
+					Type(grid, "Description", "Outer walls");
+					Press(f, "btnOK_");
+				}),
+				On("MessageBoxForm", box => refused = Answer(box, DialogResult.OK)),
+				On("PickerForm", p => Pick(p, "1")),
+				On("PickerForm", p => Pick(p, "DASHED")),
+				On("PickerForm", p => Pick(p, "LineWeight050")),
+				On("PickerForm", p => Pick(p, "Style1")));
+			Assert.Equal("The current layer cannot be frozen.", refused);
+			Assert.True(Layer("Windows").IsOff);
+			Assert.True(Layer("Windows").IsFrozen);
+			Assert.True(Layer("Doors").IsLocked);
+			Assert.False(Layer("Doors").IsPlottable);
+			Assert.False(Layer("0").IsFrozen);
+			LayerTableRecord walls = Layer("Walls");
+			Assert.Equal("1", walls.Color.ToString());
+			Assert.Equal("DASHED", ((LinetypeTableRecord)Open(walls.LinetypeObjectId)).Name);
+			Assert.Equal(LineWeight.LineWeight050, walls.LineWeight);
+			Assert.Equal("Style1", walls.PlotStyleName);
+			Assert.Equal("Outer walls", walls.Description);
+		}
 	}
 }
