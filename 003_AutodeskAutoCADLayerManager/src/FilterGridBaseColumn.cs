@@ -73,8 +73,8 @@ namespace Autodesk.AutoCAD.LayerManager
 		{
 			Editor.Hide();
 			// The row is written only when the value actually changed, as compared by
-			// TriState.Equals.
-			if (!TriState.Equals(ProposedValue, CurrentValue))
+			// TriState.Equals. Mono's grid also ends edits on a row the list has not got.
+			if (rowNum < dataSource.Count && !TriState.Equals(ProposedValue, CurrentValue))
 			{
 				this.SetColumnValueAtRow(dataSource, rowNum, this.ProposedValue);
 			}
@@ -204,8 +204,9 @@ namespace Autodesk.AutoCAD.LayerManager
 			{
 				value.Controls.Add(Editor);
 			}
-			// This column's position is cached here.
-			myIndex = ((BaseGrid)value).TableStyle.GridColumnStyles.IndexOf(this);
+			// This column's position is cached here (Mono also calls this with no grid yet).
+			if (value != null)
+				myIndex = ((BaseGrid)value).TableStyle.GridColumnStyles.IndexOf(this);
 		}
 
 		protected override void ConcedeFocus()

@@ -233,6 +233,10 @@ namespace Autodesk.AutoCAD.LayerManager
 
       g.FillRectangle(backBrush, bounds);
       bounds.Inflate(-1, -1);
+      // Mono's grid can paint during a list reset, before it knows the list got shorter; a row
+      // the list no longer has stays blank.
+      if (rowNum >= source.Count)
+        return;
 
       if (grid.Focused)
       {

@@ -148,5 +148,44 @@ namespace AcLayer.Tests
 			Assert.Equal("Style1", walls.PlotStyleName);
 			Assert.Equal("Outer walls", walls.Description);
 		}
+
+		[Fact]
+		public void FiltersShowTheirLayersAndAreKeptInTheDrawing()
+		{
+			string[] byName = null, inverted = null, grouped = null;
+			Run("14\n\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					Click(f, "ID_MENUITEM_TREECTX_NEWFILTER_Click");
+					byName = Rows(grid);
+					((CheckBox)Get(f, "checkBoxInvert_")).Checked = true;
+					inverted = Rows(grid);
+					((CheckBox)Get(f, "checkBoxInvert_")).Checked = false;
+					ToolBar tree = (ToolBar)Get(f, "tbTree_");
+					Call(f, "OnToolbarButtonClick", tree, new ToolBarButtonClickEventArgs((ToolBarButton)Get(f, "tbbtnNewGroup_")));
+					Click(f, "ID_MENUITEM_TREECTX_SELECTLAYERS_ADD_Click");
+					grouped = Rows(grid);
+					((CheckBox)Get(f, "checkBoxApplyToToolbars_")).Checked = true;
+					Press(f, "btnOK_");
+				}),
+				On("FilterEditor", fe =>
+				{
+					DataGrid filter = Grid(fe, "gridFilter_");
+					ClickCell(filter, 0, Column(filter, "Name"));
+					((DataGridTextBoxColumn)((DataGridTableStyle)Get(filter, "TableStyle")).GridColumnStyles["Name"]).TextBox.Text = "W*";
+					Press(fe, "btnOK_");
+				}));
+			Assert.Equal(new[] { "Walls", "Windows" }, byName);
+			Assert.Equal(new[] { "0", "Defpoints", "Doors" }, inverted);
+			Assert.Equal(new[] { "Walls" }, grouped);
+			Assert.True(Autodesk.AutoCAD.Internal.LayerUtilities.ApplyLayerFilterToToolbar);
+			Autodesk.AutoCAD.LayerManager.LayerFilterTree filters = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.LayerFilters;
+			Autodesk.AutoCAD.LayerManager.LayerFilter[] top = filters.Root.NestedFilters.Cast<Autodesk.AutoCAD.LayerManager.LayerFilter>().ToArray();
+			Assert.Equal("NAME==\"W*\"", top.Single(x => x.Name == "Properties Filter1").FilterExpression);
+			Autodesk.AutoCAD.LayerManager.LayerGroup group = (Autodesk.AutoCAD.LayerManager.LayerGroup)top.Single(x => x.Name == "Group Filter1");
+			Assert.Equal(new[] { Layer("Walls").ObjectId }, group.LayerIds.Cast<ObjectId>().ToArray());
+			Assert.Equal("Group Filter1", filters.Current.Name);
+		}
 	}
 }
