@@ -172,6 +172,17 @@ namespace AcLayer.Tests
 			Call(grid, "OnMouseUp", e);
 		}
 
+		// A left click on a column's header, through the grid's own mouse handlers (sorts by it).
+		public static void ClickHeader(DataGrid grid, string mappingName)
+		{
+			Rectangle r = grid.GetCellBounds(0, Column(grid, mappingName));
+			int x = r.X + r.Width / 2, y = r.Y - 1;
+			while (y > 0 && grid.HitTest(x, y).Type != DataGrid.HitTestType.ColumnHeader) y--;
+			MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, x, y, 0);
+			Call(grid, "OnMouseDown", e);
+			Call(grid, "OnMouseUp", e);
+		}
+
 		// Selects the row (its status cell), as a click there does.
 		public static void Select(DataGrid grid, string layer) { ClickCell(grid, Row(grid, layer), 0); }
 

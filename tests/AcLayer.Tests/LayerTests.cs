@@ -187,5 +187,87 @@ namespace AcLayer.Tests
 			Assert.Equal(new[] { Layer("Walls").ObjectId }, group.LayerIds.Cast<ObjectId>().ToArray());
 			Assert.Equal("Group Filter1", filters.Current.Name);
 		}
+
+		[Fact]
+		public void HeaderClicksSortTheListAndTheOrderIsKeptForTheNextRun()
+		{
+			string[] byName = null, byOn = null, reopened = null;
+			Run(Setup + "LAYERSET\nDoors\nOff\n", "layer\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					ClickHeader(grid, "Name");
+					byName = Rows(grid);
+					ClickHeader(grid, "IsOn");
+					byOn = Rows(grid);
+					ClickHeader(grid, "Name");
+					Press(f, "btnOK_");
+				}),
+				On("MainForm", f =>
+				{
+					reopened = Rows(Grid(f));
+					Press(f, "btnCancel_");
+				}));
+			Assert.Equal(new[] { "Windows", "Walls", "Doors", "Defpoints", "0" }, byName);
+			Assert.Equal("Doors", byOn[0]);
+			Assert.Equal(new[] { "0", "Defpoints", "Doors", "Walls", "Windows" }, reopened);
+		}
+
+		[Fact]
+		public void LayerStatesAreSavedAndRestoredThroughTheHostDialogs()
+		{
+			string[] offAfterRestore = null;
+			string output = Run("LAYERS\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "IsOn"));
+					Click(f, "ID_MENUITEM_LISTCTX_SAVELAYERSTATES_Click");
+					ClickCell(grid, Row(grid, "Walls"), Column(grid, "IsOn"));
+					ClickCell(grid, Row(grid, "Doors"), Column(grid, "IsOn"));
+					Click(f, "ID_MENUITEM_LISTCTX_LAYERSTATEMANAGER_Click");
+					offAfterRestore = Rows(grid).Where(n => !(bool)Get(((CurrencyManager)Get(grid, "ListManager")).List[Row(grid, n)], "IsOn")).ToArray();
+					Press(f, "btnOK_");
+				}),
+				On("LayerStateForm", s =>
+				{
+					s.Controls.Find("name", false)[0].Text = "Walls off";
+					s.DialogResult = DialogResult.OK;
+				}),
+				On("LayerStateForm", s =>
+				{
+					((ListBox)s.Controls.Find("list", false)[0]).SelectedItem = "Walls off";
+					((Button)s.Controls.Find("restore", false)[0]).PerformClick();
+				}));
+			Assert.Equal(new[] { "Walls" }, offAfterRestore);
+			Assert.Contains(" Walls off thawed", output);
+			Assert.Contains(" Doors on thawed", output);
+		}
+
+		[Fact]
+		public void DialogSettingsAreKeptThroughTheHostConfiguration()
+		{
+			int width = 0;
+			bool usage = false, tree = true;
+			Run("layer\n",
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					((DataGridTableStyle)Get(grid, "TableStyle")).GridColumnStyles["Name"].Width = 222;
+					((CheckBox)Get(f, "checkBoxLayerUsage_")).Checked = true;
+					Click(f, "ID_MENUITEM_LISTCTX_SHOWFILTERTREE_Click");
+					Press(f, "btnOK_");
+				}),
+				On("MainForm", f =>
+				{
+					width = ((DataGridTableStyle)Get(Grid(f), "TableStyle")).GridColumnStyles["Name"].Width;
+					usage = ((CheckBox)Get(f, "checkBoxLayerUsage_")).Checked;
+					tree = (bool)Get(f, "showFilterTree_");
+					Press(f, "btnCancel_");
+				}));
+			Assert.Equal(222, width);
+			Assert.True(usage);
+			Assert.False(tree);
+		}
 	}
 }
