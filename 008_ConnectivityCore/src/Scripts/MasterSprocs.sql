@@ -17,25 +17,25 @@ END$$
 
 CREATE OR REPLACE PROCEDURE GetUserById(IN p_UserId BIGINT)
 BEGIN
-  SELECT UserGroupId, SystemName, Name, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
+  SELECT UserGroupId, Name, SystemName, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
     FROM UserGroup WHERE IsGroup = 0 AND UserGroupId = p_UserId;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetUserByName(IN p_UserName VARCHAR(255))
 BEGIN
-  SELECT UserGroupId, SystemName, Name, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
+  SELECT UserGroupId, Name, SystemName, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
     FROM UserGroup WHERE IsGroup = 0 AND Name = p_UserName;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetUserBySystemName(IN p_SystemName VARCHAR(255))
 BEGIN
-  SELECT UserGroupId, SystemName, Name, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
+  SELECT UserGroupId, Name, SystemName, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
     FROM UserGroup WHERE IsGroup = 0 AND SystemName = p_SystemName;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetAllUsers()
 BEGIN
-  SELECT UserGroupId, SystemName, Name, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
+  SELECT UserGroupId, Name, SystemName, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
     FROM UserGroup WHERE IsGroup = 0 ORDER BY Name;
 END$$
 
@@ -46,7 +46,7 @@ END$$
 
 CREATE OR REPLACE PROCEDURE GetUsersByPermission(IN p_PermissionId BIGINT)
 BEGIN
-  SELECT u.UserGroupId, u.SystemName, u.Name, u.PasswordHash, u.Salt, u.UserType, u.Active, u.FirstName, u.LastName,
+  SELECT u.UserGroupId, u.Name, u.SystemName, u.PasswordHash, u.Salt, u.UserType, u.Active, u.FirstName, u.LastName,
          u.CreateDate, u.CreateUserId, u.SuperUser, u.Email
     FROM UserGroup u
    WHERE u.IsGroup = 0 AND u.UserGroupId IN (
