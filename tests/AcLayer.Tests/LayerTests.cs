@@ -153,7 +153,7 @@ namespace AcLayer.Tests
 		public void FiltersShowTheirLayersAndAreKeptInTheDrawing()
 		{
 			string[] byName = null, inverted = null, grouped = null;
-			Run("14\n\n",
+			Run("ALL\n\n",
 				On("MainForm", f =>
 				{
 					DataGrid grid = Grid(f);
