@@ -57,7 +57,7 @@ namespace Connectivity.Services.Component
          public class Definition
          {
 
-            public   enum              StateEnum                                   { Voided = 0, InUse = 1 };
+            public   enum              StateEnum                                   { Voided = 0, InUse = 1, Void = Voided };
 			public      ComponentServiceProxy.PropDef ServerState{ get { return m_serverState;          } }
 
             internal Definition(ComponentServiceProxy.PropDef state)
@@ -164,7 +164,9 @@ namespace Connectivity.Services.Component
          { 
             SingleProperty = 0, 
             AllProperties = 1, 
-            AllPropertiesAndContent = 2 
+            AllPropertiesAndContent = 2,
+            All = AllProperties,
+            Content = AllPropertiesAndContent
          };
 			  /// <summary>
 			  /// Any server value other than the two named ones reads back as SingleProperty.
@@ -202,7 +204,13 @@ namespace Connectivity.Services.Component
                    Part            = 1,
                    Assembly        = 2,
                    Virtual         = 3,
-                   Standard        = 4
+                   Standard        = 4,
+                   StandardRef     = 5,
+                   Substitute      = 6,
+                   Reference       = 7,
+                   ContentCenter   = 8,
+                   OccurrenceComponent = 9,
+                   ComponentDefinition = 10
       };
 
       public long            Id              { get { return m_serverState.Id;		} }
@@ -212,8 +220,8 @@ namespace Connectivity.Services.Component
 
       public  ComponentType    Type            
       { 
-         get { return m_serverState.Typ;	} 
-         set { m_serverState.Typ = value;	} 
+         get { return (ComponentType)m_serverState.Typ;	} 
+         set { m_serverState.Typ = (ComponentServiceProxy.ComponentTyp)value;	} 
       }
 
       public string          UnitOfMeasure   { get { return m_serverState.BaseUofM;	} }

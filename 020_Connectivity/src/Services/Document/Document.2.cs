@@ -11,6 +11,8 @@ using Connectivity.Services.Document;
 using Connectivity.Proxies.Document;
 using Connectivity.Proxies.Security;
 using Connectivity.Proxies.Utils;
+using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
+using SecurityServiceProxy = Connectivity.Proxies.Security.SecurityServiceProxy;
 namespace Connectivity.Services.Document {
 	public class AccessPermission {
 		private SecurityServiceProxy.AccessPermis m_serverState;

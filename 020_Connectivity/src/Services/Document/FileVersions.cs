@@ -173,7 +173,7 @@ namespace Connectivity.Services.Document
 					// throw, because only its FilePaths member is checked.
 					if (filePaths.FilePaths != null)
 					{
-						foreach (FilePath each in filePaths.FilePaths)
+						foreach (Connectivity.Proxies.Document.DocumentServiceProxy.FilePath each in filePaths.FilePaths)
 						{
 							fileAssocss[index].Add (new Services.Document.FileVersion.Path (
 								Services.Document.FileVersion.Create (each.File, FileServices),

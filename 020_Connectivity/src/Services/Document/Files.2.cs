@@ -1,5 +1,6 @@
 using Connectivity.Proxies.Document;
 using Connectivity.Proxies.Utils;
+using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
 
 
 namespace Connectivity.Services.Document

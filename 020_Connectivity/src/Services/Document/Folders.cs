@@ -2,7 +2,6 @@ namespace Connectivity.Services.Document
 {
 	using System;
 	using System.Collections;
-    using File = Connectivity.Services.Document.File;
 	using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
 	using DocumentServiceMethods = Connectivity.Proxies.Document.DocumentServiceMethods;
 
