@@ -1,0 +1,41 @@
+using Xunit;
+
+using Connectivity.Core.Database;
+
+namespace Connectivity.Core.Tests
+{
+	/// <summary>
+	/// The SQL Server dialect of the code's SQL text in its MariaDB form (SqlAccess.MapDialect).
+	/// </summary>
+	public class DialectTests
+	{
+		[Fact]
+		public void SystemNamesLoseTheDboSchemaOnly()
+		{
+			// KnowledgeMasters.DoesDbExist and GetDatabaseUsers.
+			Assert.Equal("SELECT count(*) FROM master.sysdatabases WHERE name=@databaseName",
+				SqlAccess.MapDialect("SELECT count(*) FROM master.dbo.sysdatabases WHERE name=@databaseName"));
+			Assert.Equal("select name from sysusers where uid not in (select uid from sysobjects)",
+				SqlAccess.MapDialect("select name from dbo.sysusers where uid not in (select uid from [dbo].sysobjects)"));
+			Assert.Equal("SELECT mydbo.x, t.dbo_flag FROM t", SqlAccess.MapDialect("SELECT mydbo.x, t.dbo_flag FROM t"));
+			Assert.Equal("SELECT 1 FROM master.fn_my_permissions AS f1",
+				SqlAccess.MapDialect("SELECT 1 FROM fn_my_permissions(null, 'server') AS f1"));
+		}
+
+		[Fact]
+		public void IfExistsBlocksBecomeCompoundStatements()
+		{
+			// KnowledgeMasters.GrantSQLPermissions: one statement a line, the server permissions as MariaDB's.
+			Assert.Equal("BEGIN NOT ATOMIC IF EXISTS (select * from master.syslogins where loginname = 'kv' ) THEN " +
+				"GRANT PROCESS ON *.* TO [kv]; GRANT SHOW VIEW ON *.* TO [kv]; END IF; END",
+				SqlAccess.MapDialect("if exists (select * from master.dbo.syslogins where loginname = 'kv' )\r\n\tBEGIN\r\n\t\tGRANT VIEW SERVER STATE TO [kv]\r\n\t\tGRANT VIEW ANY DEFINITION TO [kv]\r\n\tEND"));
+			// DatabaseLocking.LegacyRevokeSiteAccess: in another database, EXEC as CALL.
+			Assert.Equal("USE [vault];\nBEGIN NOT ATOMIC IF EXISTS (select 1 from sysusers where name = 'site' ) THEN CALL sp_droprolemember('db_owner', 'site'); END IF; END",
+				SqlAccess.MapDialect("use [vault] if exists (select 1 from sysusers where name = 'site' )\r\n   BEGIN\r\n      EXEC sp_droprolemember 'db_owner', 'site'\r\n   END"));
+			Assert.StartsWith("BEGIN NOT ATOMIC IF NOT EXISTS (select 1) THEN",
+				SqlAccess.MapDialect("IF NOT EXISTS (select 1) BEGIN\n DELETE FROM t\nEND"));
+			// Other text passes as it is.
+			Assert.Equal("SELECT 1 WHERE EXISTS (SELECT 1)", SqlAccess.MapDialect("SELECT 1 WHERE EXISTS (SELECT 1)"));
+		}
+	}
+}
