@@ -288,6 +288,8 @@ namespace Autodesk.AutoCAD.LayerManager
 
     protected override void SetDataGridInColumn(System.Windows.Forms.DataGrid value)
     {
+      // Mono's column repaints (Invalidate) only through the grid the base call keeps.
+      base.SetDataGridInColumn(value);
       // Mono's column collection also calls this with no grid yet; the grid's own call follows.
       if (value == null)
         return;
