@@ -69,9 +69,9 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
-		public void DeleteMarksTheSelectedLayerAndRefusesLayerZero()
+		public void DeleteMarksTheSelectedLayerAndRefusesLayerZeroAndOneInUse()
 		{
-			string refused = null;
+			string refused = null, inUse = null;
 			string output = Run("LAYERS\n",
 				On("MainForm", f =>
 				{
@@ -80,10 +80,15 @@ namespace AcLayer.Tests
 					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
 					Select(grid, "0");
 					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
+					Select(grid, "Walls");
+					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
 					Press(f, "btnOK_");
 				}),
-				On("MessageBoxForm", box => refused = Answer(box, DialogResult.OK)));
+				On("MessageBoxForm", box => refused = Answer(box, DialogResult.OK)),
+				On("MessageBoxForm", box => inUse = Answer(box, DialogResult.OK)));
 			Assert.StartsWith("The selected layer was not deleted.", refused);
+			Assert.StartsWith("The selected layer was not deleted.", inUse);
+			Assert.Contains(" Walls on", output);
 			Assert.DoesNotContain(" Doors ", output);
 			Assert.Contains("*0 on", output);
 			Assert.Contains(" Windows on", output);
@@ -152,7 +157,7 @@ namespace AcLayer.Tests
 		[Fact]
 		public void FiltersShowTheirLayersAndAreKeptInTheDrawing()
 		{
-			string[] byName = null, inverted = null, grouped = null;
+			string[] byName = null, inverted = null, searched = null, grouped = null;
 			Run("ALL\n\n",
 				On("MainForm", f =>
 				{
@@ -162,6 +167,9 @@ namespace AcLayer.Tests
 					((CheckBox)Get(f, "checkBoxInvert_")).Checked = true;
 					inverted = Rows(grid);
 					((CheckBox)Get(f, "checkBoxInvert_")).Checked = false;
+					((TextBox)Get(f, "editQuickFilter_")).Text = "*s";
+					searched = Rows(grid);
+					((TextBox)Get(f, "editQuickFilter_")).Text = "";
 					ToolBar tree = (ToolBar)Get(f, "tbTree_");
 					Call(f, "OnToolbarButtonClick", tree, new ToolBarButtonClickEventArgs((ToolBarButton)Get(f, "tbbtnNewGroup_")));
 					Click(f, "ID_MENUITEM_TREECTX_SELECTLAYERS_ADD_Click");
@@ -178,6 +186,7 @@ namespace AcLayer.Tests
 				}));
 			Assert.Equal(new[] { "Walls", "Windows" }, byName);
 			Assert.Equal(new[] { "0", "Defpoints", "Doors" }, inverted);
+			Assert.Equal(new[] { "Walls", "Windows" }, searched);
 			Assert.Equal(new[] { "Walls" }, grouped);
 			Assert.True(Autodesk.AutoCAD.Internal.LayerUtilities.ApplyLayerFilterToToolbar);
 			Autodesk.AutoCAD.LayerManager.LayerFilterTree filters = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.LayerFilters;
@@ -248,11 +257,12 @@ namespace AcLayer.Tests
 		public void DialogSettingsAreKeptThroughTheHostConfiguration()
 		{
 			int width = 0;
-			bool usage = false, tree = true;
+			bool usage = false, treeBefore = false, tree = false;
 			Run("layer\n",
 				On("MainForm", f =>
 				{
 					DataGrid grid = Grid(f);
+					treeBefore = (bool)Get(f, "showFilterTree_");
 					((DataGridTableStyle)Get(grid, "TableStyle")).GridColumnStyles["Name"].Width = 222;
 					((CheckBox)Get(f, "checkBoxLayerUsage_")).Checked = true;
 					Click(f, "ID_MENUITEM_LISTCTX_SHOWFILTERTREE_Click");
@@ -267,7 +277,28 @@ namespace AcLayer.Tests
 				}));
 			Assert.Equal(222, width);
 			Assert.True(usage);
-			Assert.False(tree);
+			Assert.Equal(!treeBefore, tree);
+		}
+
+		[Fact]
+		public void CancelDropsTheChangesThatApplyHasNotKept()
+		{
+			bool applyOff = false;
+			string output = Run("LAYERS\n", On("MainForm", f =>
+			{
+				DataGrid grid = Grid(f);
+				ClickCell(grid, Row(grid, "Walls"), Column(grid, "IsOn"));
+				Press(f, "btnApply_");
+				applyOff = Layer("Walls").IsOff;
+				ClickCell(grid, Row(grid, "Doors"), Column(grid, "IsLocked"));
+				Click(f, "ID_MENUITEM_LISTCTX_NEWLAYER_Click");
+				Type(grid, "Name", "Stairs");
+				Press(f, "btnCancel_");
+			}));
+			Assert.True(applyOff);
+			Assert.Contains(" Walls off thawed", output);
+			Assert.Contains(" Doors on thawed unlocked", output);
+			Assert.DoesNotContain("Stairs", output.Substring(output.LastIndexOf("Command: LAYERS")));
 		}
 	}
 }
