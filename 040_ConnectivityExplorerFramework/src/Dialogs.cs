@@ -6,6 +6,8 @@ using System.Windows.Forms;
 
 namespace Connectivity.Explorer.Framework
 {
+	using Connectivity.Explorer.Document;
+
 	/// <summary>
 	/// Base of the explorer's dialogs: help through the application's help file (F1) and,
 	/// with PersistLocation, the dialog reopens where it was last closed.
@@ -235,77 +237,6 @@ namespace Connectivity.Explorer.Framework
 			}
 			info.Control.Visible = true;
 			m_title.Text = info.Title;
-		}
-	}
-
-	/// <summary>Things that can't be done, grouped by the object they concern.</summary>
-	public abstract class RestrictionGroup
-	{
-		[Flags]
-		public enum ListDisplayTypes
-		{
-			None = 0,
-			Name = 1,
-			FullPath = 2,
-			Warning = 4
-		}
-
-		private readonly ArrayList m_codes = new ArrayList();
-		private readonly ArrayList m_details = new ArrayList();
-
-		protected RestrictionGroup(string restrictedEntity, ListDisplayTypes displayTypes)
-		{
-			RestrictedEntity = restrictedEntity;
-			DisplayTypes = displayTypes;
-		}
-
-		protected RestrictionGroup(string restrictedEntity, int displayTypes)
-			: this(restrictedEntity, (ListDisplayTypes)displayTypes)
-		{
-		}
-
-		public string RestrictedEntity { get; private set; }
-		public ListDisplayTypes DisplayTypes { get; private set; }
-
-		public void AddRestriction(object code, string detail)
-		{
-			m_codes.Add(code);
-			m_details.Add(detail);
-		}
-
-		public int Count
-		{
-			get { return m_codes.Count; }
-		}
-
-		/// <summary>The object the restrictions concern (its name or path).</summary>
-		public virtual object GetRestrictedObject()
-		{
-			return RestrictedEntity;
-		}
-
-		protected abstract string GetRestrictionMessage(object code);
-
-		/// <summary>The restrictions as lines of text.</summary>
-		public string[] GetMessages()
-		{
-			string[] lines = new string[m_codes.Count];
-			for (int i = 0; i < m_codes.Count; i++)
-			{
-				string detail = m_details[i] as string;
-				lines[i] = GetRestrictionMessage(m_codes[i]) + (string.IsNullOrEmpty(detail) ? string.Empty : " (" + detail + ")");
-			}
-			return lines;
-		}
-
-		public string DisplayName
-		{
-			get
-			{
-				if ((DisplayTypes & ListDisplayTypes.FullPath) != 0 || RestrictedEntity == null)
-					return RestrictedEntity;
-				return System.IO.Path.GetFileName(RestrictedEntity);
-			}
 		}
 	}
 
@@ -573,4 +504,80 @@ namespace Connectivity.Explorer.Framework
 			m_criteria.Items.RemoveAt(index);
 		}
 	}
+}
+
+namespace Connectivity.Explorer.Document
+{
+	/// <summary>Things that can't be done, grouped by the object they concern.</summary>
+	/// <remarks>Kept with the framework (namespace of the document commands), as RestrictionsDialog shows it.</remarks>
+	public abstract class RestrictionGroup
+	{
+		[Flags]
+		public enum ListDisplayTypes
+		{
+			None = 0,
+			Name = 1,
+			FullPath = 2,
+			Warning = 4
+		}
+
+		private readonly ArrayList m_codes = new ArrayList();
+		private readonly ArrayList m_details = new ArrayList();
+
+		protected RestrictionGroup(string restrictedEntity, ListDisplayTypes displayTypes)
+		{
+			RestrictedEntity = restrictedEntity;
+			DisplayTypes = displayTypes;
+		}
+
+		protected RestrictionGroup(string restrictedEntity, int displayTypes)
+			: this(restrictedEntity, (ListDisplayTypes)displayTypes)
+		{
+		}
+
+		public string RestrictedEntity { get; private set; }
+		public ListDisplayTypes DisplayTypes { get; private set; }
+
+		public void AddRestriction(object code, string detail)
+		{
+			m_codes.Add(code);
+			m_details.Add(detail);
+		}
+
+		public int Count
+		{
+			get { return m_codes.Count; }
+		}
+
+		/// <summary>The object the restrictions concern (its name or path).</summary>
+		public virtual object GetRestrictedObject()
+		{
+			return RestrictedEntity;
+		}
+
+		protected abstract string GetRestrictionMessage(object code);
+
+		/// <summary>The restrictions as lines of text.</summary>
+		public string[] GetMessages()
+		{
+			string[] lines = new string[m_codes.Count];
+			for (int i = 0; i < m_codes.Count; i++)
+			{
+				string detail = m_details[i] as string;
+				lines[i] = GetRestrictionMessage(m_codes[i]) + (string.IsNullOrEmpty(detail) ? string.Empty : " (" + detail + ")");
+			}
+			return lines;
+		}
+
+		public string DisplayName
+		{
+			get
+			{
+				if ((DisplayTypes & ListDisplayTypes.FullPath) != 0 || RestrictedEntity == null)
+					return RestrictedEntity;
+				return System.IO.Path.GetFileName(RestrictedEntity);
+			}
+		}
+	}
+
 }

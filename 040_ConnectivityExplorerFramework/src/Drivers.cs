@@ -448,6 +448,11 @@ namespace Connectivity.Explorer.Framework
 			SetSelection(new List<TreeListNode>(new TreeListNode[] { node }), callback);
 		}
 
+		public void SetSelection(List<TreeListNode> nodes)
+		{
+			SetSelection(nodes, null);
+		}
+
 		public void SetSelection(List<TreeListNode> nodes, SetSelectionCallback callback)
 		{
 			List<TreeListNode> shown = nodes.FindAll(n => n != null);
