@@ -37,6 +37,8 @@ namespace Connectivity.AutoCAD.Forms
 
             foreach ( TreeNode tNode in tnCollection)
             {
+                if ( tNode.Checked )
+                    arrayList.Add( tNode.Tag );
                 GetSelectedItems( tNode.Nodes, arrayList );
             }
         }
@@ -128,8 +130,17 @@ namespace Connectivity.AutoCAD.Forms
 
             Marshal.StructureToPtr( tvi, lParam, false );
 
-            // Send message
-            SendMessage( treeView.Handle, TVM_SETITEM, IntPtr.Zero, lParam );
+            // Send message; without user32 (off Windows) the check box stays.
+            try
+            {
+                SendMessage( treeView.Handle, TVM_SETITEM, IntPtr.Zero, lParam );
+            }
+            catch ( DllNotFoundException )
+            {
+            }
+            catch ( EntryPointNotFoundException )
+            {
+            }
 
             Marshal.FreeHGlobal( lParam );
         }

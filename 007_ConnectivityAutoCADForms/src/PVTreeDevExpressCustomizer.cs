@@ -1,16 +1,6 @@
 using TreeList = DevExpress.XtraTreeList.TreeList;
-using TreeListColumn = DevExpress.XtraTreeList.Columns.TreeListColumn;
-using TreeListFilterOptions = DevExpress.XtraTreeList.TreeListFilterOptions;
-using TreeListNode = DevExpress.XtraTreeList.Nodes.TreeListNode;
-using BitmapCreator = Connectivity.Explorer.Framework.BitmapCreator;
-using Tooltips = Connectivity.Common.UserTooltipText;
 using TreeDevExpressCustomizer = Connectivity.Explorer.Framework.TreeDevExpressCustomizer;
 using Capability = Connectivity.Explorer.Framework.Capability;
-using Util = Connectivity.Explorer.Framework.Util;
-using Column = Connectivity.Explorer.Framework.Column;
-using Component = Connectivity.Services.Component;
-using Vault = Connectivity.Services.Vault;
-using VaultInfo = Connectivity.Services.VaultInfo;
 using Connectivity.Common.Vault;
 using Connectivity.Explorer.Framework;
 

@@ -1,22 +1,6 @@
 using TreeList = DevExpress.XtraTreeList.TreeList;
-using TreeListNode = DevExpress.XtraTreeList.Nodes.TreeListNode;
-using UserEventArgs = Connectivity.Explorer.Framework.UserEventArgs;
-using AcetateHint = Connectivity.Explorer.Framework.AcetateHint;
 using BaseDevExpressCustomizer = Connectivity.Explorer.Framework.BaseDevExpressCustomizer;
-using DummyNode = Connectivity.Explorer.Framework.DummyNode;
-using HourglassManager = Connectivity.Explorer.Framework.HourglassManager;
-using TreeDevExpressCustomizer = Connectivity.Explorer.Framework.TreeDevExpressCustomizer;
 using TreeListDriver = Connectivity.Explorer.Framework.TreeListDriver;
-using TreeListTraverser = Connectivity.Explorer.Framework.TreeListTraverser;
-using TreeListColumn = DevExpress.XtraTreeList.Columns.TreeListColumn;
-using ColumnCollection = Connectivity.Explorer.Framework.ColumnCollection;
-using Capability = Connectivity.Explorer.Framework.Capability;
-using Column = Connectivity.Explorer.Framework.Column;
-using Debug = System.Diagnostics.Debug;
-using AcetateHintManager = Connectivity.Explorer.Framework.AcetateHintManager;
-using SelectModeTraverser = Connectivity.Explorer.Framework.SelectModeTraverser;
-using SelectMode = Connectivity.Explorer.Framework.SelectMode;
-using Drawing = System.Drawing;
 
 namespace Connectivity.AutoCAD.Forms
 {

@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using Connectivity.Explorer.Framework;
 using Connectivity.Explorer.Component;
 using Connectivity.Services.Component;
-using DevExpress.Data.Filtering;
 using Connectivity.Common;
-using Connectivity.Explorer.Component.CompUtilities;
 
 using DevExpress.XtraTreeList.Nodes;
 using DevExpress.XtraTreeList;
@@ -19,7 +17,6 @@ using DevExpress.XtraGrid.Columns;
 using System.Windows;
 using System.Drawing;
 
-using ResourceUtil = Connectivity.Explorer.Component.CompUtilities.ResourceUtil;
 
 
 namespace Connectivity.AutoCAD.Forms
@@ -85,7 +82,7 @@ namespace Connectivity.AutoCAD.Forms
             m_productComponentPropertyProvider = new PVProductComponentPropertyProvider(SERVICE_NAME);
 
             m_gridDriver = new GridDriver(m_propertyGridControl, SERVICE_NAME);
-            m_gridDriver.EmptyGridMessage = ResourceUtil.GetString("ProductViewEmptyGridMessage");
+            m_gridDriver.EmptyGridMessage = CompUtilities.ResourceUtil.GetString("ProductViewEmptyGridMessage");
             m_gridDriver.EnableExplorerObjectMenus = false;
             m_gridDriver.SetContext(m_productComponentPropertyProvider, null, true);
             
@@ -222,7 +219,7 @@ namespace Connectivity.AutoCAD.Forms
 
             if (refresh)
             {
-                PropertyProvider compCtxProvider = new PVProductComponentPropertyProvider(ResourceUtil.GetString("allComponentFields"));
+                PropertyProvider compCtxProvider = new PVProductComponentPropertyProvider(CompUtilities.ResourceUtil.GetString("allComponentFields"));
                 m_treeListDriver.SetContext(compCtxProvider, null, true);
                 try
                 {
@@ -231,7 +228,7 @@ namespace Connectivity.AutoCAD.Forms
                 catch (Exception)
                 {
                 }
-                m_treeListDriver.EmptyGridMessage = ResourceUtil.GetString("ProductViewEmptyGridMessage");
+                m_treeListDriver.EmptyGridMessage = CompUtilities.ResourceUtil.GetString("ProductViewEmptyGridMessage");
 
  
                 if (m_dataModel != null)
@@ -323,7 +320,7 @@ namespace Connectivity.AutoCAD.Forms
             m_focusedComponent.GetNeededProperties(allDefs, null, propertyIDs, propertyDefIDs, true);
 
             // get the properties from the database and attach them to the component.
-            ArrayList items = Components.GetProperties((long[])propertyIDs.ToArray(typeof(long)),
+            ArrayList items = Connectivity.Explorer.Component.Components.GetProperties((long[])propertyIDs.ToArray(typeof(long)),
                                                         (long[])propertyDefIDs.ToArray(typeof(long)));
             foreach (Connectivity.Services.Component.Component.Property.Item item in items)
             {

@@ -9,7 +9,7 @@ using Connectivity.Common;//for CommonDialog
 
 namespace Connectivity.AutoCAD.Forms
 {
-    public partial class ProductViewDlg : CommonDialog
+    public partial class ProductViewDlg : Connectivity.Common.CommonDialog
     {
         private TreeList productViewList;
         private DevExpress.XtraGrid.GridControl propertyGridControl;

@@ -39,8 +39,18 @@ namespace Connectivity.AutoCAD.Forms
         public static void FixFPU()
         {
             // Only the invalid-operation bit is changed. It is set, which masks that exception,
-            // and the other exception masks keep their current state.
-            _controlfp(_MCW_EM, _EM_INVALID);
+            // and the other exception masks keep their current state. Without the C runtime
+            // library (off Windows) the state is left as it is.
+            try
+            {
+                _controlfp(_MCW_EM, _EM_INVALID);
+            }
+            catch (System.DllNotFoundException)
+            {
+            }
+            catch (System.EntryPointNotFoundException)
+            {
+            }
         }
 	}
 }

@@ -106,7 +106,7 @@ namespace Connectivity.Explorer.Component
 		public bool init() 
 		{
 			// start the extractor service if it hasn't already been started
-			Connectivity.BOM.BOMBuilderTools.BomExtractorUtils.StartExtractor();
+			BomExtractorUtils.StartExtractor();
 
 			m_bGenerateDwfs = ProductAddFilesDialogOptions.CreateDwfs;
 			m_bApplyToAllFiles = ProductAddFilesDialogOptions.ApplyToAll;
@@ -118,7 +118,7 @@ namespace Connectivity.Explorer.Component
 
 			if ( m_bExtractBom )
 			{
-				Connectivity.Services.Document.Folder templateFolder = Connectivity.BOM.BOMBuilderTools.BomExtractorUtils.GetTemplateFolder();
+				Connectivity.Services.Document.Folder templateFolder = BomExtractorUtils.GetTemplateFolder();
 				if ( templateFolder == null )
 				{
 					// it's been deleted, prompt the user and set the bom extraction flag to false
@@ -131,7 +131,7 @@ namespace Connectivity.Explorer.Component
 				else
 				{
 					// go and find the correct template
-					IExtractionTemplate[] templates = Connectivity.BOM.BOMBuilderTools.BomExtractorUtils.GetAvailableTemplates();
+					IExtractionTemplate[] templates = BomExtractorUtils.GetAvailableTemplates();
 					if ( templates != null )
 					{
 						foreach ( IExtractionTemplate template in templates )

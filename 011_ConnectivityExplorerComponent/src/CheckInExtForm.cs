@@ -8,7 +8,6 @@ namespace Connectivity.Explorer.Component
 	using Connectivity.Explorer.Framework;
 	using Connectivity.Services.Document;
 	using Connectivity.Explorer.Document;
-	using AdminExplorer = Connectivity.Explorer.Admin;
 	using Connectivity.Services.Component;
 	using DocExplorer = Connectivity.Explorer.Document;
 	using Connectivity.BOM.BOMInterfaces;
@@ -419,7 +418,7 @@ namespace Connectivity.Explorer.Component
 						}
 						else
 						{
-							item.FileVersion.BOMData = new BOMData( info.BomProxy, (Files)null );
+							item.FileVersion.BOMData = new BOMData( info.BomProxy, (Connectivity.Services.Document.Files)null );
 						}
 						newSelectedFiles.Add( item );
 					}
@@ -546,7 +545,7 @@ namespace Connectivity.Explorer.Component
 					fileVersions[index++] = item.FileVersion;
 				}
 
-				ArrayList[] associations = FileVersions.GetDependencyAssociations( fileVersions, Connectivity.Services.Document.FileVersion.DependencyRelationEnum.Children, false, true, Connectivity.Services.Document.File.Attributes.Hidden );
+				ArrayList[] associations = Connectivity.Explorer.Document.FileVersions.GetDependencyAssociations( fileVersions, Connectivity.Services.Document.FileVersion.DependencyRelationEnum.Children, false, true, Connectivity.Services.Document.File.Attributes.Hidden );
 				for( index = 0; index < associations.Length; index++ )
 				{
 					ArrayList dependencies = associations[index];

@@ -2,7 +2,6 @@ using System.Text;
 using System.Drawing;
 using System.Windows.Forms;
 using Connectivity.Explorer.Document;
-using Connectivity.Explorer.ObjectModel;
 using Proxy = Connectivity.Services.Document;
 
 namespace Connectivity.Explorer.Component

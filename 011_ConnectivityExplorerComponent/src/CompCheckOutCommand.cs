@@ -67,7 +67,7 @@ namespace Connectivity.Explorer.Component
             IGetDependencies dep = new ComponentGetDependencies(components);
 
             CheckOutCommand.CheckOutDataModel dataModel = new CheckOutCommand.CheckOutDataModel(
-                dep, commonFolder, false, !KnowledgeVaults.GetEnforceWorkingFolder());
+                dep, commonFolder, false, !Connectivity.Explorer.Document.KnowledgeVaults.GetEnforceWorkingFolder());
 
             // The data model's lists are read only after the check-out has run.
             CheckOutCommand.DoCheckOut(dataModel);

@@ -13,7 +13,7 @@ using Connectivity.Services.Document;
 // Nav Services
 using Connectivity.Services.Component;
 
-using Connectivity.Explorer.Document.Utilities;
+using ResourceUtil = Connectivity.Explorer.Document.Utilities.ResourceUtil;
 using Connectivity.Explorer.Document;
 using Connectivity.Common;
 

@@ -6,8 +6,6 @@ using Connectivity.Services.Document;
 using Connectivity.Services.Component;
 using Connectivity.Explorer.Document;
 using Connectivity.Common;
-using Connectivity.Explorer.Document.Utilities;
-using Connectivity.Explorer.Admin;
 #endregion using
 namespace Connectivity.Explorer.Component
 {

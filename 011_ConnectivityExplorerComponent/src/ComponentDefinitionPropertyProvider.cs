@@ -8,7 +8,6 @@ using Connectivity.Proxies.Component;
 using Connectivity.Services.Document;
 using Connectivity.Services.Component;
 using Connectivity.Explorer.Document;
-using Connectivity.Explorer.Admin;
 
 namespace Connectivity.Explorer.Component
 {

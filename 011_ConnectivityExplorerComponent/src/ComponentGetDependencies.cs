@@ -98,7 +98,7 @@ namespace Connectivity.Explorer.Component
                 foreach (ProductComponent pc in m_components)
                     ids[i++] = pc.FileVersionId;
 
-                ArrayList fvs = FileVersions.GetFileVersionsByIDs(ids);
+                ArrayList fvs = Connectivity.Explorer.Document.FileVersions.GetFileVersionsByIDs(ids);
                 foreach (FileVersion fileVersion in fvs)
                 {
                     foreach (Folder fileParentFolder in fileVersion.File.ParentFolders)
@@ -136,7 +136,7 @@ namespace Connectivity.Explorer.Component
                 fps.Keys.CopyTo(ids, 0);
 
                 // find the fvs with the reconstructed ids
-                ArrayList fvs = FileVersions.GetFileVersionsByIDs(ids);
+                ArrayList fvs = Connectivity.Explorer.Document.FileVersions.GetFileVersionsByIDs(ids);
 
                 Dictionary<long, FileVersion> fvMap = new Dictionary<long, FileVersion>();
 

@@ -2,7 +2,6 @@ namespace Connectivity.Explorer.Component
 {
     using Connectivity.Explorer.Document;
     using Connectivity.Explorer.Framework;
-    using Connectivity.Services.Component.Component.Property;
 
     /// <summary>
     /// Wraps a component property definition so the shared property-management screens can read and

@@ -3,17 +3,16 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using DevExpress.XtraEditors;
 using DevExpress.Utils;
 using DevExpress.XtraTreeList;
 using DevExpress.XtraTreeList.Nodes;
 
 using Connectivity.BOM.BOMInterfaces;
-using Connectivity.Explorer.Admin;
 using Connectivity.Explorer.Framework;
 using Connectivity.Application.VaultBase;
 
 using Connectivity.Proxies.Component;
+using ComponentServiceProxy = Connectivity.Proxies.Component.ComponentServiceProxy;
 using Connectivity.Proxies.Utils;
 using Connectivity.Services.Component;
 

@@ -4,10 +4,9 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Connectivity.Explorer.Document;
-using Connectivity.Explorer.Document.Utilities;
+using ResourceUtil = Connectivity.Explorer.Document.Utilities.ResourceUtil;
 using Connectivity.Explorer.Framework;
 using Connectivity.Services.Document;
-using Connectivity.Services.Document.File.Property;
 using FileProperty = Connectivity.Services.Document.File.Property;
 
 namespace Connectivity.Explorer.Component
@@ -75,8 +74,8 @@ namespace Connectivity.Explorer.Component
       #region designer members
       private IContainer components = null;
       private PictureBox m_pictureBox;
-      private Label m_previewLabel;
-      private Label m_propertiesLabel;
+      private System.Windows.Forms.Label m_previewLabel;
+      private System.Windows.Forms.Label m_propertiesLabel;
       private DevExpress.XtraGrid.GridControl m_propertiesGridControl;
       private DevExpress.XtraGrid.Views.Grid.GridView m_propertiesGridView;
       #endregion
@@ -212,7 +211,7 @@ namespace Connectivity.Explorer.Component
           }
                
           long[] versionIds = new long[] { m_latestFileVersion.Id };
-          ArrayList properties = Files.GetProperties( versionIds, (long[])propDefIds.ToArray( typeof( long ) ) );
+          ArrayList properties = Connectivity.Explorer.Document.Files.GetProperties( versionIds, (long[])propDefIds.ToArray( typeof( long ) ) );
 
           ArrayList displayInfoCollection = new ArrayList();
           
@@ -290,7 +289,7 @@ namespace Connectivity.Explorer.Component
                    {
                       long[] versionIds = new long[] { m_latestFileVersion.Id };
                       long[] definitionIds = new long[] { def.Id };
-                      ArrayList list = Files.GetProperties( versionIds, definitionIds );
+                      ArrayList list = Connectivity.Explorer.Document.Files.GetProperties( versionIds, definitionIds );
 
                       if( ( list != null ) && ( list.Count != 0 ) )
                       {
@@ -325,7 +324,7 @@ namespace Connectivity.Explorer.Component
              {
                 m_allPropertyDefinitionsHash = new Hashtable();
 
-                foreach( FileProperty.Definition def in Files.GetAllPropertyDefinitions() )
+                foreach( FileProperty.Definition def in Connectivity.Explorer.Document.Files.GetAllPropertyDefinitions() )
                 { 
                    // Workaround: WebService bug - it returns duplicate items
                    if( !m_allPropertyDefinitionsHash.ContainsKey( def.Id ) )
@@ -387,8 +386,8 @@ namespace Connectivity.Explorer.Component
        {
           ComponentResourceManager resources = new ComponentResourceManager( typeof( FileGeneralTabControl ) );
           this.m_pictureBox = new PictureBox();
-          this.m_previewLabel = new Label();
-          this.m_propertiesLabel = new Label();
+          this.m_previewLabel = new System.Windows.Forms.Label();
+          this.m_propertiesLabel = new System.Windows.Forms.Label();
           this.m_propertiesGridControl = new DevExpress.XtraGrid.GridControl();
           this.m_propertiesGridView = new DevExpress.XtraGrid.Views.Grid.GridView();
           ( (ISupportInitialize)( this.m_pictureBox ) ).BeginInit();

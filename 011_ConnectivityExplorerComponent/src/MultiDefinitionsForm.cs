@@ -7,7 +7,6 @@ using Connectivity.Explorer.Framework;
 using DevExpress.XtraGrid.Columns;
 using DevExpress.XtraGrid.Views.Base;
 using DevExpress.XtraGrid.Views.Grid;
-using CompUtilities;
 using Connectivity.Common;
 
 namespace Connectivity.Explorer.Component
@@ -44,7 +43,7 @@ namespace Connectivity.Explorer.Component
 		private void Init()
 		{
 			m_multiDefGridDriver = new GridDriver(m_multiDefGridControl, "Multiple Associated Files Grid");
-			m_multiDefGridDriver.EmptyGridMessage = ResourceUtil.GetString("ProductViewEmptyGridMessage");
+			m_multiDefGridDriver.EmptyGridMessage = CompUtilities.ResourceUtil.GetString("ProductViewEmptyGridMessage");
 			// Explorer object context menus are turned off for rows in this grid.
 			m_multiDefGridDriver.EnableExplorerObjectMenus = false;
 			m_multiDefGridView.RowCellStyle += new RowCellStyleEventHandler(OnRowCellStyle);
@@ -66,7 +65,7 @@ namespace Connectivity.Explorer.Component
 		{
 			ComponentDefinitionPropertyProvider provider =
 				new ComponentDefinitionPropertyProvider(
-				ResourceUtil.GetString("allComponentFields"));
+				CompUtilities.ResourceUtil.GetString("allComponentFields"));
 
 			provider.Component = m_component;
 

@@ -63,7 +63,7 @@ namespace Connectivity.Explorer.Component
     #endregion
 
     #region Construction / Destruction
-    internal ProductComponent (ServerState serverState, Connectivity.Services.Component.Components componentService) : base (serverState, componentService)
+    internal ProductComponent (Connectivity.Services.Component.ServerState serverState, Connectivity.Services.Component.Components componentService) : base (serverState, componentService)
     {
     }
 
@@ -150,7 +150,7 @@ namespace Connectivity.Explorer.Component
         {
           // On first read the file is looked up by FileVersionId and cached; the setter can preset
           // or replace that cached value.
-          File file = Files.GetFileByVersionId(this.FileVersionId);
+          File file = Connectivity.Explorer.Document.Files.GetFileByVersionId(this.FileVersionId);
           m_fileVersion = file.FileVersion;
         }
         return m_fileVersion; 

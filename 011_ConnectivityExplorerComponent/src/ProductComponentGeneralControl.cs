@@ -289,7 +289,7 @@ namespace Connectivity.Explorer.Component
             m_activeComponent.GetNeededProperties(propertysToGet, null, propertyDefinitionIds, propertyValueIds, true);
 
             // Get vauled from CS
-            ArrayList properties = Connectivity.Services.Component.Components.GetProperties((long[])propertyDefinitionIds.ToArray(typeof(long)),
+            ArrayList properties = Connectivity.Explorer.Component.Components.GetProperties((long[])propertyDefinitionIds.ToArray(typeof(long)),
                                                                                             (long[])propertyValueIds.ToArray(typeof(long)));
             foreach (Connectivity.Services.Component.Component.Property.Item propEntry in properties)
             {

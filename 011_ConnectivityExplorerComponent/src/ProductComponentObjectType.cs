@@ -200,7 +200,7 @@ namespace Connectivity.Explorer.Component
                     int index = path.LastIndexOf('/');
                     string uID = path.Substring(index + 1);
                     path = path.Substring(0, index);
-                    Folder folderByPath = Folders.GetFolderByPath(path);
+                    Folder folderByPath = Connectivity.Explorer.Document.Folders.GetFolderByPath(path);
                     ArrayList files = folderByPath.GetFiles(HiddenFilesVisibility.Setting);
                     if ((files == null) || (files.Count == 0))
                     {
@@ -350,9 +350,9 @@ namespace Connectivity.Explorer.Component
                         folders.Add(explorerObject);
                         if (searchParameters.SearchSubfolders)
                         {
-                            folders.AddRange(Folders.GetFolders(explorerObject, true));
+                            folders.AddRange(Connectivity.Explorer.Document.Folders.GetFolders(explorerObject, true));
                         }
-                        ArrayList[] all = Folders.GetLatestFileVersions((Folder[]) folders.ToArray(typeof(Folder)), HiddenFilesVisibility.Setting);
+                        ArrayList[] all = Connectivity.Explorer.Document.Folders.GetLatestFileVersions((Folder[]) folders.ToArray(typeof(Folder)), HiddenFilesVisibility.Setting);
                         if ((all != null) && (all.Length > 0))
                         {
                             foreach (ArrayList versions in all)

@@ -286,7 +286,7 @@ namespace Connectivity.Explorer.Component
             if (componentDefinition != null)
             {
                 m_titleBar.Label = productComp.ComponentDefinition.Name;
-                m_titleBar.Image = iml.Images[productComp.GetImageIndex(ImageType.Small)];
+                m_titleBar.Image = iml.Images[((IExplorerObject)productComp).GetImageIndex(ImageType.Small)];
             }
             else
             {

@@ -13,7 +13,6 @@ using Connectivity.Explorer.Framework;
 using System.Xml.XPath;
 using Connectivity.Services.Component;
 using Connectivity.Common;
-using Connectivity.Explorer.Document.Utilities;
 using Connectivity.Services.Document;
 using ResourceUtil = Connectivity.Explorer.Document.Utilities.ResourceUtil;
 
@@ -34,7 +33,7 @@ namespace Connectivity.Explorer.Component
         private Button m_viewInWindowButton;
         private DWFControl m_axCExpressViewerControl;
         private Panel m_viewerPanel;
-        private Label m_viewerVersionLabel;
+        private System.Windows.Forms.Label m_viewerVersionLabel;
         private ExplorerSelectionContainer m_componentSelectionSet = new ExplorerSelectionContainer();
         private PopupMessageBar m_popupMessageBar;
         private System.ComponentModel.Container components;
@@ -781,7 +780,7 @@ namespace Connectivity.Explorer.Component
                 arrayOfLongs[i++] = l;
             }
 
-            ArrayList fileVersions = FileVersions.GetFileVersionsByIDs(arrayOfLongs);
+            ArrayList fileVersions = Connectivity.Explorer.Document.FileVersions.GetFileVersionsByIDs(arrayOfLongs);
 
             foreach (FileVersion fileVersion in fileVersions)
             {

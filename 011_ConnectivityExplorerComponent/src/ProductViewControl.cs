@@ -98,7 +98,7 @@ namespace Connectivity.Explorer.Component
         /// through their own children, which can put the same component twice under one parent.
         /// </summary>
         private void AddWithChildrenToView(ProductComponent productComponent, string parentKey) {
-		    string curKey = m_treeListDriver.AddObject( productComponent, parentKey, productComponent.GetImageIndex( ImageType.Normal ) );
+		    string curKey = m_treeListDriver.AddObject( productComponent, parentKey, ((IExplorerObject)productComponent).GetImageIndex( ImageType.Normal ) );
 
 		    if ( productComponent.Type == Connectivity.Services.Component.Component.ComponentType.OccurrenceComponent ) {
 		        // If this is an occurrence, we can get the definition and access the lower levels

@@ -10,11 +10,9 @@ using System.Data;
 
 
 using Connectivity.Explorer.Framework;
-using CompUtilities;
 using Connectivity.Common;
 using Connectivity.Application.VaultBase;
 using Connectivity.Services.Component;
-using Connectivity.Services.Grouping;
 using Connectivity.Services.Reporting;
 
 namespace Connectivity.Explorer.Component
@@ -155,11 +153,11 @@ namespace Connectivity.Explorer.Component
 			m_dataSource = new DataTable();
 
 			DataColumn column = new DataColumn( PropertyName_Column, typeof( System.String ) );
-			column.Caption = ResourceUtil.GetString( "reportWizardPropName");
+			column.Caption = CompUtilities.ResourceUtil.GetString( "reportWizardPropName");
 			m_dataSource.Columns.Add( column );
 
 			column = new DataColumn( PropertyValue_Column, typeof( System.String ) );
-			column.Caption = ResourceUtil.GetString( "reportWizardPropValue");
+			column.Caption = CompUtilities.ResourceUtil.GetString( "reportWizardPropValue");
 			m_dataSource.Columns.Add( column );
 
 			#endregion
@@ -203,7 +201,7 @@ namespace Connectivity.Explorer.Component
 
 			//Try getting saved state
 
-			String storageRoot      = HistoryDecorator.StorageRoot + "\\TemplateCollection.xml";
+			String storageRoot      = System.IO.Path.Combine(HistoryDecorator.StorageRoot, "TemplateCollection.xml");
 
 			// May be null. In that case no stored values are restored here, and Next adds nothing
 			// to a collection.

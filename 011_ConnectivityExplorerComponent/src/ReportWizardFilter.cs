@@ -3,7 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Connectivity.Explorer.Framework;
-using CompUtilities;
 using Connectivity.Common;
 using Connectivity.Application.VaultBase;
 
@@ -55,7 +54,7 @@ namespace Connectivity.Explorer.Component
 		private void ReportWizardFilter_Load(object sender, System.EventArgs e)
 		{
 			m_advancedConditionBuilder.SearchForLabel = string.Empty;
-			m_advancedConditionBuilder.CriteriaPrompt = ResourceUtil.GetString( "reportWizardCriteriaPrompt" );
+			m_advancedConditionBuilder.CriteriaPrompt = CompUtilities.ResourceUtil.GetString( "reportWizardCriteriaPrompt" );
 
 			// Clears the builder before the saved conditions are re-added, so existing criteria
 			// are not kept alongside them.

@@ -6,9 +6,8 @@ using System.Text;
 using System.Windows.Forms;
 
 using Connectivity.Common;
-using CompUtilities;
 using Connectivity.Explorer.Framework;
-using Connectivity.Explorer.Framework.WizardDialog;
+using IPage = Connectivity.Explorer.Framework.WizardDialog.IPage;
 using Connectivity.Services.Document;
 
 namespace Connectivity.Explorer.Component
@@ -95,9 +94,9 @@ namespace Connectivity.Explorer.Component
             catch (System.Web.Services.Protocols.SoapException exp)
             {
                 string message = ExplorerApp.ExceptionParser.GetMessage(exp);
-                CommonMessageBox.Show(ResourceUtil.GetString("templateFileMappingErrorUnableToMap") + Environment.NewLine + message + Environment.NewLine
-                    + Environment.NewLine + ResourceUtil.GetString("templateFileMappingErrorCheckFiles"),
-                    ResourceUtil.GetString("templateFileMappingErrorTitle"),
+                CommonMessageBox.Show(CompUtilities.ResourceUtil.GetString("templateFileMappingErrorUnableToMap") + Environment.NewLine + message + Environment.NewLine
+                    + Environment.NewLine + CompUtilities.ResourceUtil.GetString("templateFileMappingErrorCheckFiles"),
+                    CompUtilities.ResourceUtil.GetString("templateFileMappingErrorTitle"),
                     ButtonType.Ok,
                     MessageBoxIcon.Error);
                 // Returning false keeps the wizard on this page so another template can be chosen.
@@ -105,9 +104,9 @@ namespace Connectivity.Explorer.Component
             }
             catch 
             {
-                CommonMessageBox.Show(ResourceUtil.GetString("templateFileMappingErrorUnableToMap") + Environment.NewLine + Environment.NewLine
-                    + ResourceUtil.GetString("templateFileMappingErrorCheckFiles"),
-                    ResourceUtil.GetString("templateFileMappingErrorTitle"),
+                CommonMessageBox.Show(CompUtilities.ResourceUtil.GetString("templateFileMappingErrorUnableToMap") + Environment.NewLine + Environment.NewLine
+                    + CompUtilities.ResourceUtil.GetString("templateFileMappingErrorCheckFiles"),
+                    CompUtilities.ResourceUtil.GetString("templateFileMappingErrorTitle"),
                     ButtonType.Ok,
                     MessageBoxIcon.Error);
                 return false;
@@ -158,7 +157,7 @@ namespace Connectivity.Explorer.Component
             // The note is filled only once, on the first valid selection.
             if (m_pageNoteLabel.Text != null && m_pageNoteLabel.Text == string.Empty)
             {
-                m_pageNoteLabel.Text = ResourceUtil.GetString("templateSelectionPageNoteText");
+                m_pageNoteLabel.Text = CompUtilities.ResourceUtil.GetString("templateSelectionPageNoteText");
             }
 
             m_wizard.NextButtonStyle.Enabled = true;
@@ -197,7 +196,7 @@ namespace Connectivity.Explorer.Component
                 {
                     // This placeholder is a string, not a File, so selecting it fails the File
                     // checks and Next stays disabled and rejected.
-                    m_templateSelectionListBox.Items.Add(ResourceUtil.GetString("noTemplateFilesAvailable"));
+                    m_templateSelectionListBox.Items.Add(CompUtilities.ResourceUtil.GetString("noTemplateFilesAvailable"));
                 }
             }
             catch (Exception exception)
@@ -206,11 +205,11 @@ namespace Connectivity.Explorer.Component
                 // exception itself.
                 if (ExplorerApp.ExceptionParser.GetErrorCode(exception).Equals("1000"))
                 {
-                    string message = ResourceUtil.GetString("noTemplateFolderTextBegin") + Environment.NewLine
+                    string message = CompUtilities.ResourceUtil.GetString("noTemplateFolderTextBegin") + Environment.NewLine
                         + Environment.NewLine
-                        + ResourceUtil.GetString("noTemplateFolderTextEnd");
+                        + CompUtilities.ResourceUtil.GetString("noTemplateFolderTextEnd");
 
-                    CommonMessageBox.Show(message, ResourceUtil.GetString("templateFileMappingErrorTitle"), ButtonType.Ok, MessageBoxIcon.Error);
+                    CommonMessageBox.Show(message, CompUtilities.ResourceUtil.GetString("templateFileMappingErrorTitle"), ButtonType.Ok, MessageBoxIcon.Error);
                 }
                 else
                 {

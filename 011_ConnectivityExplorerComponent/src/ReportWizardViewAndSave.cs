@@ -8,6 +8,7 @@ using System.IO;
 using Connectivity.Explorer.Framework;
 using Connectivity.Explorer.Document;
 using Connectivity.Proxies.Document;
+using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
 using Connectivity.Common;
 using Connectivity.Services.Document;
 
@@ -103,7 +104,7 @@ namespace Connectivity.Explorer.Component
                 {
                     try
                     {
-                        File.Delete(file);
+                        System.IO.File.Delete(file);
                     }
                     catch { }
                 }
@@ -141,7 +142,7 @@ namespace Connectivity.Explorer.Component
                     // run.
                     GenerateReport();
                     // Overwrite is allowed because OverwritePrompt already asked the user.
-                    File.Copy(m_reportPath + m_reportFileName, fileNameWithPath, true);
+                    System.IO.File.Copy(m_reportPath + m_reportFileName, fileNameWithPath, true);
                     this.m_wizard.CancelButtonStyle.Enabled = true;
                 }
             }
@@ -180,7 +181,7 @@ namespace Connectivity.Explorer.Component
             string tempFileName = null;
             try
             {
-                folder = Folders.GetRootFolder();
+                folder = Connectivity.Explorer.Document.Folders.GetRootFolder();
 
                 dlg = new AddReportForm(folder, m_dataModel);
 
@@ -194,8 +195,8 @@ namespace Connectivity.Explorer.Component
                     CompUtilities.CheckingReportFileName(ref tempFileName);
                     // No overwrite here: an existing file of that name in the temp folder throws
                     // and ends in the generic error message.
-                    File.Copy(m_reportPath + m_reportFileName, m_reportPath + tempFileName);
-                    Folders.AddFile(dlg.SelectedFolder, m_reportPath + tempFileName, dlg.Comments, null, null, null, null, null, DocumentServiceProxy.FileClassification.None, false);
+                    System.IO.File.Copy(m_reportPath + m_reportFileName, m_reportPath + tempFileName);
+                    Connectivity.Explorer.Document.Folders.AddFile(dlg.SelectedFolder, m_reportPath + tempFileName, dlg.Comments, null, null, null, null, null, DocumentServiceProxy.FileClassification.None, false);
                     
                     this.m_wizard.CancelButtonStyle.Enabled = true;
                 }
@@ -226,7 +227,7 @@ namespace Connectivity.Explorer.Component
             {
                 if (tempFileName != null)
                 {
-                    File.Delete(m_reportPath + tempFileName);
+                    System.IO.File.Delete(m_reportPath + tempFileName);
                 }
             }
             catch { }

@@ -3,7 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Connectivity.Explorer.Document;
-using Connectivity.Common.Resources;
 
 namespace Connectivity.Explorer.Component.Admin
 {

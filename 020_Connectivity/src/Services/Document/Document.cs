@@ -503,7 +503,8 @@ namespace Connectivity.Services.Document
 			None = -1,
 			Children = 0,
 			Parents = 1,
-			All = 2
+			All = 2,
+			ParentsAndChildren = All
 		}
 
 

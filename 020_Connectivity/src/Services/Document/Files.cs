@@ -173,10 +173,13 @@ namespace Connectivity.Services.Document
 
     public class File
     {
+        [Flags]
         public enum Attributes
         {
             None = 0x0,
             Hidden = 0x1,
+            Referenced = 0x2,
+            AssociationStatusKnown = 0x4,
         }
 
         public enum RenameSettings
