@@ -717,7 +717,7 @@ namespace Connectivity.Core.DataAccess
 			{
 				string commandText = "SELECT SUM(SIZE) FROM dbo.SYSFILES";
 
-				int totalsize = (int) SqlAccess.ExecuteScalar(CommandType.Text, commandText, (SqlParameter[])null);
+				int totalsize = Convert.ToInt32(SqlAccess.ExecuteScalar(CommandType.Text, commandText, (SqlParameter[])null));
 				// sysfiles sizes are counted in 8 KB pages. For example, 1280 pages times 8192
 				// gives 10,485,760 bytes. Using 8L makes the product long so it cannot overflow
 				// int.

@@ -42,6 +42,7 @@ namespace Connectivity.Core.DataAccess
             IncludeInactive = 0x1,
             IncludeGroups = 0x2,
             CalculateUsage = 0x4,
+            IncludeNonActive = IncludeInactive,
         };
         /// <summary>
         /// Adds a property definition that is special and has some relationship to a particular set of Properties. Needed for Addin defined properties and derived properties so far.

@@ -57,7 +57,7 @@ namespace Connectivity.Core.DataAccess
 		/// <param name="permission">The core permission corresponding to the permission being added.</param>
 		/// <param name="permissionName">The display name of the permission.</param>
 		/// <param name="defaultRoleAssignArray">An array of Role IDs which should have this permission.</param>
-		public static void AddPermission( Connectivity.Core.Objects.Permission.SystemPermission permission, string permissionName, long[] defaultRoleAssignArray )
+		public static void AddPermission( Connectivity.Core.Objects.Permission.SystemPermission permission, string permissionName, params long[] defaultRoleAssignArray )
 		{
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( ADD_PERMISSION_SP );
 			sqlSpParams[0].Value = (long)permission;

@@ -79,5 +79,6 @@ namespace Connectivity.Core.Exceptions
         RoleDoesNotExist = 214,
         InvalidSystemDbLogin = 215,
         GroupAlreadyExists = 216,
+        INVALID_ARGUMENT = 217,
     }
 }

@@ -20,5 +20,8 @@ namespace Connectivity.Core.Exceptions
         DuplicateName = 1367,
         InvalidConstraintExpression = 1432,
         InvalidPropertyConstraintEntityTypeId = 1434,
+        MissingPropertyDefinitions = 1653,
+        PropertyDefinitionNotFound = 1654,
+        UnableToGetPropertyFromDB = 1655,
     }
 }

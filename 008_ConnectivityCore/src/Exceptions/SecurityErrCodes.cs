@@ -27,5 +27,6 @@ namespace Connectivity.Core.Exceptions
         IncompatibleKnowledgeVault = 306,
         IncompatibleKnowledgeMaster = 307,
         IncompatibleKnowledgeLibrary = 310,
+        ERR_USER_UNAUTHORIZED = 311,
     }
 }

@@ -14,5 +14,6 @@ namespace Connectivity.Core.Objects
         RequiresLibrary,    // Use of AgentCtx.PerhapsLibraryDBSpec
         RequiresMaster,     // Use of AgentCtx.PerhapsMasterDBConnSpec   
         RequiresNone,       // No DB access.
+        NoneReadOnly = RequiresSystem,
     }
 }

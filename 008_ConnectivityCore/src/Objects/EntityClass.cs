@@ -17,6 +17,17 @@ namespace Connectivity.Core.Objects
         ChangeOrderItemLink = 35,
         ItemRefDesIteration = 48,
         BOMComponent = 55,
-        ValueSet = 58
+        ValueSet = 58,
+        File = 1,
+        FileVersion = 2,
+        SingleFile = 3,
+        Display = 4,
+        BomRow = 8,
+        Component = BOMComponent,
+        FolderItemCollection = Folder,
+        FolderCollection = FolderFileLink,
+        FolderFolderCollection = FolderFolderLink,
+        MasterItem = FileMaster,
+        IteratedItem = FileIteration,
     }
 }

@@ -149,7 +149,8 @@ namespace Connectivity.Core.Objects
             ReplicateSite = 110,
             ManageSite = 111,
             VaultAdmin = AccessCloakedEntities,
-            FolderMaintenanceBypass = 114
+            FolderMaintenanceBypass = 114,
+            AdminVault = 115,
 		}
     }
 }

@@ -20,6 +20,10 @@ namespace Connectivity.Core.Objects
         /// </summary>
         Custom = 3,
 
-        Group = 4
+        Group = 4,
+        Original = 5,
+        FileData = 6,
+        DisplayData = 7,
+        UserDefined = Custom,
     }
 }

@@ -10,5 +10,6 @@ namespace Connectivity.Core.Objects
         /// </summary>
         CADToItem= 1,
         ItemToCAD=2,       
+        Required = CADToItem,
     }
 }

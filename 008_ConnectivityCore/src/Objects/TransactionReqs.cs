@@ -15,6 +15,10 @@ namespace Connectivity.Core.Objects
         Requires,
 
         Supported,
-        Unsupported
+        Unsupported,
+        NoneReadOnly = RequiresNone,
+        WriteRequired = Requires,
+        SECURITY_CHECK = RequiresNone,
+        EXEC_TIME_EVENT = RequiresNone,
     }
 }

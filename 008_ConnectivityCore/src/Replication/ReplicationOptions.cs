@@ -24,6 +24,7 @@ namespace Connectivity.Core.Replication
         Validation = ValidateOnly,
         AllowOrphans = OrphansAllowed,
         StubOrphans = OrphansAllowed,
-        Empty = Normal
+        Empty = Normal,
+        UpdateFromVaultMasters = 8,
     }
 }

@@ -700,16 +700,16 @@ BEGIN
   DROP TEMPORARY TABLE IF EXISTS tmp_sig;
   CREATE TEMPORARY TABLE tmp_sig (SignaledEventId BIGINT NOT NULL PRIMARY KEY);
   INSERT INTO tmp_sig SELECT SignaledEventId FROM SignaledEvent WHERE EventCategoryId = p_EventCategoryId AND Marked = 0;
-  SELECT s.EventId, s.EventCategoryId, s.EntityId, s.DatabaseId, s.UserId, IFNULL(v.Name, ''), se.EntityName, se.EntityType, e.Name, s.SubscriptionId
+  SELECT s.EventId, s.EventCategoryId, s.EntityId, s.DatabaseId, s.UserId, IFNULL(v.Name, ''), u.FirstName, u.LastName, u.Email, se.SignaledEventId
     FROM tmp_sig t JOIN SignaledEvent se ON se.SignaledEventId = t.SignaledEventId
     JOIN EventSubscription s ON s.EventCategoryId = se.EventCategoryId AND s.EventId = se.EventId
                             AND s.EntityId = se.EntityId AND s.DatabaseId = se.DatabaseId AND s.SignaledEventId = 0
-    LEFT JOIN Event e ON e.EventId = s.EventId AND e.EventCategoryId = s.EventCategoryId
+    LEFT JOIN UserGroup u ON u.UserGroupId = s.UserId
     LEFT JOIN KnowledgeVault v ON v.VaultId = s.DatabaseId;
-  SELECT s.EventId, s.EventCategoryId, s.EntityId, s.DatabaseId, s.UserId, IFNULL(v.Name, ''), se.EntityName, se.EntityType, e.Name, s.SubscriptionId
+  SELECT s.EventId, s.EventCategoryId, s.EntityId, s.DatabaseId, s.UserId, IFNULL(v.Name, ''), u.FirstName, u.LastName, u.Email, se.SignaledEventId
     FROM tmp_sig t JOIN SignaledEvent se ON se.SignaledEventId = t.SignaledEventId
     JOIN EventSubscription s ON s.SignaledEventId = se.SignaledEventId
-    LEFT JOIN Event e ON e.EventId = s.EventId AND e.EventCategoryId = s.EventCategoryId
+    LEFT JOIN UserGroup u ON u.UserGroupId = s.UserId
     LEFT JOIN KnowledgeVault v ON v.VaultId = s.DatabaseId;
   SELECT se.SignaledEventId, se.EventCategoryId, se.EventId, se.EntityId, se.DatabaseId, se.SignalDate, se.EntityName, se.EntityType,
          se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), NULL, NULL, IFNULL(v.Name, '')

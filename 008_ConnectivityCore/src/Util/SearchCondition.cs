@@ -8,6 +8,7 @@ namespace Connectivity.Core.Util
   /// </summary>
   public class SearchCondition
   {
+    public const long INVALID = (long)SearchOperatorEnum.Unknown;
     public enum SearchOperatorEnum
     {
       Unknown = -1,
