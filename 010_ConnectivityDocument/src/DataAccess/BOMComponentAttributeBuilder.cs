@@ -26,7 +26,7 @@ namespace Connectivity.Document.DataAccess
 		/// <param name="dr">A <see cref="SqlDataReader"/> to convert into objects.</param>
 		/// <param name="i">The current column position.</param>
 		/// <returns>An <see cref="System.Object"/>.</returns>
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
         {
             // Columns are read in a fixed order starting at i, and i is advanced past all four
             // columns so the caller can keep reading the same row.

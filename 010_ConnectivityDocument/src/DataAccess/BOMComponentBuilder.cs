@@ -21,7 +21,7 @@ namespace Connectivity.Document.DataAccess
         /// <param name="dr">passed SqlDataReader</param>
         /// <param name="i">by reference passed index of the first column to read; advanced past the read columns</param>
         /// <returns>Component object</returns>
-        public override object Build(SqlDataReader dr, ref int i)
+        public override object Build(System.Data.Common.DbDataReader dr, ref int i)
         {
             // Reads nine consecutive columns in fixed order starting at i; the query's column
             // order must match exactly, and i ends nine past its start.

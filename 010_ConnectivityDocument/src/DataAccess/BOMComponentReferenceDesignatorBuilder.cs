@@ -15,7 +15,7 @@ namespace Connectivity.Document.DataAccess
 		{
 		}
 
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long compRefDesignatorId = dr.GetInt64(i++);
 			long compId = dr.GetInt64(i++);

@@ -15,7 +15,7 @@ namespace Connectivity.Document.DataAccess
 		public BOMInstanceBuilder()	{}
 		#endregion
 		#region overrides
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long instId = dr.GetInt64(i++);
 			long compId = dr.GetInt64(i++);

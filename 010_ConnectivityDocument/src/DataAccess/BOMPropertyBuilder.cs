@@ -14,7 +14,7 @@ namespace Connectivity.Document.DataAccess
 		}
 
 		public override object Build(
-			System.Data.SqlClient.SqlDataReader dr, 
+			System.Data.Common.DbDataReader dr, 
 			ref int i)
 		{
 			// Reads six columns in fixed order: entity id, name, display name, value, value id,

@@ -13,7 +13,7 @@ namespace Connectivity.Document.DataAccess
 		/// <summary>
 		/// Reads four consecutive columns and leaves i past them: three ids then the value text.
 		/// </summary>
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long refDesAttrId = dr.GetInt64(i++);
             long refDesId = dr.GetInt64(i++);

@@ -14,7 +14,7 @@ namespace Connectivity.Document.DataAccess
 		/// Reads four consecutive columns and leaves i past them; the three strings must be
 		/// non-null in the query, as GetSqlString gives "Null" text on null.
 		/// </summary>
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long referenceDesignatorId = dr.GetInt64(i++);
             string cadStructureId = dr.GetSqlString(i++).ToString();

@@ -16,7 +16,7 @@ namespace Connectivity.Document.DataAccess
 		#endregion
 
 		#region overrides
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long schId = dr.GetInt64(i++);
 			// The scheme type is parsed by name with case-sensitive matching, and an unknown name

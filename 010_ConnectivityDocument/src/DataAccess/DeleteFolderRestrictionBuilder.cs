@@ -17,7 +17,7 @@ namespace Connectivity.Document.DataAccess
 		/// Reads code, file name and path in that order and leaves i past them; null strings come
 		/// back as "Null" text.
 		/// </summary>
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			int code = dr.GetInt32(i++);
 			string fileName = dr.GetSqlString(i++).ToString();

@@ -18,7 +18,7 @@ namespace Connectivity.Document.DataAccess
       /// Reads four columns in order and advances i past all of them, so later builders can
       /// continue reading from the same row. Null ids become zero.
       /// </summary>
-      public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+      public override object Build(System.Data.Common.DbDataReader dr, ref int i)
       {
          int code = dr.GetInt32(i++);
          string info = dr.GetSqlString(i++).ToString();

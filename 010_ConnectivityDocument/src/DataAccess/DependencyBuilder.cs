@@ -17,7 +17,7 @@ namespace Connectivity.Document.DataAccess
 		#endregion
 
 		#region overrides
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long associationId = dr.GetInt64(i++);
 			DateTime createDate = dr.GetDateTime(i++).ToLocalTime();

@@ -20,7 +20,7 @@ namespace Connectivity.Document.DataAccess
 		
 		#region Methods
 
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i) {
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i) {
 			// Like the rename builder, but with a second string column; four columns are used, and
 			// i is moved past them.
 			return new DependencyRestriction( dr.GetInt32(i++), dr.GetInt64(i++), dr.GetSqlString(i++).ToString(), dr.GetSqlString(i++).ToString() );

@@ -14,7 +14,7 @@ namespace Connectivity.Document.DataAccess
 	{
 		public FileAssociationBaseBuilder() {}
 		
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long idBase =			dr.GetInt64(i++);
 			DateTime createDate =	dr.GetDateTime(i++).ToLocalTime();

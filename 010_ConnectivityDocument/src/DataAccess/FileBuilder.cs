@@ -16,7 +16,7 @@ namespace Connectivity.Document.DataAccess
 	{
 		public FileBuilder() {}
 
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long fileIterationId =		dr.GetInt64(i++);
 			// Null dates become DateTime.MinValue; others are converted to local time.

@@ -1752,7 +1752,7 @@ namespace Connectivity.Document.DataAccess
       SqlParameter[] commandParameters = SqlParameterCache.GetSpParameterSet(Files.GET_FILESNOTONSITE);
       commandParameters[0].Value = server;
 
-      using (SqlDataReader dataReader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, Files.GET_FILESNOTONSITE, commandParameters))
+      using (System.Data.Common.DbDataReader dataReader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, Files.GET_FILESNOTONSITE, commandParameters))
       {
         while (dataReader.Read())
           files.Add(dataReader.GetInt64(0)); //FileMasterID
@@ -1765,7 +1765,7 @@ namespace Connectivity.Document.DataAccess
       SqlParameter[] commandParameters = SqlParameterCache.GetSpParameterSet(Files.SUMMARIZE_FILESNOTONSITE);
       commandParameters[0].Value = server;
 
-      using (SqlDataReader dataReader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, Files.SUMMARIZE_FILESNOTONSITE, commandParameters))
+      using (System.Data.Common.DbDataReader dataReader = SqlAccess.ExecuteReader(CommandType.StoredProcedure, Files.SUMMARIZE_FILESNOTONSITE, commandParameters))
       {
         // Only the first row is read. With no row, an empty summary is returned.
         if (dataReader.Read())

@@ -18,7 +18,7 @@ namespace Connectivity.Document.DataAccess
 		{
 		}
 
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long folderId =		dr.GetInt64(i++);
 			string name =		dr.GetSqlString(i++).ToString();

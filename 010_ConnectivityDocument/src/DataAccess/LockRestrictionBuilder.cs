@@ -16,7 +16,7 @@ namespace Connectivity.Document.DataAccess
 
 		#region ////////////////////////// Public Methods //////////////////////////
 
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			// Reads two columns from i onward and leaves i past them, so the next builder
 			// continues on the same row.

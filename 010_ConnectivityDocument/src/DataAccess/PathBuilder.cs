@@ -11,7 +11,7 @@ namespace Connectivity.Document.DataAccess
         }
 
         public override object Build(
-            System.Data.SqlClient.SqlDataReader dr,
+            System.Data.Common.DbDataReader dr,
             ref int i)
         {
             // Reads two columns in order, path then id, and moves i past both. A repeated path

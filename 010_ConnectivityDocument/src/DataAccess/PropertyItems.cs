@@ -154,7 +154,7 @@ namespace Connectivity.Document.DataAccess
 			// containing 1 ComponentIdentity and arrays of BOMProperties and BOMComponentAttributes.
 
 			ComponentPropertyInfo componentInfo = null;
-			SqlDataReader reader = null;
+			System.Data.Common.DbDataReader reader = null;
 			try
 			{
 				// get properties data

@@ -15,7 +15,7 @@ namespace Connectivity.Document.DataAccess
 		#endregion
 
 		#region overrides
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			// The column order must match the purge restriction procedure exactly, because every
 			// read advances the shared index i.

@@ -17,7 +17,7 @@ namespace Connectivity.Document.DataAccess
 		/// Reads the count column first, then lets FileBuilder read the following columns from the
 		/// same row, so the query must put count before the file columns.
 		/// </summary>
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			int count = dr.GetInt32(i++);
 			

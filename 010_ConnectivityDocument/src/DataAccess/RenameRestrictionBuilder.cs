@@ -20,7 +20,7 @@ namespace Connectivity.Document.DataAccess
 		
 		#region Methods
 
-		public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i) {
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i) {
 			// Reads three columns in order: an int, a long and a string, and moves i past them so
 			// the next builder starts on the following column. A NULL string column becomes the
 			// text "Null", not null.

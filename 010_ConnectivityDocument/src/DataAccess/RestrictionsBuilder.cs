@@ -15,7 +15,7 @@ namespace Connectivity.Document.DataAccess
         /// Reads the code and offending master id from the two columns at i, then every remaining
         /// column as a parameter, advancing i past each read.
         /// </summary>
-        public override object Build(System.Data.SqlClient.SqlDataReader dr, ref int i)
+        public override object Build(System.Data.Common.DbDataReader dr, ref int i)
         {
             DocumentRestrictionCodes code = (DocumentRestrictionCodes)dr.GetValue(i++);
             long offendingMasterId = dr.GetInt64(i++);

@@ -15,7 +15,7 @@ namespace Connectivity.Document.DataAccess
 		/// Reads six columns in fixed order starting at i and leaves i past them, so the query's
 		/// column order must match exactly.
 		/// </summary>
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long id = dr.GetInt64(i++);
 			string name = dr.GetSqlString(i++).ToString();

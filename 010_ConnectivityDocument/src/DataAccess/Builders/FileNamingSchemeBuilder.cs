@@ -16,7 +16,7 @@ namespace Connectivity.Document.DataAccess.Builders
 		{
 		}
 
-		public override object Build(SqlDataReader dr, ref int i)
+		public override object Build(System.Data.Common.DbDataReader dr, ref int i)
 		{
 			long filenamingSchemeId =	dr.GetInt64(i++);
 			// The index advances on the same line so a null column does not shift later reads.
