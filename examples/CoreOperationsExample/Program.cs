@@ -1,0 +1,157 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Xml;
+
+using Connectivity.Core.Objects;
+using Connectivity.Core.Security;
+using Connectivity.Core.Services;
+
+namespace CoreOperationsExample
+{
+	// 008's calls that have no web caller, made as the code makes them: a sign-in through SecurityService,
+	// the token assigned to the thread (SystemPrincipal), then each service through a variable (its
+	// [ServiceAPI] sink runs the transaction and the permission check).
+	//   CoreOperationsExample.exe [user [password [vault [site web.config]]]]
+	// The database is the one App.config names (the server's, scripts/server.sh). Without a vault the
+	// vault-side calls (workflow cases, property constraints) are left out.
+	public static class Program
+	{
+		// The category of entity events (022's EventEmailHandler_Entity handles it).
+		const string EntityCategory = "3905C0BC-21AF-447c-A395-99B00D7ED918";
+
+		public static int Main(string[] args)
+		{
+			string user = args.Length > 0 ? args[0] : "Administrator";
+			string password = args.Length > 1 ? args[1] : "";
+			string vault = args.Length > 2 && args[2].Length > 0 ? args[2] : null;
+			string baseDir = AppDomain.CurrentDomain.BaseDirectory;
+			string webConfig = args.Length > 3 ? args[3] : Path.Combine(baseDir, "../../../../022_ConnectivityWebServices/site/web.config");
+
+			// As the web services' SecurityExtension does for a call without a ticket: an anonymous
+			// principal for the sign-in itself.
+			SecurityService security = new SecurityService();
+			Token token;
+			using (SystemPrincipal.Assign())
+				token = security.SignIn(user, password);
+			using (SystemPrincipal.Assign(token))
+			{
+				long userId = SystemIdentity.CurrentIdentity.User.Id;
+				Console.WriteLine("signed in: " + user + " (" + userId + ")");
+				Events(userId);
+				WorkflowDefinitions(Path.Combine(baseDir, "Workflow.xml"));
+				Configuration(webConfig);
+				Maintenance();
+			}
+			if (vault != null)
+			{
+				Token vaultToken;
+				using (SystemPrincipal.Assign())
+					vaultToken = security.SignIn(user, password, vault);
+				using (SystemPrincipal.Assign(vaultToken))
+				{
+					Console.WriteLine("signed in to vault " + vault);
+					WorkflowCase();
+					VaultMaintenance();
+				}
+			}
+			return 0;
+		}
+
+		static void Events(long userId)
+		{
+			EventService events = new EventService();
+			events.CreateSubscription(EntityCategory, 1, 42, 0, userId);
+			Console.WriteLine("subscription exists: " + events.SubscriptionExists(EntityCategory, 1, 42, 0, userId));
+			NameValuePairs properties = new NameValuePairs();
+			properties.Pairs.Add(new NameValuePair("Comment", "example"));
+			events.SignalEvent(EntityCategory, 1, 42, 0, userId, "Example object", "Document", properties);
+			SignaledSubscriptionsWithEvents signaled = events.GetSignaledSubscriptionsAndMarkForProcess(EntityCategory);
+			Console.WriteLine("signaled subscriptions: " + signaled.SignaledSubscriptions.Count + ", events: " + signaled.SignaledEvents.Count);
+			foreach (SignaledEvent signal in signaled.SignaledEvents)
+			{
+				Console.WriteLine("  event " + signal.EventSignaledID + " on " + signal.EntityName + " (" + signal.EntityType + ")");
+				events.DeleteSignaledEvent(signal.EventSignaledID);
+			}
+			events.DeleteSubscriptions(EntityCategory, 1, 42, 0, userId);
+			Console.WriteLine("subscription exists after delete: " + events.SubscriptionExists(EntityCategory, 1, 42, 0, userId));
+		}
+
+		// The example's workflow, registered under a name of this run (a name is registered once).
+		static string WorkflowName = "Review " + DateTime.UtcNow.ToString("yyyyMMddHHmmss");
+
+		static void WorkflowDefinitions(string file)
+		{
+			XmlDocument definitions = new XmlDocument();
+			definitions.Load(file);
+			((XmlElement)definitions.SelectSingleNode("/Workflows/Workflow")).SetAttribute("Name", WorkflowName);
+			MemoryStream stream = new MemoryStream();
+			definitions.Save(stream);
+			stream.Position = 0;
+			WorkflowService workflows = new WorkflowService();
+			Console.WriteLine("workflow " + WorkflowName + " registered: " + workflows.RegisterWorkflowDefinitions(stream));
+		}
+
+		static void WorkflowCase()
+		{
+			WorkflowService workflows = new WorkflowService();
+			Workflow workflow = workflows.GetWorkflow(WorkflowName);
+			WorkflowRouting routing = workflows.GetWorkflowRouting(workflow, "Standard");
+			Console.WriteLine("workflow " + workflow.Name + ", routing " + routing.Name);
+			long entityId = DateTime.UtcNow.Ticks % 1000000;
+			WorkflowCase workflowCase = workflows.CreateWorkflowCase(workflow, routing, entityId);
+			workflowCase = workflows.ActivateWorkflowCase(workflowCase);
+			Console.WriteLine("case " + workflowCase.Id + " state " + workflowCase.CurrentStateId);
+			WorkflowCaseRoutingMember member = workflows.GetWorkflowCaseRoutingMember(workflowCase, SystemIdentity.CurrentIdentity.User);
+			WorkflowActivity submit = workflows.GetWorkflowCaseActivity(workflowCase, "Submit");
+			workflowCase = workflows.ExecuteWorkflowCaseActivity(workflowCase, member, submit);
+			Console.WriteLine("after Submit: state " + workflows.GetWorkflowCaseByEntity(entityId).CurrentStateId);
+		}
+
+		static void Configuration(string webConfig)
+		{
+			ConfigService config = new ConfigService();
+			Console.WriteLine("incremental backup/restore: " + config.GetIncrementalBackupRestoreConfiguration() +
+				" (default " + config.GetDefaultIncrementalBackupRestoreConfiguration() + ")");
+			config.SetIncrementalBackupRestoreConfiguration(false);
+			Console.WriteLine("incremental backup/restore after set: " + config.GetIncrementalBackupRestoreConfiguration());
+
+			// The web.config settings are read and written in the web services' folder (the current
+			// folder outside a web application): a copy of the site's, in a folder of its own. Mono's
+			// mapped web configuration yields machine.config there, so these calls fail here (README).
+			string folder = Path.Combine(Path.GetTempPath(), "CoreOperationsExample");
+			Directory.CreateDirectory(folder);
+			File.Copy(webConfig, Path.Combine(folder, "web.config"), true);
+			string current = Directory.GetCurrentDirectory();
+			Directory.SetCurrentDirectory(folder);
+			try
+			{
+				EmailConfiguration email = config.GetEmailConfiguration();
+				Console.WriteLine("e-mail: " + email.EnableEmailNotification + " " + email.SmtpServerName + ":" + email.SmtpServerPort + " from " + email.EmailFrom);
+			}
+			catch (Exception e)
+			{
+				Console.WriteLine("e-mail configuration: " + e.GetType().Name);
+			}
+			finally
+			{
+				Directory.SetCurrentDirectory(current);
+			}
+		}
+
+		static void VaultMaintenance()
+		{
+			KnowledgeMasterService master = new KnowledgeMasterService();
+			Console.WriteLine("vault indexes fragmented: " + master.IsDBIndexesFragmented());
+		}
+
+		static void Maintenance()
+		{
+			KnowledgeMasterService master = new KnowledgeMasterService();
+			Console.WriteLine("system database size: " + master.GetKnowledgeMasterDBSize());
+			Console.WriteLine("days since last backup: " + master.GetNumberOfDaysSinceLastBackup());
+			foreach (Site site in master.GetAllSites())
+				Console.WriteLine("site " + site.Server);
+		}
+	}
+}

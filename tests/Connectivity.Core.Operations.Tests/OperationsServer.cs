@@ -1,0 +1,278 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Threading;
+using System.Xml;
+using MySqlConnector;
+using Xunit;
+
+using Connectivity.Core.Security;
+using Connectivity.Core.Services;
+
+namespace Connectivity.Core.Operations.Tests
+{
+	// A server of the tests' own: a copy of the site whose web.config names the system database of
+	// App.config (opstest_kvm), a temporary file store, no document product, and outgoing mail to a
+	// loopback SMTP listener of the tests (Mails); served by the web host on a free port. The master
+	// is made through KnowledgeVaultService.CreateKnowledgeVaultMaster. The tests call the services
+	// in-process too (the same system database). Databases named opstest_* are dropped at the end.
+	public sealed class OperationsServer : IDisposable
+	{
+		public const string SystemDatabase = "opstest_kvm";
+		public const string VaultNs = "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/";
+		public const string SecurityNs = "http://AutodeskDM/Services/Security/01/02/2007/";
+		public const string JobNs = "http://AutodeskDM/Services/Job/01/02/2007/";
+		public const string SiteNs = "http://AutodeskDM/Services/Site/01/02/2007/";
+
+		readonly Process m_process;
+		readonly StringBuilder m_output = new StringBuilder();
+		readonly string m_dir;
+		readonly TcpListener m_smtp;
+		readonly List<string> m_mails = new List<string>();
+
+		public string SiteFolder { get; private set; }
+		public string BaseUrl { get; private set; }
+		public string DbPort { get; private set; }
+		public string Root { get; private set; }
+
+		public OperationsServer()
+		{
+			Root = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(Root, "BackEnd.slnx")))
+				Root = Path.GetDirectoryName(Root.TrimEnd(Path.DirectorySeparatorChar));
+			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
+			DropDatabases();
+			m_smtp = new TcpListener(IPAddress.Loopback, 0);
+			m_smtp.Start();
+			new Thread(ServeSmtp) { IsBackground = true }.Start();
+
+			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase + "_" + Guid.NewGuid().ToString("N").Substring(0, 8));
+			SiteFolder = Path.Combine(m_dir, "site");
+			Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
+			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
+			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + SystemDatabase + "\"");
+			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
+			config = Regex.Replace(config, "<product .*?</product>", string.Empty, RegexOptions.Singleline);
+			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
+			config = Regex.Replace(config, "<smtpserver name=\"127.0.0.1\" port=\"\\d+\"", "<smtpserver name=\"127.0.0.1\" port=\"" + ((IPEndPoint)m_smtp.LocalEndpoint).Port + "\"");
+			config = config.Replace("\"../../", "\"" + Root + "/");
+			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);
+
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+			probe.Stop();
+			ProcessStartInfo start = new ProcessStartInfo("mono",
+				"\"" + typeof(WebHost.Program).Assembly.Location + "\" --site \"" + SiteFolder + "\" --port " + port);
+			start.UseShellExecute = false;
+			start.RedirectStandardOutput = true;
+			start.RedirectStandardError = true;
+			m_process = Process.Start(start);
+			ManualResetEvent ready = new ManualResetEvent(false);
+			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
+			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
+			m_process.BeginOutputReadLine();
+			m_process.BeginErrorReadLine();
+			if (!ready.WaitOne(60000))
+				throw new Exception("web host did not start: " + Output);
+			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
+
+			XmlDocument answer;
+			if (Soap("KnowledgeVaultService.asmx", VaultNs, "CreateKnowledgeVaultMaster", "<dbUser>root</dbUser><dbPassword></dbPassword>", out answer) != HttpStatusCode.OK)
+				throw new Exception("no system database: " + answer.OuterXml + Output);
+		}
+
+		public string Output
+		{
+			get { lock (m_output) return m_output.ToString(); }
+		}
+
+		// The mails the SMTP listener took (headers and body as sent).
+		public List<string> Mails
+		{
+			get { lock (m_mails) return new List<string>(m_mails); }
+		}
+
+		// A plain SMTP server on the loopback: takes every mail, keeps its DATA.
+		void ServeSmtp()
+		{
+			while (true)
+			{
+				TcpClient client;
+				try { client = m_smtp.AcceptTcpClient(); }
+				catch (Exception) { return; }
+				using (client)
+				using (NetworkStream stream = client.GetStream())
+				{
+					StreamReader reader = new StreamReader(stream, Encoding.ASCII);
+					StreamWriter writer = new StreamWriter(stream, Encoding.ASCII) { AutoFlush = true, NewLine = "\r\n" };
+					writer.WriteLine("220 localhost");
+					StringBuilder data = null;
+					string line;
+					while ((line = reader.ReadLine()) != null)
+					{
+						if (data != null)
+						{
+							if (line == ".")
+							{
+								lock (m_mails) m_mails.Add(data.ToString());
+								data = null;
+								writer.WriteLine("250 ok");
+							}
+							else
+								data.AppendLine(line);
+							continue;
+						}
+						string command = line.ToUpperInvariant();
+						if (command.StartsWith("DATA"))
+						{
+							data = new StringBuilder();
+							writer.WriteLine("354 go on");
+						}
+						else if (command.StartsWith("QUIT"))
+						{
+							writer.WriteLine("221 bye");
+							break;
+						}
+						else
+							writer.WriteLine("250 ok");
+					}
+				}
+			}
+		}
+
+		public static string Text(XmlNode doc, string localName)
+		{
+			XmlNode node = doc.SelectSingleNode("//*[local-name()='" + localName + "']");
+			return node == null ? null : node.InnerText;
+		}
+
+		public static List<string> Attributes(XmlNode doc, string localName, string attribute)
+		{
+			List<string> values = new List<string>();
+			foreach (XmlNode node in doc.SelectNodes("//*[local-name()='" + localName + "']/@" + attribute))
+				values.Add(node.Value);
+			return values;
+		}
+
+		// Posts a SOAP 1.1 request (with a header when given) and returns the status and the envelope.
+		public HttpStatusCode Soap(string service, string ns, string method, string bodyXml, out XmlDocument answer, string headerXml = "")
+		{
+			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
+				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
+				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
+			HttpWebRequest request = (HttpWebRequest)WebRequest.Create(BaseUrl + service);
+			request.Method = "POST";
+			request.ContentType = "text/xml; charset=utf-8";
+			request.Headers.Add("SOAPAction", "\"" + ns + method + "\"");
+			request.Timeout = 300000;
+			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
+			using (Stream s = request.GetRequestStream())
+				s.Write(bytes, 0, bytes.Length);
+			HttpWebResponse response;
+			try { response = (HttpWebResponse)request.GetResponse(); }
+			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
+			using (response)
+			{
+				answer = new XmlDocument();
+				answer.Load(response.GetResponseStream());
+				return response.StatusCode;
+			}
+		}
+
+		public XmlDocument Call(string service, string ns, string method, string bodyXml, string headerXml = "")
+		{
+			XmlDocument answer;
+			HttpStatusCode status = Soap(service, ns, method, bodyXml, out answer, headerXml);
+			Assert.True(status == HttpStatusCode.OK, method + ": " + answer.OuterXml);
+			return answer;
+		}
+
+		// The error code (ExceptionEncoder's sl:errorcode) of a call that must fail.
+		public string Fault(string service, string ns, string method, string bodyXml, string headerXml = "")
+		{
+			XmlDocument answer;
+			HttpStatusCode status = Soap(service, ns, method, bodyXml, out answer, headerXml);
+			Assert.True(status == HttpStatusCode.InternalServerError, method + ": " + answer.OuterXml);
+			return Text(answer, "errorcode");
+		}
+
+		// A SecurityHeader (in the service's namespace) with the ticket of a SOAP sign-in.
+		public string Header(string ns, string user, string password, string vault = null)
+		{
+			XmlDocument answer = vault == null
+				? Call("SecurityService.asmx", SecurityNs, "SignIn2", "<userName>" + user + "</userName><userPassword>" + password + "</userPassword>")
+				: Call("SecurityService.asmx", SecurityNs, "SignIn", "<userName>" + user + "</userName><userPassword>" + password + "</userPassword><knowledgeVault>" + vault + "</knowledgeVault>");
+			return "<SecurityHeader xmlns=\"" + ns + "\"><Ticket>" + Text(answer, "Ticket") + "</Ticket><UserId>" + Text(answer, "UserId") + "</UserId></SecurityHeader>";
+		}
+
+		// An in-process sign-in as the code makes it (SecurityService under an anonymous principal);
+		// the token is then assigned to the thread by the caller.
+		public static Token SignIn(string user, string password, string vault = null)
+		{
+			SecurityService security = new SecurityService();
+			using (SystemPrincipal.Assign())
+				return vault == null ? security.SignIn(user, password) : security.SignIn(user, password, vault);
+		}
+
+		// Adds a vault over SOAP (as the administrator) once; its name is opstest_<name>.
+		public string Vault(string name)
+		{
+			string vault = "opstest_" + name;
+			if (Convert.ToInt64(Scalar("SELECT COUNT(*) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = '" + vault + "'")) == 0)
+				Call("KnowledgeVaultService.asmx", VaultNs, "AddKnowledgeVault", "<vaultName>" + vault + "</vaultName>", Header(VaultNs, "Administrator", ""));
+			return vault;
+		}
+
+		public object Scalar(string sql)
+		{
+			using (MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + DbPort + ";User ID=root;Password="))
+			{
+				connection.Open();
+				return new MySqlCommand(sql, connection).ExecuteScalar();
+			}
+		}
+
+		void DropDatabases()
+		{
+			List<string> names = new List<string>();
+			using (MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + DbPort + ";User ID=root;Password="))
+			{
+				connection.Open();
+				using (MySqlDataReader reader = new MySqlCommand("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE 'opstest\\_%'", connection).ExecuteReader())
+					while (reader.Read())
+						names.Add(reader.GetString(0));
+				foreach (string name in names)
+					new MySqlCommand("DROP DATABASE `" + name + "`", connection).ExecuteNonQuery();
+			}
+		}
+
+		static void Copy(string from, string to)
+		{
+			Directory.CreateDirectory(to);
+			foreach (string file in Directory.GetFiles(from))
+				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+			foreach (string dir in Directory.GetDirectories(from))
+				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
+		}
+
+		public void Dispose()
+		{
+			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
+			m_process.WaitForExit(10000);
+			m_smtp.Stop();
+			try { DropDatabases(); } catch (Exception) { }
+			try { Directory.Delete(m_dir, true); } catch (Exception) { }
+		}
+	}
+
+	[CollectionDefinition("server")]
+	public class ServerCollection : ICollectionFixture<OperationsServer>
+	{
+	}
+}
