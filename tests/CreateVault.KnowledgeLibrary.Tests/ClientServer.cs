@@ -13,6 +13,7 @@ namespace ClientLibraries.Tests
 	// system database (clienttest_*) on the private MariaDB (BACKEND_DB_PORT, default 3330) and a
 	// temporary file store, served by the web host on a free port; its system database is made
 	// through KnowledgeVaultService.CreateKnowledgeVaultMaster. The databases are dropped at the end.
+	// BACKEND_SITE names another site folder to copy.
 	public sealed class ClientServer : IDisposable
 	{
 		readonly Process m_process;
@@ -34,12 +35,14 @@ namespace ClientLibraries.Tests
 			SystemDatabase = "clienttest_" + Guid.NewGuid().ToString("N").Substring(0, 8);
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			string site = Path.Combine(m_dir, "site");
-			Copy(Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
+			Copy(Environment.GetEnvironmentVariable("BACKEND_SITE") ?? Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
 			string config = File.ReadAllText(Path.Combine(site, "web.config"));
 			config = config.Replace("\"KnowledgeVaultMaster\"", "\"" + SystemDatabase + "\"")
 				.Replace("\"127.0.0.1,3330\"", "\"127.0.0.1," + m_dbPort + "\"")
 				.Replace("\"../../.data/filestore\"", "\"" + Path.Combine(m_dir, "filestore") + "\"")
-				.Replace("\"../../", "\"" + root + "/");
+				.Replace("\"../../", "\"" + root + "/")
+				// A 5 MB request limit: the server then refuses to send files over 4 MB whole (1101).
+				.Replace("maxRequestLength=\"51200\"", "maxRequestLength=\"5120\"");
 			File.WriteAllText(Path.Combine(site, "web.config"), config);
 
 			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
@@ -64,6 +67,24 @@ namespace ClientLibraries.Tests
 				"<dbUser>root</dbUser><dbPassword></dbPassword>");
 			if (answer.Contains("Fault>"))
 				throw new Exception("no system database: " + answer + Output);
+		}
+
+		// A new vault (its database is named after it, so the name starts with the system database's).
+		public string CreateVault(string suffix)
+		{
+			string name = SystemDatabase + suffix;
+			string ticket = Soap("SecurityService.asmx", "http://AutodeskDM/Services/Security/01/02/2007/", "SignIn2",
+				"<userName>Administrator</userName><userPassword></userPassword>");
+			int start = ticket.IndexOf("<Ticket>"), end = ticket.IndexOf("</Ticket>");
+			if (start < 0)
+				throw new Exception("no sign-in: " + ticket);
+			string header = "<SecurityHeader xmlns=\"http://AutodeskDM/Services/KnowledgeVault/01/02/2007/\">" +
+				ticket.Substring(start, end + 9 - start) + "</SecurityHeader>";
+			string answer = Soap("KnowledgeVaultService.asmx", "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/", "AddKnowledgeVault",
+				"<vaultName>" + name + "</vaultName>", header);
+			if (answer.Contains("Fault>"))
+				throw new Exception("no vault: " + answer + Output);
+			return name;
 		}
 
 		public string Output
