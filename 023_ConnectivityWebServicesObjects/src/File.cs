@@ -130,11 +130,11 @@ namespace Connectivity.Web.Services.Objects
 			m_checkedOutUserId = srvSideFile.CheckoutUserId; 
 			m_maxCkInVersionNum = srvSideFile.MaxCkInIterationNumber; 
 
-			m_fileClassification = srvSideFile.FileClassification;
+			m_fileClassification = (FileClassification)srvSideFile.FileClassification;
 			m_hidden = srvSideFile.Hidden;
 			m_locked = srvSideFile.Locked;
 			m_cloaked = srvSideFile.Cloaked;
-			m_fileStatus = srvSideFile.FileStatus;
+			m_fileStatus = (FileStatus)srvSideFile.FileStatus;
 			m_isOnSite = srvSideFile.IsOnSite;
 		}
 

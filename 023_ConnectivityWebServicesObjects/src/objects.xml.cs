@@ -4,7 +4,6 @@ namespace Connectivity.Web.Services.Objects {
     using Connectivity.Document;
     using Connectivity.Document.Util;
     using Connectivity.Document.Objects;
-    using Connectivity.Exceptions;
     using System.Collections;
     
     

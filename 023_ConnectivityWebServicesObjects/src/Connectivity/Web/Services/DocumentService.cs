@@ -16,7 +16,6 @@ using Connectivity.Core.Util;
 using Connectivity.Document;
 using Connectivity.Document.Services;
 using Connectivity.Document.Util;
-using Connectivity.Document.Serializable;
 
 namespace Connectivity.Web.Services
 {
@@ -1142,10 +1141,10 @@ namespace Connectivity.Web.Services
                 MemoryStream uploadStream = new MemoryStream(fileContents);
                 // A missing BOM is forwarded as null instead of being converted.
                 Connectivity.Document.Objects.BOM dmBom = ( bom == null ) ? null : bom.ToServerBOM();
-				// Here the SOAP FileClassification is passed straight through, while
+				// Here the SOAP FileClassification is cast by value (the two enums share their values), while
 				// AddUploadedFile converts it by name first.
 				Connectivity.Document.Objects.File file = m_folderService.AddFile( folderId, fileName, comment, 
-					lastWrite, dependFileIds, dependSources, attachFileIds, attachSources, dmBom, uploadStream, fileClassification, hidden );
+					lastWrite, dependFileIds, dependSources, attachFileIds, attachSources, dmBom, uploadStream, (Connectivity.Document.Objects.FileClassification)fileClassification, hidden );
                 return new File(file);
             }
             catch(Exception e)
@@ -1251,7 +1250,7 @@ namespace Connectivity.Web.Services
                 Connectivity.Document.Objects.BOM dmBom = ( bom == null ) ? null : bom.ToServerBOM();
 				Connectivity.Document.Objects.File file = m_fileService.CheckinFile( fileMasterId, comment, keepCheckedOut,
 					lastWrite, dependFileIds, dependSources, attachFileIds, attachSources, dmBom,
-					copyBom, newFileName, fileClassification, hidden, uploadStream );
+					copyBom, newFileName, (Connectivity.Document.Objects.FileClassification)fileClassification, hidden, uploadStream );
                 return new File(file);
 			}
 			catch(Exception e)
@@ -2599,7 +2598,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList dmAssociations = m_fileService.GetLatestFileAssociationsByMasterId(fileMasterId, relation, recurse, includeHidden);
+				ArrayList dmAssociations = m_fileService.GetLatestFileAssociationsByMasterId(fileMasterId, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse, includeHidden);
 
 				FileAssociation[] soapArray;
 				FileAssociation.SetArray(out soapArray, dmAssociations);
@@ -2628,7 +2627,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList dmAssociations = m_fileService.GetLatestFileAssociationsByMasterIds(fileMasterIds, relation, recurse,
+				ArrayList dmAssociations = m_fileService.GetLatestFileAssociationsByMasterIds(fileMasterIds, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden);
 
 				// There is one FileAssociationArray per master id, in the order of fileMasterIds.
@@ -2670,7 +2669,7 @@ namespace Connectivity.Web.Services
 				ArrayList dmFilePaths;
 				ArrayList dmCheckedIn;
 
-				m_fileService.GetAssociatedFilePathsById(fileId, relation, recurse,
+				m_fileService.GetAssociatedFilePathsById(fileId, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden, out dmFilePaths, out dmCheckedIn);
 
 				FilePath[] soapArray;
@@ -2702,7 +2701,7 @@ namespace Connectivity.Web.Services
 				ArrayList dmFilePaths;
 				ArrayList dmCheckedIn;
 
-				m_fileService.GetAssociatedFilePathsByIds(fileIds, relation, recurse,
+				m_fileService.GetAssociatedFilePathsByIds(fileIds, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden, out dmFilePaths, out dmCheckedIn);
 
 				// dmFilePaths[i] and dmCheckedIn[i] are parallel lists for the i-th file id.
@@ -2738,7 +2737,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList dmAssociations = m_fileService.GetFileAssociationsById(fileId, relation, recurse,
+				ArrayList dmAssociations = m_fileService.GetFileAssociationsById(fileId, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden);
 
 				FileAssociation[] soapArray;
@@ -2768,7 +2767,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList dmAssociations = m_fileService.GetFileAssociationsByIds(fileIds, relation, recurse,
+				ArrayList dmAssociations = m_fileService.GetFileAssociationsByIds(fileIds, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden);
 
 				FileAssociationArray[] soapArray = new FileAssociationArray[dmAssociations.Count];
@@ -2808,7 +2807,7 @@ namespace Connectivity.Web.Services
 				ArrayList dmFilePaths;
 				ArrayList dmCheckedIn;
 
-				m_fileService.GetLatestAssociatedFilePathsByMasterId(fileMasterId, relation, recurse,
+				m_fileService.GetLatestAssociatedFilePathsByMasterId(fileMasterId, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden, out dmFilePaths, out dmCheckedIn);
 
 				FilePath[] soapArray;
@@ -2841,7 +2840,7 @@ namespace Connectivity.Web.Services
 				ArrayList dmFilePaths;
 				ArrayList dmCheckedIn;
 
-				m_fileService.GetLatestAssociatedFilePathsByMasterIds(fileMasterIds, relation, recurse,
+				m_fileService.GetLatestAssociatedFilePathsByMasterIds(fileMasterIds, (Connectivity.Document.Objects.AssociationRelationEnum)relation, recurse,
 					includeHidden, out dmFilePaths, out dmCheckedIn);
 
 				FilePathArray[] soapArray = new FilePathArray[dmFilePaths.Count];
@@ -3136,7 +3135,7 @@ namespace Connectivity.Web.Services
 			try
 			{
 				// The status applies to the latest version of the master id only.
-				Connectivity.Document.Objects.File file = m_fileService.SetFileStatusByMasterId( fileMasterId, fileStatus );
+				Connectivity.Document.Objects.File file = m_fileService.SetFileStatusByMasterId( fileMasterId, (Connectivity.Document.Objects.FileStatus)fileStatus );
 				File soapObj = new File(file);
 				return soapObj;
 			}
@@ -3156,7 +3155,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList files = m_fileService.SetFileStatusByMasterIds( fileMasterIds, fileStatus );
+				ArrayList files = m_fileService.SetFileStatusByMasterIds( fileMasterIds, (Connectivity.Document.Objects.FileStatus)fileStatus );
 				File[] soapFiles;
 				File.SetArray(out soapFiles, files);
 				return soapFiles;
@@ -3178,7 +3177,7 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				ArrayList restrictions = m_fileService.GetSetFileStatusByMasterIdsRestrictions( fileMasterIds, fileStatus );
+				ArrayList restrictions = m_fileService.GetSetFileStatusByMasterIdsRestrictions( fileMasterIds, (Connectivity.Document.Objects.FileStatus)fileStatus );
 				DocumentRestrictionArray[] soapRestrictions;
 				DocumentRestrictionArray.SetArray(out soapRestrictions, restrictions);
 				return soapRestrictions;

@@ -1,0 +1,1 @@
+<%@ WebService Class="Connectivity.Web.Services.DocumentService, Connectivity.Web.Services.Objects" %>
