@@ -3,7 +3,8 @@ using System;
 namespace Connectivity.Core.Objects
 {
 	/// <summary>
-	/// The value of one property definition on one entity.
+	/// The value of one property definition on one entity. PropertyInstanceBuilder hands over the
+	/// row's first column (the entity id of the property query) first, then the property definition id.
 	/// </summary>
 	[Serializable]
 	public class PropertyInstance
@@ -13,7 +14,7 @@ namespace Connectivity.Core.Objects
 		private object m_value;
 		private string m_valueType;
 
-		public PropertyInstance(long propertyDefinitionId, long entityId, object value, string valueType)
+		public PropertyInstance(long entityId, long propertyDefinitionId, object value, string valueType)
 		{
 			m_propertyDefinitionId = propertyDefinitionId;
 			m_entityId = entityId;

@@ -1,0 +1,87 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using Xunit;
+
+using Connectivity.Core.Exceptions;
+using Connectivity.Core.Objects;
+using Connectivity.Core.Security;
+using Connectivity.Core.Services;
+using static Connectivity.Core.Operations.Tests.OperationsServer;
+
+namespace Connectivity.Core.Operations.Tests
+{
+	// The core PropertyService's constraints in a vault, and ConfigService's settings kept in the
+	// system database, in-process as a caller signed in to the vault makes them.
+	[Collection("server")]
+	public class ConstraintConfigTests
+	{
+		readonly OperationsServer m_server;
+
+		public ConstraintConfigTests(OperationsServer server)
+		{
+			m_server = server;
+		}
+
+		long Insert(string vault, string sql)
+		{
+			return Convert.ToInt64(m_server.Scalar("USE `" + vault + "`; " + sql + "; SELECT LAST_INSERT_ID()"));
+		}
+
+		[Fact]
+		public void Constraints_are_tested_against_the_tip_iterations_of_their_entity_types()
+		{
+			string vault = m_server.Vault("pc");
+			// A part type of file iterations, a text property and one part whose tip iteration holds "PN-000042".
+			long type = Insert(vault, "INSERT INTO EntityType (Name, RequiredBySystem, EntityClassId) VALUES ('Part', 0, 10)");
+			long def = Insert(vault, "INSERT INTO PropertyDef (EntityClassId, SourceId, FriendlyName, SystemName, DataType) VALUES (10, 2, 'Part Number', 'PartNumber', 'nvarchar')");
+			long master = Insert(vault, "INSERT INTO Entity (EntityClassId, EntityTypeId, CreateDate, CreateUserId) VALUES (9, " + type + ", UTC_TIMESTAMP(), 2)");
+			long iteration = Insert(vault, "INSERT INTO Entity (EntityClassId, EntityTypeId, CreateDate, CreateUserId) VALUES (10, " + type + ", UTC_TIMESTAMP(), 2)");
+			Insert(vault, "INSERT INTO Iteration (IterationId, MasterId, IterationNumber) VALUES (" + iteration + ", " + master + ", 1);" +
+				"INSERT INTO Master (MasterId, TipIterationId, TipCommittedIterationId) VALUES (" + master + ", " + iteration + ", " + iteration + ");" +
+				"INSERT INTO Property (EntityId, PropertyDefId, Value) VALUES (" + iteration + ", " + def + ", 'PN-000042')");
+			Func<long> violations = () => Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM `" + vault + "`.PropConstraintViolation WHERE MasterId = " + master));
+
+			PropertyService properties = new PropertyService(EntityClass.FileIteration);
+			using (SystemPrincipal.Assign(SignIn("Administrator", "", vault)))
+			{
+				Assert.Equal(def, properties.FindPropertyDefinition(def).Id);
+
+				// A default constraint (all types): the value is 9 long.
+				PropertyConstraint longest = properties.AddPropertyConstraint(def, -1, PropertyConstraintType.MaximumLength, "5");
+				Assert.Equal(1L, violations());
+				properties.UpdatePropertyConstraint(longest.Id, "20");
+				Assert.Equal(0L, violations());
+
+				// A constraint of the part type shadows the default one for parts, until it is deleted.
+				PropertyConstraint typed = properties.AddPropertyConstraint(def, type, PropertyConstraintType.MaximumLength, "3");
+				Assert.Equal(1L, violations());
+				Iteration tip = new Iteration(iteration, DateTime.UtcNow, 2, "Administrator", true, master, 1, "", type, true);
+				PropertyConstraintFailure failure = Assert.IsType<PropertyConstraintFailure>(Assert.Single(properties.TestConstraints(new List<Iteration> { tip })));
+				Assert.Equal(typed.Id, failure.PropertyConstraintId);
+				properties.DeletePropertyConstraint(typed.Id);
+				Assert.Equal(0L, violations());
+
+				// CorePropertyErrCodes.InvalidConstraintExpression, InvalidPropertyConstraintEntityTypeId; CoreErrCodes.BadId.
+				Assert.Equal(CorePropertyErrCodes.InvalidConstraintExpression, Assert.Throws<EncodableException>(() => properties.AddPropertyConstraint(def, -1, PropertyConstraintType.Case, "Shouting")).Code);
+				Assert.Equal(CorePropertyErrCodes.InvalidPropertyConstraintEntityTypeId, Assert.Throws<EncodableException>(() => properties.AddPropertyConstraint(def, 0, PropertyConstraintType.MaximumLength, "3")).Code);
+				Assert.Equal(CoreErrCodes.BadId, Assert.Throws<CoreException>(() => properties.DeletePropertyConstraint(typed.Id)).Code);
+			}
+		}
+
+		[Fact]
+		public void The_incremental_backup_setting_stays_off_behind_its_facility_check()
+		{
+			ConfigService config = new ConfigService();
+			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
+			{
+				Assert.True(config.GetDefaultIncrementalBackupRestoreConfiguration());
+				// IncrementalBackupRestore is a facility without a key here: the setting reads false
+				// and a write is ignored (no option is stored).
+				config.SetIncrementalBackupRestoreConfiguration(true);
+				Assert.False(config.GetIncrementalBackupRestoreConfiguration());
+				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + SystemDatabase + ".KnowledgeOption WHERE OptionName = 'IncrementalBackupRestoreEnabled'")));
+			}
+		}
+	}
+}
