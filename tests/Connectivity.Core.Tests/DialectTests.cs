@@ -35,7 +35,23 @@ namespace Connectivity.Core.Tests
 			Assert.StartsWith("BEGIN NOT ATOMIC IF NOT EXISTS (select 1) THEN",
 				SqlAccess.MapDialect("IF NOT EXISTS (select 1) BEGIN\n DELETE FROM t\nEND"));
 			// Other text passes as it is.
+			Assert.Equal("SELECT @x FROM t", SqlAccess.MapDialect("SELECT @x FROM t"));
 			Assert.Equal("SELECT 1 WHERE EXISTS (SELECT 1)", SqlAccess.MapDialect("SELECT 1 WHERE EXISTS (SELECT 1)"));
+		}
+
+		[Fact]
+		public void TableVariablesBecomeTemporaryTables()
+		{
+			// ObjectsImpl.SQLBuilder with IdentifierTable: one auxiliary statement a line, then the query.
+			string batch = "DECLARE @Identifiers1 TABLE (Id BIGINT)\n" +
+				"INSERT INTO @Identifiers1 SELECT Value FROM uf_TextSplitToBigIntArray(N'4,5', N',')\n" +
+				"INSERT INTO vw_AuditLog (EntityId) SELECT Id FROM @Identifiers1\n\n" +
+				"SELECT\na.EntityId\nFROM Property AS a\nINNER JOIN (SELECT Id FROM @Identifiers1) AS t1 ON t1.Id=a.EntityId\n";
+			Assert.Equal("DROP TEMPORARY TABLE IF EXISTS Identifiers1; CREATE TEMPORARY TABLE Identifiers1 (Id BIGINT);\n" +
+				"INSERT INTO Identifiers1 SELECT Value FROM JSON_TABLE(CONCAT('[', '4,5', ']'), '$[*]' COLUMNS (Value BIGINT PATH '$')) AS split1;\n" +
+				"INSERT INTO vw_AuditLog (EntityId) SELECT Id FROM Identifiers1;\n\n" +
+				"SELECT\na.EntityId\nFROM Property AS a\nINNER JOIN (SELECT Id FROM Identifiers1) AS t1 ON t1.Id=a.EntityId\n",
+				SqlAccess.MapDialect(batch));
 		}
 	}
 }

@@ -42,6 +42,8 @@ namespace Connectivity.Core.Database
 		private static readonly Regex s_ifExistsBlock = new Regex(@"^\s*if\s+(not\s+)?exists\s*(\(.*\))\s*BEGIN\s+(.*?)\s*END\s*;?\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 		private static readonly Regex s_useDatabase = new Regex(@"^\s*use\s+(\[[^\]]+\]|\S+)\s+(?=\S)", RegexOptions.IgnoreCase);
 		private static readonly Regex s_execProcedure = new Regex(@"^EXEC(?:UTE)?\s+([\w.]+)\s*(.*)$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+		private static readonly Regex s_tableVariable = new Regex(@"^[ \t]*DECLARE\s+@(\w+)\s+TABLE\s*(\(.*\))[ \t]*;?[ \t\r]*$", RegexOptions.IgnoreCase | RegexOptions.Multiline);
+		private static readonly Regex s_textSplit = new Regex(@"\buf_TextSplitToBigIntArray\s*\(\s*N?'([^']*)'\s*,\s*N?','\s*\)", RegexOptions.IgnoreCase);
 		private static readonly Regex s_grantServerPermission = new Regex(@"\bGRANT\s+VIEW\s+(SERVER\s+STATE|ANY\s+DEFINITION)\s+TO\s+", RegexOptions.IgnoreCase);
 
 		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
@@ -251,7 +253,8 @@ namespace Connectivity.Core.Database
 		/// is the view master.fn_my_permissions, a batch "[use db] if [not] exists (...) BEGIN ... END" (one
 		/// statement a line, EXEC sp args being CALL sp(args)) is a compound statement (after USE db),
 		/// and the server permissions VIEW SERVER STATE and
-		/// VIEW ANY DEFINITION are MariaDB's PROCESS and SHOW VIEW on *.*.
+		/// VIEW ANY DEFINITION are MariaDB's PROCESS and SHOW VIEW on *.*; table variables see
+		/// MapTableVariables.
 		/// </summary>
 		internal static string MapDialect(string commandText)
 		{
@@ -262,6 +265,7 @@ namespace Connectivity.Core.Database
 				string permission = match.Groups[1].Value.StartsWith("SERVER", StringComparison.OrdinalIgnoreCase) ? "PROCESS" : "SHOW VIEW";
 				return "GRANT " + permission + " ON *.* TO ";
 			});
+			text = MapTableVariables(text);
 			string use = string.Empty;
 			Match useMatch = s_useDatabase.Match(text);
 			if (useMatch.Success)
@@ -287,6 +291,33 @@ namespace Connectivity.Core.Database
 				text = compound.ToString();
 			}
 			return use + text;
+		}
+
+		/// <summary>
+		/// A batch with table variables (the search's auxiliary tables, one statement a line before the
+		/// query): "DECLARE @t TABLE (...)" is a temporary table t made anew, @t is t, the lines that
+		/// fill it are statements of their own, and the table-valued uf_TextSplitToBigIntArray(N'1,2', N',')
+		/// is the JSON_TABLE of those numbers (column Value).
+		/// </summary>
+		private static string MapTableVariables(string text)
+		{
+			MatchCollection declarations = s_tableVariable.Matches(text);
+			if (declarations.Count == 0)
+				return text;
+			int split = 0;
+			text = s_textSplit.Replace(text, delegate(Match match)
+			{
+				return "JSON_TABLE(CONCAT('[', '" + match.Groups[1].Value + "', ']'), '$[*]' COLUMNS (Value BIGINT PATH '$')) AS split" + (++split);
+			});
+			text = s_tableVariable.Replace(text, "DROP TEMPORARY TABLE IF EXISTS $1; CREATE TEMPORARY TABLE $1 $2;");
+			foreach (Match declaration in declarations)
+			{
+				string name = declaration.Groups[1].Value;
+				text = Regex.Replace(text, "@" + name + @"\b", name);
+				text = Regex.Replace(text, @"^([ \t]*INSERT\s+INTO\s+(" + name + @"\b|vw_AuditLog\b.*\bFROM\s+" + name + @"\b).*?)[ \t;]*$", "$1;",
+					RegexOptions.IgnoreCase | RegexOptions.Multiline);
+			}
+			return text;
 		}
 
 		private static void SetSqlMode(TransactionContext context, bool mssql)
