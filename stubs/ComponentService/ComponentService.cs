@@ -442,7 +442,7 @@ namespace ComponentService
 					{
 						if (prop.Id != attr.PropId)
 							continue;
-						Doc.PropDef def = defs == null ? null : Array.Find(defs, d => d.SetId == prop.PropSetId && d.PropId == prop.PropId);
+						Doc.PropDef def = defs == null ? null : Array.Find(defs, d => SetId(d.SetId) == SetId(prop.PropSetId) && d.PropId == prop.PropId);
 						if (def == null)
 							continue;
 						PropInst inst = new PropInst();
@@ -494,6 +494,12 @@ namespace ComponentService
 					}
 				}
 				return hits;
+			}
+
+			// A property set id as the vault keeps it: "{32853F0F-...}" and "32853f0f-..." are one set.
+			static string SetId(string id)
+			{
+				return id == null ? null : id.Trim('{', '}').ToLowerInvariant();
 			}
 
 			static bool Contains(string value, string text)
