@@ -132,7 +132,14 @@ namespace Connectivity.Explorer
 			Form.ExplorerStatusBar.Panels.User.Text = connection.LoginPreferences.CurrentLogin.UserName + " @ " + connection.LoginPreferences.CurrentLogin.Server;
 			foreach (IVaultApplicationBasePlugin plugin in m_plugins)
 				plugin.LoadComplete();
-			Form.NavigationControl.SetRoot(Folders.GetRootFolder() as IExplorerObject);
+			try
+			{
+				Form.NavigationControl.SetRoot(Folders.GetRootFolder() as IExplorerObject);
+			}
+			catch (Exception ex)
+			{
+				Connectivity.Common.CommonMessageBox.Show(ex);
+			}
 			Form.FormClosed += delegate { Exit(); };
 			return Form;
 		}
@@ -157,15 +164,19 @@ namespace Connectivity.Explorer
 		private static List<Type> FindTypes(Type contract)
 		{
 			List<Type> found = new List<Type>();
-			string dir = Path.GetDirectoryName(typeof(ExplorerStart).Assembly.Location);
+			string dir = AppDomain.CurrentDomain.BaseDirectory;
 			foreach (string file in Directory.GetFiles(dir, "Connectivity.*.dll"))
 			{
 				Assembly assembly;
 				try
 				{
-					assembly = Assembly.LoadFrom(file);
+					assembly = Assembly.Load(AssemblyName.GetAssemblyName(file));
 				}
 				catch (BadImageFormatException)
+				{
+					continue;
+				}
+				catch (FileLoadException)
 				{
 					continue;
 				}
