@@ -7,7 +7,6 @@ using Connectivity.Explorer.Document;
 
 using Connectivity.Common;
 
-using Utilities;
 
 using AceCopyDesign;
  
@@ -267,7 +266,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                         bool parentIsDgn =     FixReferenceUtils.IsDgnFile(parent);
 
                         progressNotifier.LabelText = CommonProgressDlg.FormatLabelText(
-                            string.Format(ResourceUtil.GetString("renameProcessingFile"), Path.GetFileName(parent)), '\\');
+                            string.Format(Utilities.ResourceUtil.GetString("renameProcessingFile"), Path.GetFileName(parent)), '\\');
 
                         AceCDProject project = new AceCDProject();
                         ArrayList nodes = new ArrayList();
@@ -290,7 +289,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                             }
                             catch(Exception)
                             {
-                                renameResults.Add(new AutocadRepairFileResult(parent, false, ResourceUtil.GetString("renameCannotOpenFile")));
+                                renameResults.Add(new AutocadRepairFileResult(parent, false, Utilities.ResourceUtil.GetString("renameCannotOpenFile")));
                             }
 
                             // If the constructor threw, db is still null or holds the previous
@@ -298,7 +297,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                             // catch and end the whole parent loop.
                             if ( !db.IsSupportedFileVersion() )
                             {
-                                renameResults.Add(new AutocadRepairFileResult(parent, false, ResourceUtil.GetString("renameACADOldVersion")));
+                                renameResults.Add(new AutocadRepairFileResult(parent, false, Utilities.ResourceUtil.GetString("renameACADOldVersion")));
                                 // Returns false with the cancel meaning, not an error flag.
                                 // Parents already saved stay modified, and m_renameOps is never
                                 // processed.
@@ -315,7 +314,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 
                             // update status bar						
                             progressNotifier.LabelText = CommonProgressDlg.FormatLabelText(
-                                string.Format(ResourceUtil.GetString("renameRenamingFile"), 
+                                string.Format(Utilities.ResourceUtil.GetString("renameRenamingFile"), 
                                 Path.GetFileName(pathOld), Path.GetFileName(pathNew)), '\\');
 
                             // use cache to determine if file should be renamed
@@ -357,7 +356,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                                 string aceNewParent = CopyUtils.ReplaceString(aceOldParent, aceOldFileName, aceNewFileName);
                                 string acePath = parent.Replace(aceOldParent, aceNewParent);
                                 progressNotifier.LabelText = CommonProgressDlg.FormatLabelText(
-                                    string.Format(ResourceUtil.GetString("renameRenamingFile"), 
+                                    string.Format(Utilities.ResourceUtil.GetString("renameRenamingFile"), 
                                     Path.GetFileName(parent), Path.GetFileName(acePath)), '\\');
 
                                 result = RenameFile(parent, acePath);
@@ -399,7 +398,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                                 if ( err != AceCDProject.Error.Success )
                                 {
                                     renameResults.Add(new AutocadRepairFileResult(parent, 
-                                        false, ResourceUtil.GetString("acadFileSaveError")));
+                                        false, Utilities.ResourceUtil.GetString("acadFileSaveError")));
                                     // Leaves the parent loop, so later parents in the processing
                                     // order are not repaired. The plain renames below still run.
                                     break;
@@ -421,7 +420,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                         catch (Exception)
                         {
 							// report the error back to the user
-                            renameResults.Add(new AutocadRepairFileResult(parent, false, ResourceUtil.GetString("acadFileSaveError")));
+                            renameResults.Add(new AutocadRepairFileResult(parent, false, Utilities.ResourceUtil.GetString("acadFileSaveError")));
                         }
                         progressNotifier.IncrementProgress();
                     }
@@ -458,7 +457,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 
                     // update status bar
                     progressNotifier.LabelText = CommonProgressDlg.FormatLabelText(
-                        string.Format(ResourceUtil.GetString("renameRenamingFile"), 
+                        string.Format(Utilities.ResourceUtil.GetString("renameRenamingFile"), 
                             Path.GetFileName(pathOld), Path.GetFileName(pathNew)), '\\');
 
                     // Files already copied as children are not skipped here. Their target now

@@ -139,7 +139,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                     InitializeHost();
                     // The handler is subscribed in the same branch that sets the flag, so it is
                     // added only once.
-                    Application.ApplicationExit += new EventHandler(OnApplicationExit);
+                    System.Windows.Forms.Application.ApplicationExit += new EventHandler(OnApplicationExit);
                     m_bHostInitialized = true;
                 }
             }

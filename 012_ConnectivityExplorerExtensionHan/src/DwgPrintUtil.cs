@@ -12,7 +12,6 @@ using Autodesk.AutoCAD.Runtime;
 using Connectivity.Common.BatchPlot;
 using Connectivity.Explorer.Framework;
 using Microsoft.Win32;
-using Utilities;
 
 namespace Connectivity.Explorer.ExtensionHandlerAutocad
 {
@@ -544,12 +543,12 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                 // localized messages. All other exceptions are rethrown.
                 if (ex.Message == "eSecErrorDecryptingData")
                 {
-                    throw new System.Exception(ResourceUtil.GetString("passwordRequiredforOpen"));
+                    throw new System.Exception(Utilities.ResourceUtil.GetString("passwordRequiredforOpen"));
                 }
 
                 if (ex.Message == "eBadDwgHeader")
                 {
-                    throw new System.Exception(ResourceUtil.GetString("badDwgHeader"));
+                    throw new System.Exception(Utilities.ResourceUtil.GetString("badDwgHeader"));
                 }
 
                 throw ex;

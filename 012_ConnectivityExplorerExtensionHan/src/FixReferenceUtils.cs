@@ -4,6 +4,7 @@ using System.Collections;
 using System.IO;
 
 using Connectivity.Common;
+using StringUtils = Connectivity.Common.Utils.StringUtils;
 using Connectivity.Explorer.Document;
 using Connectivity.Explorer.Framework;
 using Connectivity.Services.Document;

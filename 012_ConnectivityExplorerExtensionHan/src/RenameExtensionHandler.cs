@@ -8,6 +8,7 @@ using Connectivity.Common;
 using Connectivity.Common.Utils;
 using Connectivity.Proxies;
 using Connectivity.Proxies.Document;
+using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.Document;
 

@@ -99,6 +99,31 @@ namespace Connectivity.Explorer.Document
 			}
 		}
 
+		/// <summary>
+		/// The file version (one item per vault path) followed by its related files' paths:
+		/// children one level or all levels, parents and both by the server's path associations.
+		/// </summary>
+		public static ArrayList GetDependencyList(FileVersion fileVersion, FileVersion.DependencyRelationEnum relations, bool getLatest, bool recurseChildren, bool recurseParents, File.Attributes fileAttribs)
+		{
+			ArrayList items = new ArrayList();
+			foreach (Folder folder in fileVersion.File.ParentFolders)
+				items.Add(new EnhancedHierarchyItem(folder.FullName.TrimEnd('/') + "/" + fileVersion.Name, fileVersion));
+			ArrayList paths;
+			if (relations == FileVersion.DependencyRelationEnum.None)
+				paths = new ArrayList();
+			else if (relations == FileVersion.DependencyRelationEnum.Children)
+				paths = fileVersion.GetChildPaths(recurseChildren, getLatest, fileAttribs);
+			else
+				paths = fileVersion.GetPathsByDependencies(relations, getLatest, fileAttribs);
+			foreach (FileVersion.Path path in paths)
+			{
+				EnhancedHierarchyItem match;
+				if (FindMatchingFileInList(items, path.VirtualPath, null, out match) < 0)
+					items.Add(new EnhancedHierarchyItem(path.VirtualPath, path.FileVersion));
+			}
+			return items;
+		}
+
 		public static void FormLocalPathsFromVirtualPaths(ArrayList items, string root, string dir)
 		{
 			foreach (EnhancedHierarchyItem item in items)

@@ -180,6 +180,8 @@ namespace Connectivity.Services.Document
             Hidden = 0x1,
             Referenced = 0x2,
             AssociationStatusKnown = 0x4,
+            Commented = 0x8,
+            Dep_Synched = 0x10,
         }
 
         public enum RenameSettings
