@@ -1,0 +1,225 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Threading;
+using System.Xml;
+using MySqlConnector;
+using Xunit;
+
+namespace Connectivity.Web.Services.Document.Tests
+{
+	// A new install of its own on the private MariaDB (BACKEND_DB_PORT, default 3330): a copy of the site
+	// whose web.config names a fresh system database (doctest_*), its own logins, file store and a script
+	// store holding 008's and 010's scripts; the master made by CreateKnowledgeVaultMaster, a vault by
+	// AddKnowledgeVault (which installs the document product into it), and the administrator signed into it.
+	public sealed class DocumentServer : IDisposable
+	{
+		public const string VaultNs = "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/";
+		public const string SecurityNs = "http://AutodeskDM/Services/Security/01/02/2007/";
+		public const string DocNs = "http://AutodeskDM/Services/Document/01/02/2007/";
+		const string DbAdmin = "<dbUser>root</dbUser><dbPassword></dbPassword>";
+
+		readonly Process m_process;
+		readonly StringBuilder m_output = new StringBuilder();
+		readonly string m_dir;
+
+		public string Suffix { get; private set; }
+		public string BaseUrl { get; private set; }
+		public string DbPort { get; private set; }
+		public string VaultName { get; private set; }
+		public string Header { get; private set; }
+
+		public DocumentServer()
+		{
+			string root = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(root, "BackEnd.slnx")))
+				root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
+			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
+			Suffix = Guid.NewGuid().ToString("N").Substring(0, 8);
+			string systemDatabase = "doctest_" + Suffix;
+			m_dir = Path.Combine(Path.GetTempPath(), systemDatabase);
+			string site = Path.Combine(m_dir, "site");
+			Copy(Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
+			foreach (string dll in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll"))
+				File.Copy(dll, Path.Combine(site, "bin", Path.GetFileName(dll)), true);
+			string config = File.ReadAllText(Path.Combine(site, "web.config"));
+			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + systemDatabase + "\"");
+			config = Regex.Replace(config, "<systemSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<systemSecurity user=\"docsys_" + Suffix + "\" password=\"pw-" + Suffix + "\"");
+			config = Regex.Replace(config, "<siteSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<siteSecurity user=\"docsite_" + Suffix + "\" password=\"pw-" + Suffix + "\"");
+			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
+			config = Regex.Replace(config, "<product name=\"Connectivity.Content\".*?</product>", string.Empty, RegexOptions.Singleline);
+			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
+			config = Regex.Replace(config, "<systemScripts value=\"[^\"]*\"", "<systemScripts value=\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Scripts") + "\"");
+			config = config.Replace("\"../../", "\"" + root + "/");
+			if (Environment.GetEnvironmentVariable("DOCTEST_TRACE") != null)
+				config = config.Replace("</configuration>", "<system.diagnostics><switches><add name=\"ErrorCodeSwitch\" value=\"4\" /></switches><trace autoflush=\"true\"><listeners><add name=\"c\" type=\"System.Diagnostics.ConsoleTraceListener\" /></listeners></trace></system.diagnostics></configuration>");
+			File.WriteAllText(Path.Combine(site, "web.config"), config);
+
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+			probe.Stop();
+			ProcessStartInfo start = new ProcessStartInfo("mono",
+				"\"" + typeof(WebHost.Program).Assembly.Location + "\" --site \"" + site + "\" --port " + port);
+			start.UseShellExecute = false;
+			start.RedirectStandardOutput = true;
+			start.RedirectStandardError = true;
+			m_process = Process.Start(start);
+			ManualResetEvent ready = new ManualResetEvent(false);
+			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
+			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
+			m_process.BeginOutputReadLine();
+			m_process.BeginErrorReadLine();
+			if (!ready.WaitOne(60000))
+				throw new Exception("web host did not start: " + Output);
+			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
+
+			XmlDocument answer;
+			if (Soap("KnowledgeVaultService.asmx", VaultNs, "CreateKnowledgeVaultMaster", DbAdmin, out answer) != HttpStatusCode.OK)
+				throw new Exception("no system database: " + answer.OuterXml + Output);
+			answer = Call("SecurityService.asmx", SecurityNs, "SignIn2", "<userName>Administrator</userName><userPassword></userPassword>");
+			string ticket = "<Ticket>" + Text(answer, "Ticket") + "</Ticket><UserId>" + Text(answer, "UserId") + "</UserId>";
+			VaultName = "DocVault" + Suffix;
+			Call("KnowledgeVaultService.asmx", VaultNs, "AddKnowledgeVault", "<vaultName>" + VaultName + "</vaultName>",
+				"<SecurityHeader xmlns=\"" + VaultNs + "\">" + ticket + "</SecurityHeader>");
+			answer = Call("SecurityService.asmx", SecurityNs, "SignIn", "<userName>Administrator</userName><userPassword></userPassword><knowledgeVault>" + VaultName + "</knowledgeVault>");
+			Header = "<SecurityHeader xmlns=\"" + DocNs + "\"><Ticket>" + Text(answer, "Ticket") + "</Ticket><UserId>" + Text(answer, "UserId") + "</UserId></SecurityHeader>";
+		}
+
+		public string Output
+		{
+			get { lock (m_output) return m_output.ToString(); }
+		}
+
+		public static string Text(XmlNode doc, string localName)
+		{
+			XmlNode node = doc.SelectSingleNode("//*[local-name()='" + localName + "']");
+			return node == null ? null : node.InnerText;
+		}
+
+		public static List<string> Texts(XmlNode doc, string localName)
+		{
+			List<string> values = new List<string>();
+			foreach (XmlNode node in doc.SelectNodes("//*[local-name()='" + localName + "']"))
+				values.Add(node.InnerText);
+			return values;
+		}
+
+		public static string Attribute(XmlNode doc, string localName, string attribute)
+		{
+			XmlNode node = doc.SelectSingleNode("//*[local-name()='" + localName + "']/@" + attribute);
+			return node == null ? null : node.Value;
+		}
+
+		public static List<string> Attributes(XmlNode doc, string localName, string attribute)
+		{
+			List<string> values = new List<string>();
+			foreach (XmlNode node in doc.SelectNodes("//*[local-name()='" + localName + "']/@" + attribute))
+				values.Add(node.Value);
+			return values;
+		}
+
+		public HttpStatusCode Soap(string service, string ns, string method, string bodyXml, out XmlDocument answer, string headerXml = "")
+		{
+			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
+				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
+				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
+			HttpWebRequest request = (HttpWebRequest)WebRequest.Create(BaseUrl + service);
+			request.Method = "POST";
+			request.ContentType = "text/xml; charset=utf-8";
+			request.Headers.Add("SOAPAction", "\"" + ns + (ns.EndsWith("/") ? "" : "/") + method + "\"");
+			request.Timeout = 300000;
+			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
+			using (Stream s = request.GetRequestStream())
+				s.Write(bytes, 0, bytes.Length);
+			HttpWebResponse response;
+			try { response = (HttpWebResponse)request.GetResponse(); }
+			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
+			using (response)
+			{
+				answer = new XmlDocument();
+				answer.Load(response.GetResponseStream());
+				return response.StatusCode;
+			}
+		}
+
+		public XmlDocument Call(string service, string ns, string method, string bodyXml, string headerXml = "")
+		{
+			XmlDocument answer;
+			HttpStatusCode status = Soap(service, ns, method, bodyXml, out answer, headerXml);
+			Assert.True(status == HttpStatusCode.OK, method + ": " + answer.OuterXml);
+			return answer;
+		}
+
+		// A DocumentService call, signed into the vault, that must succeed.
+		public XmlDocument Doc(string method, string bodyXml)
+		{
+			return Call("DocumentService.asmx", DocNs, method, bodyXml, Header);
+		}
+
+		// The error code of a DocumentService call that must fail.
+		public string DocFault(string method, string bodyXml)
+		{
+			XmlDocument answer;
+			HttpStatusCode status = Soap("DocumentService.asmx", DocNs, method, bodyXml, out answer, Header);
+			Assert.True(status == HttpStatusCode.InternalServerError, method + ": " + answer.OuterXml);
+			string code = Text(answer, "errorcode");
+			Assert.True(code != null, method + ": " + answer.OuterXml + Output);
+			return code;
+		}
+
+		public static string Code(System.Enum code)
+		{
+			return System.Convert.ToInt32(code).ToString();
+		}
+
+		public MySqlConnection Connect()
+		{
+			MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + DbPort + ";User ID=root;Password=");
+			connection.Open();
+			return connection;
+		}
+
+		static void Copy(string from, string to)
+		{
+			Directory.CreateDirectory(to);
+			foreach (string file in Directory.GetFiles(from))
+				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+			foreach (string dir in Directory.GetDirectories(from))
+				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
+		}
+
+		public void Dispose()
+		{
+			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
+			m_process.WaitForExit(10000);
+			try
+			{
+				using (MySqlConnection connection = Connect())
+				{
+					List<string> drops = new List<string>();
+					using (MySqlDataReader reader = new MySqlCommand("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE '%" + Suffix + "%'", connection).ExecuteReader())
+						while (reader.Read())
+							drops.Add("DROP DATABASE `" + reader.GetString(0) + "`");
+					using (MySqlDataReader reader = new MySqlCommand("SELECT User, Host FROM mysql.user WHERE User LIKE '%" + Suffix + "%'", connection).ExecuteReader())
+						while (reader.Read())
+							drops.Add("DROP USER '" + reader.GetString(0) + "'@'" + reader.GetString(1) + "'");
+					foreach (string drop in drops)
+						new MySqlCommand(drop, connection).ExecuteNonQuery();
+				}
+			}
+			catch (Exception) { }
+			try { Directory.Delete(m_dir, true); } catch (Exception) { }
+		}
+	}
+
+	[CollectionDefinition("document")]
+	public class DocumentCollection : ICollectionFixture<DocumentServer>
+	{
+	}
+}
