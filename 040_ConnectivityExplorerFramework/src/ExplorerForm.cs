@@ -244,7 +244,7 @@ namespace Connectivity.Explorer.Framework
 			Size = new Size(1000, 680);
 			StartPosition = FormStartPosition.CenterScreen;
 			m_split.Dock = DockStyle.Fill;
-			m_split.SplitterDistance = 260;
+			m_split.FixedPanel = FixedPanel.Panel1;
 			m_navigation.Dock = DockStyle.Fill;
 			m_split.Panel1.Controls.Add(m_navigation);
 			ToolStripMenuItem file = new ToolStripMenuItem("&File");
@@ -446,6 +446,12 @@ namespace Connectivity.Explorer.Framework
 			}
 			context.ChangeList.Publish();
 			UpdateCommands();
+		}
+
+		protected override void OnLoad(EventArgs e)
+		{
+			base.OnLoad(e);
+			m_split.SplitterDistance = Math.Min(260, Math.Max(50, m_split.Width / 3));
 		}
 
 		protected override void OnFormClosed(FormClosedEventArgs e)
