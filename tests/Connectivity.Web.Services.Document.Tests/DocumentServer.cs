@@ -19,6 +19,9 @@ namespace Connectivity.Web.Services.Document.Tests
 	// AddKnowledgeVault (which installs the document product into it), and the administrator signed into it.
 	public sealed class DocumentServer : IDisposable
 	{
+		// Waits on VaultSprocs.sql kv_EmitPropertyDefs giving its columns in the order 008's BuildPropertyDef hands them to
+		// PropertyDefinition (set id in column 4): until then the indexing of a vault's second file throws.
+		public const string NeedsPropertyDefOrder = "needs kv_EmitPropertyDefs in PropertyDefinition's order (second file's indexing)";
 		public const string VaultNs = "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/";
 		public const string SecurityNs = "http://AutodeskDM/Services/Security/01/02/2007/";
 		public const string DocNs = "http://AutodeskDM/Services/Document/01/02/2007/";
@@ -152,7 +155,7 @@ namespace Connectivity.Web.Services.Document.Tests
 		{
 			XmlDocument answer;
 			HttpStatusCode status = Soap(service, ns, method, bodyXml, out answer, headerXml);
-			Assert.True(status == HttpStatusCode.OK, method + ": " + answer.OuterXml);
+			Assert.True(status == HttpStatusCode.OK, method + ": " + answer.OuterXml + Output);
 			return answer;
 		}
 
@@ -171,6 +174,21 @@ namespace Connectivity.Web.Services.Document.Tests
 			string code = Text(answer, "errorcode");
 			Assert.True(code != null, method + ": " + answer.OuterXml + Output);
 			return code;
+		}
+
+		// A new folder below the root, named uniquely; returns its id.
+		public string NewFolder(string name)
+		{
+			string rootId = Attribute(Doc("GetFolderRoot", ""), "GetFolderRootResult", "Id");
+			return Attribute(Doc("AddFolder", "<name>" + name + Guid.NewGuid().ToString("N").Substring(0, 6) + "</name><parentId>" + rootId + "</parentId><isLibrary>false</isLibrary>"), "AddFolderResult", "Id");
+		}
+
+		// AddFile's body: the file's bytes, no associations, no BOM.
+		public static string AddFileBody(string folderId, string name, string contents)
+		{
+			return "<folderId>" + folderId + "</folderId><fileName>" + name + "</fileName><comment>added</comment><lastWrite>2024-05-01T10:00:00Z</lastWrite>" +
+				"<dependFileIds /><dependSources /><attachFileIds /><attachSources /><fileClassification>None</fileClassification><hidden>false</hidden>" +
+				"<fileContents>" + Convert.ToBase64String(Encoding.UTF8.GetBytes(contents)) + "</fileContents>";
 		}
 
 		public static string Code(System.Enum code)
@@ -198,6 +216,8 @@ namespace Connectivity.Web.Services.Document.Tests
 		{
 			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
 			m_process.WaitForExit(10000);
+			if (Environment.GetEnvironmentVariable("DOCTEST_KEEP") != null)
+				return;
 			try
 			{
 				using (MySqlConnection connection = Connect())
