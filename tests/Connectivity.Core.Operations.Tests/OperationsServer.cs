@@ -46,6 +46,8 @@ namespace Connectivity.Core.Operations.Tests
 			while (!File.Exists(Path.Combine(Root, "BackEnd.slnx")))
 				Root = Path.GetDirectoryName(Root.TrimEnd(Path.DirectorySeparatorChar));
 			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
+			// App.config's scripts store (Scripts, with Migration/) is taken from the current folder.
+			Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
 			DropDatabases();
 			m_smtp = new TcpListener(IPAddress.Loopback, 0);
 			m_smtp.Start();

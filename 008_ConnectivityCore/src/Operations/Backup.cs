@@ -107,7 +107,7 @@ namespace Connectivity.Core.Operations
             // survives as a usable one.
             try
             {
-                DirectoryInfo subDirDB = backupDir.CreateSubdirectory("databases"),
+                DirectoryInfo subDirDB = backupDir.CreateSubdirectory("Databases"),
                               subDirFS = backupDir.CreateSubdirectory("FileStores");
 
                 var contents = new BackupContents();

@@ -282,28 +282,38 @@ END$$
 
 CREATE OR REPLACE PROCEDURE GetAllKnowledgeVaults(IN p_Server VARCHAR(255))
 BEGIN
-  SELECT VaultId, Name, Description, VaultGuid, CreateDate, CreateUserId FROM KnowledgeVault ORDER BY Name;
+  -- The third column is the vault's file store at the site (KnowledgeVaults reads it as the NTFS root).
+  SELECT v.VaultId, v.Name, IFNULL(vs.FSPath, ''), v.VaultGuid, v.CreateDate, v.CreateUserId
+    FROM KnowledgeVault v
+    LEFT JOIN VaultSite vs ON vs.VaultGuid = v.VaultGuid AND vs.Server = p_Server ORDER BY v.Name;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetKnowledgeVaultById(IN p_VaultId BIGINT, IN p_Server VARCHAR(255))
 BEGIN
-  SELECT VaultId, Name, Description, VaultGuid, CreateDate, CreateUserId FROM KnowledgeVault WHERE VaultId = p_VaultId;
+  SELECT v.VaultId, v.Name, IFNULL(vs.FSPath, ''), v.VaultGuid, v.CreateDate, v.CreateUserId
+    FROM KnowledgeVault v
+    LEFT JOIN VaultSite vs ON vs.VaultGuid = v.VaultGuid AND vs.Server = p_Server WHERE v.VaultId = p_VaultId;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetKnowledgeVaultByName(IN p_Name VARCHAR(255), IN p_Server VARCHAR(255))
 BEGIN
-  SELECT VaultId, Name, Description, VaultGuid, CreateDate, CreateUserId FROM KnowledgeVault WHERE Name = p_Name;
+  SELECT v.VaultId, v.Name, IFNULL(vs.FSPath, ''), v.VaultGuid, v.CreateDate, v.CreateUserId
+    FROM KnowledgeVault v
+    LEFT JOIN VaultSite vs ON vs.VaultGuid = v.VaultGuid AND vs.Server = p_Server WHERE v.Name = p_Name;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetKnowledgeVaultByGuid(IN p_VaultGuid VARCHAR(36), IN p_Server VARCHAR(255))
 BEGIN
-  SELECT VaultId, Name, Description, VaultGuid, CreateDate, CreateUserId FROM KnowledgeVault WHERE VaultGuid = p_VaultGuid;
+  SELECT v.VaultId, v.Name, IFNULL(vs.FSPath, ''), v.VaultGuid, v.CreateDate, v.CreateUserId
+    FROM KnowledgeVault v
+    LEFT JOIN VaultSite vs ON vs.VaultGuid = v.VaultGuid AND vs.Server = p_Server WHERE v.VaultGuid = p_VaultGuid;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetUserKnowledgeVaults(IN p_UserGroupId BIGINT, IN p_Server VARCHAR(255))
 BEGIN
-  SELECT v.VaultId, v.Name, v.Description, v.VaultGuid, v.CreateDate, v.CreateUserId
+  SELECT v.VaultId, v.Name, IFNULL(vs.FSPath, ''), v.VaultGuid, v.CreateDate, v.CreateUserId
     FROM KnowledgeVaultUserGroup vu JOIN KnowledgeVault v ON v.VaultId = vu.VaultId
+    LEFT JOIN VaultSite vs ON vs.VaultGuid = v.VaultGuid AND vs.Server = p_Server
    WHERE vu.UserGroupId = p_UserGroupId ORDER BY v.Name;
 END$$
 
@@ -574,14 +584,54 @@ BEGIN
   DEALLOCATE PREPARE st;
 END$$
 
+-- A database backup in its plainest form: one file on the database server (p_BackupPath), written with
+-- INTO DUMPFILE: a header line naming the database and the description, then every row of each of its
+-- tables as an INSERT statement. The schema comes from the install scripts; RESTORE (given T-SQL) can't
+-- read it back here.
 CREATE OR REPLACE PROCEDURE BackupDb(IN p_DatabaseName VARCHAR(255), IN p_BackupPath VARCHAR(1024), IN p_Description VARCHAR(1024))
 BEGIN
-  SIGNAL SQLSTATE '0A000' SET MESSAGE_TEXT = 'BackupDb: database backup to a file is not available on this server';
+  DECLARE v_done INT DEFAULT 0;
+  DECLARE v_table VARCHAR(64);
+  DECLARE c_tables CURSOR FOR
+    SELECT TABLE_NAME FROM information_schema.TABLES
+     WHERE TABLE_SCHEMA = p_DatabaseName AND TABLE_TYPE = 'BASE TABLE' ORDER BY TABLE_NAME;
+  DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_done = 1;
+  IF NOT EXISTS (SELECT 1 FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = p_DatabaseName) THEN
+    SIGNAL SQLSTATE '42000' SET MESSAGE_TEXT = 'BackupDb: no such database';
+  END IF;
+  SET SESSION group_concat_max_len = 1073741824;
+  SET @kv_dump = CONCAT('-- backup of ', p_DatabaseName, ': ', IFNULL(p_Description, ''), '\n');
+  OPEN c_tables;
+  tables: LOOP
+    FETCH c_tables INTO v_table;
+    IF v_done = 1 THEN LEAVE tables; END IF;
+    SET @kv_cols = (SELECT GROUP_CONCAT(CONCAT('QUOTE(`', REPLACE(COLUMN_NAME, '`', '``'), '`)') ORDER BY ORDINAL_POSITION SEPARATOR ', ')
+                      FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = p_DatabaseName AND TABLE_NAME = v_table);
+    SET @kv_rows = NULL;
+    SET @kv_stmt = CONCAT('SELECT GROUP_CONCAT(CONCAT(''INSERT INTO `', REPLACE(v_table, '`', '``'), '` VALUES ('', CONCAT_WS('','', ',
+                          @kv_cols, '), '');'') SEPARATOR ''\n'') INTO @kv_rows FROM `', REPLACE(p_DatabaseName, '`', '``'), '`.`',
+                          REPLACE(v_table, '`', '``'), '`');
+    PREPARE kv_st FROM @kv_stmt;
+    EXECUTE kv_st;
+    DEALLOCATE PREPARE kv_st;
+    IF @kv_rows IS NOT NULL THEN
+      SET @kv_dump = CONCAT(@kv_dump, @kv_rows, '\n');
+    END IF;
+  END LOOP;
+  CLOSE c_tables;
+  SET @kv_stmt = CONCAT('SELECT @kv_dump INTO DUMPFILE ', QUOTE(p_BackupPath));
+  PREPARE kv_st FROM @kv_stmt;
+  EXECUTE kv_st;
+  DEALLOCATE PREPARE kv_st;
+  SET @kv_dump = NULL;
 END$$
 
+-- Verifies a file of BackupDb: readable on the database server and starting with its header line.
 CREATE OR REPLACE PROCEDURE VerifyDBBackup(IN p_BackupPath VARCHAR(1024))
 BEGIN
-  SIGNAL SQLSTATE '0A000' SET MESSAGE_TEXT = 'VerifyDBBackup: database backup files are not available on this server';
+  IF IFNULL(LEFT(LOAD_FILE(p_BackupPath), 13), '') <> '-- backup of ' THEN
+    SIGNAL SQLSTATE '42000' SET MESSAGE_TEXT = 'VerifyDBBackup: the file is no readable database backup';
+  END IF;
 END$$
 
 CREATE OR REPLACE PROCEDURE LockDatabase(IN p_DatabaseName VARCHAR(255), IN p_Server VARCHAR(255), OUT p_RETURN_VALUE INT)

@@ -372,7 +372,7 @@ namespace Connectivity.Core.Services
             // The limit is read from the application's web.config at every call, so edits take
             // effect without a restart of this service. A missing httpRuntime element or
             // maxRequestLength attribute throws here rather than returning a default.
-            string webConfigPath = HttpRuntime.AppDomainAppPath + "\\web.config";
+            string webConfigPath = System.IO.Path.Combine(HttpRuntime.AppDomainAppPath, "web.config");
             XmlDocument dom = new XmlDocument();
             // External entities and DTDs are not resolved while loading the configuration file.
             dom.XmlResolver = null;

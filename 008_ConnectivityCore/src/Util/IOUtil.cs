@@ -377,8 +377,8 @@ namespace Connectivity.Core.Util
 			if (path == null || path.Trim().Length == 0)
 				return false;
 
-			// Convert unix seperators to windows (for cross-platform testing)
-			path = path.Replace("/","\\");
+			// Convert alternate separators to the platform's (unix ones to windows on windows)
+			path = path.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar);
 
 			// Path is valid when rooted and cannonicalizing it returns the same path
 			if (Path.IsPathRooted(path) && String.Compare(path, Path.GetFullPath(path),true) == 0)

@@ -1,0 +1,3 @@
+-- Migration script MasterSchema_5.0.0_to_5.0.6 (run by its code migration step, Migrations.xml).
+-- The schema scripts of this folder's parent make every database at the latest version (6.0.6): no database of
+-- an older version exists on MariaDB, so this step has no schema change to make here.
