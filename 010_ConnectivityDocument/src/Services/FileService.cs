@@ -2792,7 +2792,7 @@ namespace Connectivity.Document.Services
         /// Service method to add a file naming scheme
         /// </summary>
         /// <param name="scheme">File naming scheme to add</param>
-        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
         public FileNamingScheme AddFileNamingScheme(FileNamingScheme scheme)
         {
             // Only the name is checked here, and a null scheme object is not guarded against.
@@ -2807,7 +2807,7 @@ namespace Connectivity.Document.Services
         /// Service method to update a file naming scheme
         /// </summary>
         /// <param name="scheme">File naming scheme to update</param>
-        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
         public FileNamingScheme UpdateFileNamingScheme(FileNamingScheme scheme)
         {
             if (scheme.Name == null || scheme.Name.Length == 0)
@@ -2825,7 +2825,7 @@ namespace Connectivity.Document.Services
         /// Service method to delete a file naming scheme
         /// </summary>
         /// <param name="schemeId">Scheme Id of the file naming scheme to delete</param>
-        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
         public void DeleteFileNamingScheme(long schemeId)
         {
             Files.DeleteFileNamingScheme(schemeId);
@@ -2836,7 +2836,7 @@ namespace Connectivity.Document.Services
         /// Service method to set the default file naming scheme
         /// </summary>
         /// <param name="schemeId">Scheme Id of the file naming scheme to set as the default</param>
-        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.FileNamingSchemeUpdate)]
+        [ServiceAPI(TransactionReqs.Requires, DatabaseReqs.RequiresVault, Permission.SystemPermission.VaultOptionsSet)]
         public void SetDefaultFileNamingScheme(long schemeId)
         {
             Files.SetDefaultFileNamingScheme(schemeId);
