@@ -12,8 +12,9 @@ BEGIN
                                      + (SELECT COUNT(*) FROM BigProperty b WHERE b.PropertyDefId = t.PropertyDefId);
   END IF;
   UPDATE tmp_pd t SET t.GroupId = (SELECT MIN(l.PropertyGroupID) FROM PropertyGroupLink l WHERE l.PropertyDefID = t.PropertyDefId);
-  SELECT d.PropertyDefId, t.GroupId, d.SourceId, d.SystemName, d.EntityClassId, d.FriendlyName, d.Description, d.DataType,
-         d.Active, '' AS Extension, t.UsageCount
+  -- In the order of the PropertyDefinition constructor that BuildPropertyDef hands the columns to.
+  SELECT d.PropertyDefId, d.EntityClassId, d.SourceId, IFNULL(d.PropertyId, '') AS PropertyId, d.PropertySetId,
+         d.FriendlyName, d.SystemName, d.DataType, d.Active, '' AS Extension, t.UsageCount
     FROM tmp_pd t JOIN PropertyDef d ON d.PropertyDefId = t.PropertyDefId
    ORDER BY d.PropertyDefId;
   SELECT a.PropertyDefId AS PropertyDefID, a.AttrKind, a.AttrVal, a.AttrValId
