@@ -128,11 +128,15 @@ namespace AutoCADHost
 			using (Transaction t = Db.TransactionManager.StartTransaction())
 			{
 				LayerTable layers = (LayerTable)t.GetObject(Db.LayerTableId, OpenMode.ForRead);
+				// With a layout active (TILEMODE 0), freezing in its viewport too; for new viewports always.
+				Viewport vp = Ed.CurrentViewportObjectId.IsNull ? null : (Viewport)t.GetObject(Ed.CurrentViewportObjectId, OpenMode.ForRead);
+				ObjectIdCollection vpFrozen = vp == null ? new ObjectIdCollection() : vp.GetFrozenLayers();
 				foreach (ObjectId id in layers)
 				{
 					LayerTableRecord l = (LayerTableRecord)t.GetObject(id, OpenMode.ForRead);
-					HostConsole.Write(string.Format(CultureInfo.InvariantCulture, "\n{0}{1} {2} {3} {4} color={5}", id == Db.Clayer ? "*" : " ", l.Name,
-						l.IsOff ? "off" : "on", l.IsFrozen ? "frozen" : "thawed", l.IsLocked ? "locked" : "unlocked", l.Color));
+					HostConsole.Write(string.Format(CultureInfo.InvariantCulture, "\n{0}{1} {2} {3} {4} color={5}{6}{7}", id == Db.Clayer ? "*" : " ", l.Name,
+						l.IsOff ? "off" : "on", l.IsFrozen ? "frozen" : "thawed", l.IsLocked ? "locked" : "unlocked", l.Color,
+						vpFrozen.Contains(id) ? " vpfrozen" : "", l.ViewportVisibilityDefault ? " newvpfrozen" : ""));
 				}
 				t.Commit();
 			}

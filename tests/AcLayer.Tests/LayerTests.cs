@@ -155,6 +155,22 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void ViewportFreezeColumnsFreezeInTheLayoutViewportAndForNewViewports()
+		{
+			string output = Run(Setup + "SETVAR\nTILEMODE\n0\n", "LAYERS\n", On("MainForm", f =>
+			{
+				DataGrid grid = Grid(f);
+				ClickCell(grid, Row(grid, "Doors"), Column(grid, "ViewportVisibilityCurrent"));
+				ClickCell(grid, Row(grid, "Windows"), Column(grid, "ViewportVisibilityDefault"));
+				Press(f, "btnOK_");
+			}));
+			Assert.Contains(" Doors on thawed unlocked color=7 vpfrozen\n", output);
+			Assert.Contains(" Windows on thawed unlocked color=7 newvpfrozen\n", output);
+			Assert.Contains(" Walls on thawed unlocked color=7\n", output);
+			Assert.False(Layer("Doors").IsFrozen);
+		}
+
+		[Fact]
 		public void FiltersShowTheirLayersAndAreKeptInTheDrawing()
 		{
 			string[] byName = null, inverted = null, searched = null, grouped = null;

@@ -14,7 +14,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 	{
 		static readonly DocumentCollection documentManager = new DocumentCollection();
 		static readonly UserConfigurationManager userConfigurationManager = new UserConfigurationManager();
-		// Variables kept by the application; CLAYER and DWGTITLED come from the active drawing.
+		// Variables kept by the application; CLAYER, DWGTITLED and TILEMODE come from the active drawing.
 		static readonly Dictionary<string, object> variables = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
 		{
 			{ "CMDDIA", (short)1 },
@@ -35,13 +35,14 @@ namespace Autodesk.AutoCAD.ApplicationServices
 				case "CLAYER": return ((SymbolTableRecord)doc.Database.Clayer.Target).Name;
 				case "DWGTITLED": return (short)(string.IsNullOrEmpty(doc.Database.Filename) ? 0 : 1);
 				case "DWGNAME": return doc.Name;
+				case "TILEMODE": return (short)(doc.Database.TileMode ? 1 : 0);
 			}
 			object value;
 			if (!variables.TryGetValue(name, out value)) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
 			return value;
 		}
 
-		// A value keeps the type the variable has; CLAYER takes a layer name.
+		// A value keeps the type the variable has; CLAYER takes a layer name, TILEMODE 0 or 1.
 		public static void SetSystemVariable(string name, object value)
 		{
 			Document doc = documentManager.MdiActiveDocument;
@@ -53,6 +54,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
 					doc.Database.Clayer = layers[value.ToString()];
 					t.Commit();
 				}
+				return;
+			}
+			if (string.Equals(name, "TILEMODE", StringComparison.OrdinalIgnoreCase))
+			{
+				doc.Database.TileMode = Convert.ToInt16(value, System.Globalization.CultureInfo.InvariantCulture) != 0;
 				return;
 			}
 			object old;

@@ -14,6 +14,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 		readonly TransactionManager transactionManager;
 		ObjectId clayer;
 		ObjectId textstyle;
+		bool tileMode;
 
 		public Database(bool buildDefaultDrawing, bool noDocument)
 		{
@@ -63,7 +64,38 @@ namespace Autodesk.AutoCAD.DatabaseServices
 		public ObjectId LayoutDictionaryId { get; private set; }
 		public ObjectId CurrentSpaceId { get; private set; }
 		public string Filename { get; internal set; } = "";
-		public bool TileMode { get; set; }
+		// Switched off (a layout active), the drawing has a viewport in paper space, as a layout has;
+		// one made here starts with the layers marked frozen for new viewports frozen in it.
+		public bool TileMode
+		{
+			get { return tileMode; }
+			set { tileMode = value; if (!value && LayoutViewportId.IsNull) MakeLayoutViewport(); }
+		}
+
+		// The first viewport of *Paper_Space, or Null.
+		internal ObjectId LayoutViewportId
+		{
+			get
+			{
+				BlockTable blocks = Find(BlockTableId.Handle) as BlockTable;
+				BlockTableRecord paper = blocks == null || !blocks.Has(BlockTableRecord.PaperSpace) ? null : (BlockTableRecord)Find(blocks[BlockTableRecord.PaperSpace].Handle);
+				if (paper != null)
+					foreach (ObjectId id in paper)
+						if (id.Target is Viewport) return id;
+				return ObjectId.Null;
+			}
+		}
+
+		void MakeLayoutViewport()
+		{
+			BlockTable blocks = Find(BlockTableId.Handle) as BlockTable;
+			if (blocks == null || !blocks.Has(BlockTableRecord.PaperSpace)) return;
+			BlockTableRecord paper = (BlockTableRecord)Find(blocks[BlockTableRecord.PaperSpace].Handle);
+			Viewport vp = new Viewport();
+			paper.AppendEntity(vp);
+			foreach (ObjectId id in (LayerTable)Find(LayerTableId.Handle))
+				if (((LayerTableRecord)id.Target).ViewportVisibilityDefault) vp.frozenLayers.Add(id);
+		}
 		public bool PlotStyleMode { get; set; } = true;
 		public bool AllowExtendedNames { get; set; } = true;
 		public UnitsValue Insunits { get; set; }

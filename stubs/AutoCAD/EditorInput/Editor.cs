@@ -20,7 +20,8 @@ namespace Autodesk.AutoCAD.EditorInput
 		internal Editor(Document document) { this.document = document; }
 
 		public Document Document { get { return document; } }
-		public ObjectId CurrentViewportObjectId { get { return ObjectId.Null; } }
+		// The layout's viewport while TileMode is off; none in model space.
+		public ObjectId CurrentViewportObjectId { get { return document.Database.TileMode ? ObjectId.Null : document.Database.LayoutViewportId; } }
 		// Dialogs are used unless FILEDIA is 0.
 		public bool UseCommandLineInterface { get { return (short)Application.GetSystemVariable("FILEDIA") == 0; } }
 
