@@ -34,6 +34,10 @@ namespace Connectivity.Core.Tests
 				SqlAccess.MapDialect("use [vault] if exists (select 1 from sysusers where name = 'site' )\r\n   BEGIN\r\n      EXEC sp_droprolemember 'db_owner', 'site'\r\n   END"));
 			Assert.StartsWith("BEGIN NOT ATOMIC IF NOT EXISTS (select 1) THEN",
 				SqlAccess.MapDialect("IF NOT EXISTS (select 1) BEGIN\n DELETE FROM t\nEND"));
+			// KnowledgeMasters.SetSingleUser (before a database is dropped): the other sessions on it end.
+			Assert.Equal("BEGIN NOT ATOMIC FOR p IN (SELECT ID FROM information_schema.PROCESSLIST WHERE DB = 'v]1' AND ID <> CONNECTION_ID()) DO KILL p.ID; END FOR; END",
+				SqlAccess.MapDialect("ALTER DATABASE [v]]1] SET SINGLE_USER WITH ROLLBACK IMMEDIATE"));
+			Assert.Equal("DO 0", SqlAccess.MapDialect("ALTER DATABASE [v1] SET MULTI_USER WITH ROLLBACK IMMEDIATE"));
 			// Other text passes as it is.
 			Assert.Equal("SELECT @x FROM t", SqlAccess.MapDialect("SELECT @x FROM t"));
 			Assert.Equal("SELECT 1 WHERE EXISTS (SELECT 1)", SqlAccess.MapDialect("SELECT 1 WHERE EXISTS (SELECT 1)"));

@@ -487,9 +487,9 @@ namespace Connectivity.Core.DataAccess
 					cnn.Open();
 				}
 			}
-			catch(SqlException ex)
+			catch(MySqlConnector.MySqlException ex)
 			{
-				if(ex.Number == INVALID_LOGIN_SQL_CODE)
+				if(TransactionContext.SqlServerErrorNumber(ex) == INVALID_LOGIN_SQL_CODE)
 				{
 					return false;
 				}
@@ -1152,7 +1152,7 @@ DBCC SHRINKDATABASE(@dbName)";
 				// soon as no sessions are counted.
 				for (int i =0; i < 10 && threadCount > 0; i++)
 				{
-					threadCount = (int) SqlAccess.ExecuteScalar(CommandType.Text, query);
+					threadCount = Convert.ToInt32(SqlAccess.ExecuteScalar(CommandType.Text, query));
 
 					if (threadCount > 0)
 					{

@@ -44,6 +44,7 @@ namespace Connectivity.Core.Database
 		private static readonly Regex s_execProcedure = new Regex(@"^EXEC(?:UTE)?\s+([\w.]+)\s*(.*)$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 		private static readonly Regex s_tableVariable = new Regex(@"^[ \t]*DECLARE\s+@(\w+)\s+TABLE\s*(\(.*\))[ \t]*;?[ \t\r]*$", RegexOptions.IgnoreCase | RegexOptions.Multiline);
 		private static readonly Regex s_textSplit = new Regex(@"\buf_TextSplitToBigIntArray\s*\(\s*N?'([^']*)'\s*,\s*N?','\s*\)", RegexOptions.IgnoreCase);
+		private static readonly Regex s_userAccess = new Regex(@"^\s*ALTER\s+DATABASE\s+(?:\[((?:[^\]]|\]\])+)\]|(\S+))\s+SET\s+(SINGLE_USER|MULTI_USER)\b.*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
 		private static readonly Regex s_grantServerPermission = new Regex(@"\bGRANT\s+VIEW\s+(SERVER\s+STATE|ANY\s+DEFINITION)\s+TO\s+", RegexOptions.IgnoreCase);
 
 		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
@@ -254,7 +255,8 @@ namespace Connectivity.Core.Database
 		/// statement a line, EXEC sp args being CALL sp(args)) is a compound statement (after USE db),
 		/// and the server permissions VIEW SERVER STATE and
 		/// VIEW ANY DEFINITION are MariaDB's PROCESS and SHOW VIEW on *.*; table variables see
-		/// MapTableVariables.
+		/// MapTableVariables. ALTER DATABASE x SET SINGLE_USER WITH ROLLBACK IMMEDIATE ends the other
+		/// sessions on x (MULTI_USER: nothing to do).
 		/// </summary>
 		internal static string MapDialect(string commandText)
 		{
@@ -265,6 +267,14 @@ namespace Connectivity.Core.Database
 				string permission = match.Groups[1].Value.StartsWith("SERVER", StringComparison.OrdinalIgnoreCase) ? "PROCESS" : "SHOW VIEW";
 				return "GRANT " + permission + " ON *.* TO ";
 			});
+			Match userAccess = s_userAccess.Match(text);
+			if (userAccess.Success)
+			{
+				string database = userAccess.Groups[1].Success ? userAccess.Groups[1].Value.Replace("]]", "]") : userAccess.Groups[2].Value;
+				return userAccess.Groups[3].Value.Equals("MULTI_USER", StringComparison.OrdinalIgnoreCase) ? "DO 0" :
+					"BEGIN NOT ATOMIC FOR p IN (SELECT ID FROM information_schema.PROCESSLIST WHERE DB = '" + database.Replace("'", "''") +
+					"' AND ID <> CONNECTION_ID()) DO KILL p.ID; END FOR; END";
+			}
 			text = MapTableVariables(text);
 			string use = string.Empty;
 			Match useMatch = s_useDatabase.Match(text);
