@@ -79,15 +79,23 @@ namespace Connectivity.Web.Services.Admin.Tests
 			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
 			m_process.BeginOutputReadLine();
 			m_process.BeginErrorReadLine();
-			if (!ready.WaitOne(60000))
-				throw new Exception("web host did not start: " + Output);
 			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
-
-			XmlDocument answer;
-			ExistedBeforeCreate = Soap("KnowledgeVaultService.asmx", VaultNs, "DoesKnowledgeVaultMasterExist", DbAdmin, out answer) == HttpStatusCode.OK &&
-				Text(answer, "DoesKnowledgeVaultMasterExistResult") == "true";
-			if (Soap("KnowledgeVaultService.asmx", VaultNs, "CreateKnowledgeVaultMaster", DbAdmin, out answer) != HttpStatusCode.OK)
-				throw new Exception("no system database: " + answer.OuterXml + Output);
+			try
+			{
+				if (!ready.WaitOne(60000))
+					throw new Exception("web host did not start: " + Output);
+				XmlDocument answer;
+				ExistedBeforeCreate = Soap("KnowledgeVaultService.asmx", VaultNs, "DoesKnowledgeVaultMasterExist", DbAdmin, out answer) == HttpStatusCode.OK &&
+					Text(answer, "DoesKnowledgeVaultMasterExistResult") == "true";
+				if (Soap("KnowledgeVaultService.asmx", VaultNs, "CreateKnowledgeVaultMaster", DbAdmin, out answer) != HttpStatusCode.OK)
+					throw new Exception("no system database: " + answer.OuterXml + Output);
+			}
+			catch (Exception)
+			{
+				// xunit does not dispose a fixture whose constructor failed.
+				Dispose();
+				throw;
+			}
 		}
 
 		public string Output
