@@ -54,7 +54,13 @@ namespace Connectivity.Web.Services.Admin.Tests
 			string partition = "p_" + m_server.Suffix, l1 = "la_" + m_server.Suffix, l2 = "lb_" + m_server.Suffix;
 			Guid g1 = Guid.NewGuid(), g2 = Guid.NewGuid();
 			m_server.Call(Libraries, LibraryNs, "AddLibraryPartition", "<partitionId>" + partition + "</partitionId><partitionDisplayName>Parts</partitionDisplayName>", header);
-			Assert.Contains(partition, Attributes(m_server.Call(Libraries, LibraryNs, "GetAllLibraryPartitions", "", header), "LibraryPartition", "Id"));
+			m_server.Call(Libraries, LibraryNs, "AddLibraryPartition", "<partitionId>" + partition + "n</partitionId><partitionDisplayName>New parts</partitionDisplayName>", header);
+			m_server.Call(Libraries, LibraryNs, "AddLibraryPartitionUpdateAssociation", "<fromPartitionId>" + partition + "</fromPartitionId><toPartitionId>" + partition + "n</toPartitionId>", header);
+			XmlDocument partitions = m_server.Call(Libraries, LibraryNs, "GetAllLibraryPartitions", "", header);
+			Assert.Equal("Parts", partitions.SelectSingleNode("//*[local-name()='LibraryPartition'][@Id='" + partition + "']/@DispName").Value);
+			Assert.Equal(partition + "n", partitions.SelectSingleNode("//*[local-name()='LibraryPartition'][@Id='" + partition + "']/@UpdateAssocArray").Value);
+			// CoreErrCodes.IllegalNullParam (155): a partition needs a display name.
+			Assert.Equal("155", m_server.Fault(Libraries, LibraryNs, "AddLibraryPartition", "<partitionId>" + partition + "x</partitionId><partitionDisplayName> </partitionDisplayName>", header));
 			string added = Attribute(m_server.Call(Libraries, LibraryNs, "AddKnowledgeLibrary", "<libraryName>" + l1 + "</libraryName><libraryGuid>" + g1 + "</libraryGuid><partitionId>" + partition + "</partitionId>", header),
 				"AddKnowledgeLibraryResult", "Id");
 			m_server.Call(Libraries, LibraryNs, "AddKnowledgeLibrary", "<libraryName>" + l2 + "</libraryName><libraryGuid>" + g2 + "</libraryGuid><partitionId>" + partition + "</partitionId>", header);
