@@ -191,6 +191,37 @@ namespace Connectivity.Web.Services.Document.Tests
 				"<fileContents>" + Convert.ToBase64String(Encoding.UTF8.GetBytes(contents)) + "</fileContents>";
 		}
 
+		// AddFile with the dependencies given (file version ids); returns the new file's answer.
+		public XmlDocument AddFile(string folderId, string name, string contents, params string[] dependFileIds)
+		{
+			string body = AddFileBody(folderId, name, contents);
+			if (dependFileIds.Length > 0)
+			{
+				StringBuilder ids = new StringBuilder(), sources = new StringBuilder();
+				foreach (string id in dependFileIds)
+				{
+					ids.Append("<long>").Append(id).Append("</long>");
+					sources.Append("<string>/w/").Append(id).Append("</string>");
+				}
+				body = body.Replace("<dependFileIds /><dependSources />", "<dependFileIds>" + ids + "</dependFileIds><dependSources>" + sources + "</dependSources>");
+			}
+			return Doc("AddFile", body);
+		}
+
+		public string CheckinBody(string masterId, string comment, string contents)
+		{
+			return "<fileMasterId>" + masterId + "</fileMasterId><comment>" + comment + "</comment><keepCheckedOut>false</keepCheckedOut><lastWrite>2024-05-02T10:00:00Z</lastWrite>" +
+				"<dependFileIds /><dependSources /><attachFileIds /><attachSources /><copyBom>false</copyBom><newFileName></newFileName><fileClassification>None</fileClassification><hidden>false</hidden>" +
+				"<fileContents>" + Convert.ToBase64String(Encoding.UTF8.GetBytes(contents)) + "</fileContents>";
+		}
+
+		// Checks the file out and in again with new contents; returns the new version's answer.
+		public XmlDocument NewVersion(string folderId, string masterId, string contents)
+		{
+			Doc("CheckoutFile", "<folderId>" + folderId + "</folderId><fileMasterId>" + masterId + "</fileMasterId><machine>pc</machine><localPath>/w/f</localPath><comment>edit</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+			return Doc("CheckinFile", CheckinBody(masterId, "new", contents));
+		}
+
 		public static string Code(System.Enum code)
 		{
 			return System.Convert.ToInt32(code).ToString();

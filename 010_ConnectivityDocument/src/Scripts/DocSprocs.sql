@@ -825,15 +825,15 @@ BEGIN
   UPDATE FileIteration SET BomXml = NULLIF(p_BomXml, '') WHERE FileIterationId = p_FileIterationId;
 END$$
 
--- RS0 a row when a child of the version has a newer version than the one used; RS1 the children (version,
--- BOM document) to look at next
+-- RS0 a row when a child of the version has a newer version than the one used; RS1 the children that have a BOM
+-- (version, BOM document), to look at next
 CREATE OR REPLACE PROCEDURE ValidateBOMByFileId(IN p_FileIterationId BIGINT, IN p_BomXml LONGTEXT)
 BEGIN
   SELECT CAST(1 AS INT) AS Stale FROM FileAssociation a JOIN Iteration ci ON ci.IterationId = a.ToId
     JOIN Master cm ON cm.MasterId = ci.MasterId
    WHERE a.FromId = p_FileIterationId AND a.IsDependency = 1 AND cm.TipCommittedIterationId <> ci.IterationId LIMIT 1;
   SELECT a.ToId, cfi.BomXml FROM FileAssociation a JOIN FileIteration cfi ON cfi.FileIterationId = a.ToId
-   WHERE a.FromId = p_FileIterationId AND a.IsDependency = 1;
+   WHERE a.FromId = p_FileIterationId AND a.IsDependency = 1 AND cfi.BomXml IS NOT NULL;
 END$$
 
 -- component properties of a BOM are kept in its document: no rows
