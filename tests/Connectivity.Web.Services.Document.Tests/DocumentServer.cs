@@ -19,9 +19,6 @@ namespace Connectivity.Web.Services.Document.Tests
 	// AddKnowledgeVault (which installs the document product into it), and the administrator signed into it.
 	public sealed class DocumentServer : IDisposable
 	{
-		// Waits on VaultSprocs.sql kv_EmitPropertyDefs giving its columns in the order 008's BuildPropertyDef hands them to
-		// PropertyDefinition (set id in column 4): until then the indexing of a vault's second file throws.
-		public const string NeedsPropertyDefOrder = "needs kv_EmitPropertyDefs in PropertyDefinition's order (second file's indexing)";
 		public const string VaultNs = "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/";
 		public const string SecurityNs = "http://AutodeskDM/Services/Security/01/02/2007/";
 		public const string DocNs = "http://AutodeskDM/Services/Document/01/02/2007/";

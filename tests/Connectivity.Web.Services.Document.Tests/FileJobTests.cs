@@ -21,7 +21,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			return Attribute(answer, method + "Result", attribute);
 		}
 
-		[Fact(Skip = NeedsPropertyDefOrder)]
+		[Fact]
 		public void Files_are_locked_shared_moved_and_deleted_from_folders()
 		{
 			string from = m_server.NewFolder("From"), to = m_server.NewFolder("To");
@@ -43,7 +43,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Single(Attributes(m_server.Doc("GetLatestFilesByFolderId", "<folderId>" + elsewhere + "</folderId><includeHidden>true</includeHidden>"), "File", "Id"));
 		}
 
-		[Fact(Skip = NeedsPropertyDefOrder)]
+		[Fact]
 		public void Associations_link_versions_and_a_used_version_is_not_purged()
 		{
 			string folder = m_server.NewFolder("Assy");
@@ -76,7 +76,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal(new[] { "1", "3" }, Attributes(versions, "File", "VerNum").ToArray());
 		}
 
-		[Fact(Skip = NeedsPropertyDefOrder)]
+		[Fact]
 		public void Labels_take_the_latest_versions_and_are_renamed_found_and_deleted()
 		{
 			string folder = m_server.NewFolder("Labelled");

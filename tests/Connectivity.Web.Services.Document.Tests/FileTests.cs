@@ -17,7 +17,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			m_server = server;
 		}
 
-		[Fact(Skip = NeedsPropertyDefOrder)]
+		[Fact]
 		public void Files_are_added_downloaded_checked_out_and_in_with_a_new_version()
 		{
 			string folderId = m_server.NewFolder("Files");
