@@ -80,7 +80,7 @@ namespace Connectivity.Core.Operations.Tests
 				// and a write is ignored (no option is stored).
 				config.SetIncrementalBackupRestoreConfiguration(true);
 				Assert.False(config.GetIncrementalBackupRestoreConfiguration());
-				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + SystemDatabase + ".KnowledgeOption WHERE OptionName = 'IncrementalBackupRestoreEnabled'")));
+				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".KnowledgeOption WHERE OptionName = 'IncrementalBackupRestoreEnabled'")));
 			}
 		}
 	}

@@ -34,7 +34,7 @@ namespace Connectivity.Core.Operations.Tests
 				events.CreateSubscription(category, 7, 70, 0, 2);
 				events.CreateSubscription(category, 7, 70, 0, 2);
 				Assert.True(events.SubscriptionExists(category, 7, 70, 0, 2));
-				Assert.Equal(1L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + SystemDatabase + ".EventSubscription WHERE EventCategoryId = '" + category + "'")));
+				Assert.Equal(1L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".EventSubscription WHERE EventCategoryId = '" + category + "'")));
 
 				// Users to notify get a subscription to this one signal.
 				NameValuePairs properties = new NameValuePairs();

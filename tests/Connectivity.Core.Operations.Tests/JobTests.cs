@@ -32,7 +32,7 @@ namespace Connectivity.Core.Operations.Tests
 			Assert.Equal(new[] { EmailJob, ReplicationJob }, Attributes(m_server.Call("JobService.asmx", JobNs, "GetAllJobs", ""), "Job", "Id").ToArray());
 
 			string suffix = Guid.NewGuid().ToString("N").Substring(0, 6);
-			long ann = Convert.ToInt64(m_server.Scalar("INSERT INTO " + SystemDatabase + ".UserGroup (Name, FirstName, LastName, Email, CreateDate) " +
+			long ann = Convert.ToInt64(m_server.Scalar("INSERT INTO " + m_server.SystemDatabase + ".UserGroup (Name, FirstName, LastName, Email, CreateDate) " +
 				"VALUES ('ann" + suffix + "', 'Ann', 'Able', 'ann" + suffix + "@localhost', UTC_TIMESTAMP()); SELECT LAST_INSERT_ID()"));
 			EventService events = new EventService();
 			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
@@ -60,8 +60,8 @@ namespace Connectivity.Core.Operations.Tests
 			{
 				// The general subscription stays; the events mailed are gone, the other is left (marked).
 				Assert.True(events.SubscriptionExists(EntityCategory, 1, 501, 0, ann));
-				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + SystemDatabase + ".SignaledEvent WHERE EntityId = 501")));
-				Assert.Equal(1L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + SystemDatabase + ".SignaledEvent WHERE EntityId = 502")));
+				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".SignaledEvent WHERE EntityId = 501")));
+				Assert.Equal(1L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".SignaledEvent WHERE EntityId = 502")));
 			}
 
 			// JobErrCodes.JobIdNotFound (603); a job id that is no Guid is refused before any job runs.

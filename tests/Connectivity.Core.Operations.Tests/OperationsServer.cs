@@ -17,13 +17,15 @@ using Connectivity.Core.Services;
 namespace Connectivity.Core.Operations.Tests
 {
 	// A server of the tests' own: a copy of the site whose web.config names the system database of
-	// App.config (opstest_kvm), a temporary file store, no document product, and outgoing mail to a
+	// App.config (opstest_<suffix>_kvm, set in this process too), a temporary file store, no document product, and outgoing mail to a
 	// loopback SMTP listener of the tests (Mails); served by the web host on a free port. The master
 	// is made through KnowledgeVaultService.CreateKnowledgeVaultMaster. The tests call the services
-	// in-process too (the same system database). Databases named opstest_* are dropped at the end.
+	// in-process too (the same system database). Its databases are dropped at the end.
 	public sealed class OperationsServer : IDisposable
 	{
-		public const string SystemDatabase = "opstest_kvm";
+		// opstest_<suffix>_*: the system database, its vaults.
+		public readonly string Prefix = "opstest_" + Guid.NewGuid().ToString("N").Substring(0, 6) + "_";
+		public string SystemDatabase { get { return Prefix + "kvm"; } }
 		public const string VaultNs = "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/";
 		public const string SecurityNs = "http://AutodeskDM/Services/Security/01/02/2007/";
 		public const string JobNs = "http://AutodeskDM/Services/Job/01/02/2007/";
@@ -48,12 +50,13 @@ namespace Connectivity.Core.Operations.Tests
 			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
 			// App.config's scripts store (Scripts, with Migration/) is taken from the current folder.
 			Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
-			DropDatabases();
+			// In this process too (App.config names a placeholder).
+			Connectivity.Core.Util.DatabaseConfiguration.Instance().SystemDatabase.Name = SystemDatabase;
 			m_smtp = new TcpListener(IPAddress.Loopback, 0);
 			m_smtp.Start();
 			new Thread(ServeSmtp) { IsBackground = true }.Start();
 
-			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase + "_" + Guid.NewGuid().ToString("N").Substring(0, 8));
+			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			SiteFolder = Path.Combine(m_dir, "site");
 			Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
 			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
@@ -225,7 +228,7 @@ namespace Connectivity.Core.Operations.Tests
 		// Adds a vault over SOAP (as the administrator) once; its name is opstest_<name>.
 		public string Vault(string name)
 		{
-			string vault = "opstest_" + name;
+			string vault = Prefix + name;
 			if (Convert.ToInt64(Scalar("SELECT COUNT(*) FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = '" + vault + "'")) == 0)
 				Call("KnowledgeVaultService.asmx", VaultNs, "AddKnowledgeVault", "<vaultName>" + vault + "</vaultName>", Header(VaultNs, "Administrator", ""));
 			return vault;
@@ -246,11 +249,11 @@ namespace Connectivity.Core.Operations.Tests
 			using (MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + DbPort + ";User ID=root;Password="))
 			{
 				connection.Open();
-				using (MySqlDataReader reader = new MySqlCommand("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE 'opstest\\_%'", connection).ExecuteReader())
+				using (MySqlDataReader reader = new MySqlCommand("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE '" + Prefix.Replace("_", "\\_") + "%'", connection).ExecuteReader())
 					while (reader.Read())
 						names.Add(reader.GetString(0));
 				foreach (string name in names)
-					new MySqlCommand("DROP DATABASE `" + name + "`", connection).ExecuteNonQuery();
+					new MySqlCommand("DROP DATABASE IF EXISTS `" + name + "`", connection).ExecuteNonQuery();
 			}
 		}
 

@@ -296,7 +296,7 @@ namespace Connectivity.Core.DataAccess
             // A null enable flag is read as disabled.
             bool bEnable = dr.IsDBNull(5) ? false : dr.GetBoolean(5);
 
-            return new VaultSite(server, vaultguid, fspath, lastrun, vaultname, bEnable);
+            return new VaultSite(server, vaultguid, vaultname, lastrun, fspath, bEnable);
         }
 
 

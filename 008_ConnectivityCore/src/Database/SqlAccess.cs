@@ -45,6 +45,7 @@ namespace Connectivity.Core.Database
 		private static readonly Regex s_tableVariable = new Regex(@"^[ \t]*DECLARE\s+@(\w+)\s+TABLE\s*(\(.*\))[ \t]*;?[ \t\r]*$", RegexOptions.IgnoreCase | RegexOptions.Multiline);
 		private static readonly Regex s_textSplit = new Regex(@"\buf_TextSplitToBigIntArray\s*\(\s*N?'([^']*)'\s*,\s*N?','\s*\)", RegexOptions.IgnoreCase);
 		private static readonly Regex s_userAccess = new Regex(@"^\s*ALTER\s+DATABASE\s+(?:\[((?:[^\]]|\]\])+)\]|(\S+))\s+SET\s+(SINGLE_USER|MULTI_USER)\b.*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+		private static readonly Regex s_dropRoutines = new Regex(@"^\s*DROP\s+(PROCEDURE|FUNCTION)\s+([\w`]+(?:\s*,\s*[\w`]+)+)\s*;?\s*$", RegexOptions.IgnoreCase);
 		private static readonly Regex s_grantServerPermission = new Regex(@"\bGRANT\s+VIEW\s+(SERVER\s+STATE|ANY\s+DEFINITION)\s+TO\s+", RegexOptions.IgnoreCase);
 
 		public static DbDataReader ExecuteReader(CommandType commandType, string commandText)
@@ -274,6 +275,15 @@ namespace Connectivity.Core.Database
 				return userAccess.Groups[3].Value.Equals("MULTI_USER", StringComparison.OrdinalIgnoreCase) ? "DO 0" :
 					"BEGIN NOT ATOMIC FOR p IN (SELECT ID FROM information_schema.PROCESSLIST WHERE DB = '" + database.Replace("'", "''") +
 					"' AND ID <> CONNECTION_ID()) DO KILL p.ID; END FOR; END";
+			}
+			Match dropRoutines = s_dropRoutines.Match(text);
+			if (dropRoutines.Success)
+			{
+				// DROP PROCEDURE/FUNCTION takes one name here: one statement per name.
+				StringBuilder drops = new StringBuilder();
+				foreach (string name in dropRoutines.Groups[2].Value.Split(','))
+					drops.Append("DROP ").Append(dropRoutines.Groups[1].Value).Append(' ').Append(name.Trim()).Append(";\n");
+				return drops.ToString();
 			}
 			text = MapTableVariables(text);
 			string use = string.Empty;
