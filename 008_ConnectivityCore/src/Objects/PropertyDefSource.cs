@@ -21,9 +21,9 @@ namespace Connectivity.Core.Objects
         Custom = 3,
 
         Group = 4,
-        Original = 5,
-        FileData = 6,
-        DisplayData = 7,
+        Original = System,
+        FileData = Derived,
+        DisplayData = Derived,
         UserDefined = Custom,
     }
 }
