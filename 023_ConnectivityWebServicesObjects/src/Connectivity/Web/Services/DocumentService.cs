@@ -2103,9 +2103,9 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-				// A null argument is passed so the reindex covers all property items. The call can
-				// run for a long time inside this request.
-				m_propertyService.ReIndexProperties(null);
+				// The reindex covers all files; the service refuses a null progress callback, so one that
+				// reports nowhere is passed. The call can run for a long time inside this request.
+				m_propertyService.ReIndexProperties(delegate { });
 			}
 			catch(Exception e)
 			{

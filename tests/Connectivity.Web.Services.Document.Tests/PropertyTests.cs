@@ -1,0 +1,41 @@
+using System.Linq;
+using System.Xml;
+using Connectivity.Core.Exceptions;
+using Xunit;
+using static Connectivity.Web.Services.Document.Tests.DocumentServer;
+
+namespace Connectivity.Web.Services.Document.Tests
+{
+	[Collection("document")]
+	public class PropertyTests
+	{
+		readonly DocumentServer m_server;
+
+		public PropertyTests(DocumentServer server)
+		{
+			m_server = server;
+		}
+
+		[Fact]
+		public void Property_definitions_are_renamed_voided_grouped_and_an_unknown_search_operator_is_refused()
+		{
+			XmlDocument all = m_server.Doc("GetAllPropertyDefinitions", "");
+			XmlNode title = all.SelectSingleNode("//*[local-name()='PropDef'][@Id='-21']");
+			Assert.True(title != null, all.OuterXml.Substring(0, System.Math.Min(3000, all.OuterXml.Length)));
+			string titleId = title.Attributes["Id"].Value;
+			XmlDocument renamed = m_server.Doc("SetPropertyDefinitionDisplayName", "<propertyDefinitionId>" + titleId + "</propertyDefinitionId><displayName>Document title</displayName>");
+			Assert.Equal("Document title", Attribute(renamed, "SetPropertyDefinitionDisplayNameResult", "DispName"));
+			m_server.Doc("VoidPropertyDefinitions", "<propertyDefinitions><long>" + titleId + "</long></propertyDefinitions>");
+			Assert.Equal("false", m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode("//*[local-name()='PropDef'][@Id='" + titleId + "']/@IsAct").Value);
+			m_server.Doc("UnvoidPropertyDefinitions", "<propertyDefinitions><long>" + titleId + "</long></propertyDefinitions>");
+			XmlDocument group = m_server.Doc("AddPropertyGroup", "<displayName>Titles</displayName><documentColumnName>Titles</documentColumnName><state>1</state><propertyDefIds><long>" + titleId + "</long></propertyDefIds>");
+			Assert.Contains(Attribute(group, "AddPropertyGroupResult", "Id"), Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropGrp", "Id").Concat(Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropertyGroup", "Id")));
+
+			// an operator the search does not know is refused before any query (the query itself is 008's
+			// generated T-SQL, which MariaDB does not run: see the README)
+			Assert.Equal(Code(DocServiceErrCodes.UnrecognizedSearchOperator), m_server.DocFault("FindFilesBySearchConditions", "<folderIds /><recurseFolders>false</recurseFolders>" +
+				"<conditions><SrchCond PropDefId=\"-30\" SrchOper=\"99\" SrchTxt=\"x\" PropTyp=\"SingleProperty\" /></conditions><latestOnly>true</latestOnly><includeCheckedOutVersions>false</includeCheckedOutVersions>"));
+			m_server.Doc("ReIndexProperties", "");
+		}
+	}
+}
