@@ -27,5 +27,30 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal(Attribute(added, "AddFolderResult", "Id"), Attribute(found, "GetFolderByPathResult", "Id"));
 			Assert.Equal(Code(DocServiceErrCodes.ADD_FOLDER_DUPLICATE), m_server.DocFault("AddFolder", "<name>Parts</name><parentId>" + rootId + "</parentId><isLibrary>false</isLibrary>"));
 		}
+
+		[Fact]
+		public void Folders_are_renamed_moved_and_deleted_with_and_without_their_restrictions()
+		{
+			string a = m_server.NewFolder("A"), b = m_server.NewFolder("B");
+			string child = Attribute(m_server.Doc("AddFolder", "<name>Child</name><parentId>" + a + "</parentId><isLibrary>false</isLibrary>"), "AddFolderResult", "Id");
+			string aName = "Renamed" + m_server.Suffix;
+			Assert.Equal("$/" + aName, Attribute(m_server.Doc("UpdateFolderName", "<folderId>" + a + "</folderId><folderName>" + aName + "</folderName>"), "UpdateFolderNameResult", "FullName"));
+			Assert.Equal("$/" + aName + "/Child", Attribute(m_server.Doc("GetFolderById", "<folderId>" + child + "</folderId>"), "GetFolderByIdResult", "FullName"));
+			Assert.Equal("//server/share", Attribute(m_server.Doc("UpdateFolderUNCPath", "<folderId>" + a + "</folderId><uncPath>//server/share</uncPath>"), "UpdateFolderUNCPathResult", "FullUncName"));
+
+			// a folder can't go below itself
+			Assert.Contains("MoveFolderDestinationIsDescendant", m_server.Doc("GetFolderMoveRestrictions", "<folderId>" + a + "</folderId><newParentFolderId>" + child + "</newParentFolderId>").OuterXml);
+			m_server.Doc("MoveFolder", "<folderId>" + child + "</folderId><newParentFolderId>" + b + "</newParentFolderId>");
+			Assert.Single(Attributes(m_server.Doc("GetFoldersByParentId", "<parentFolderId>" + b + "</parentFolderId><recurse>false</recurse>"), "Folder", "Id"));
+
+			// a checked-out file below keeps the folder unless the delete is unconditional
+			string master = Attribute(m_server.AddFile(child, "held.txt", "held"), "AddFileResult", "MasterId");
+			m_server.Doc("CheckoutFile", "<folderId>" + child + "</folderId><fileMasterId>" + master + "</fileMasterId><machine>pc</machine><localPath>/w</localPath><comment>c</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+			Assert.Contains("held.txt", m_server.Doc("GetFolderDeleteRestrictionsById", "<folderId>" + b + "</folderId>").OuterXml);
+			Assert.Equal(Code(DocServiceErrCodes.DOCFLDR_DELETE_FAILED_LOCKED), m_server.DocFault("DeleteFolderHierarchy", "<folderId>" + b + "</folderId>"));
+			m_server.Doc("DeleteFolderHierarchyUnconditional", "<folderId>" + b + "</folderId>");
+			string rootId = Attribute(m_server.Doc("GetFolderRoot", ""), "GetFolderRootResult", "Id");
+			Assert.DoesNotContain(b, Attributes(m_server.Doc("GetFoldersByParentId", "<parentFolderId>" + rootId + "</parentFolderId><recurse>false</recurse>"), "Folder", "Id"));
+		}
 	}
 }
