@@ -37,5 +37,20 @@ namespace Connectivity.Web.Services.Document.Tests
 				"<conditions><SrchCond PropDefId=\"-30\" SrchOper=\"99\" SrchTxt=\"x\" PropTyp=\"SingleProperty\" /></conditions><latestOnly>true</latestOnly><includeCheckedOutVersions>false</includeCheckedOutVersions>"));
 			m_server.Doc("ReIndexProperties", "");
 		}
+
+		[Fact]
+		public void Component_custom_properties_are_added_checked_and_deleted()
+		{
+			string name = "Finish" + m_server.Suffix;
+			XmlDocument added = m_server.Doc("AddComponentCustomPropertyDefinition", "<name>" + name + "</name><dataType>nvarchar</dataType>");
+			string id = Attribute(added, "AddComponentCustomPropertyDefinitionResult", "Id");
+			Assert.Equal(name, Attribute(added, "AddComponentCustomPropertyDefinitionResult", "DispName"));
+			// a type the database does not know comes back as DuplicatePropName (the service maps every ArgumentException to it)
+			Assert.Equal(Code(DocServiceErrCodes.DuplicatePropName), m_server.DocFault("AddComponentCustomPropertyDefinition", "<name>x" + name + "</name><dataType>nosuchtype</dataType>"));
+			Assert.Equal(Code(DocServiceErrCodes.IllegalArguments), m_server.DocFault("AddComponentCustomPropertyDefinition", "<name> </name><dataType>nvarchar</dataType>"));
+			m_server.Doc("DeleteComponentCustomPropertyDefinition", "<propertyDefId>" + id + "</propertyDefId>");
+			// the file filter configuration starts empty
+			Assert.Equal("", Text(m_server.Doc("GetFilterConfigXml", ""), "GetFilterConfigXmlResult") ?? "");
+		}
 	}
 }
