@@ -40,6 +40,7 @@ namespace Connectivity.Web.Services.Document.Tests
 
 			// a folder can't go below itself
 			Assert.Contains("MoveFolderDestinationIsDescendant", m_server.Doc("GetFolderMoveRestrictions", "<folderId>" + a + "</folderId><newParentFolderId>" + child + "</newParentFolderId>").OuterXml);
+			Assert.Equal(Code(DocServiceErrCodes.RESTRICTED_ROLLBACK), m_server.DocFault("MoveFolder", "<folderId>" + a + "</folderId><newParentFolderId>" + child + "</newParentFolderId>"));
 			m_server.Doc("MoveFolder", "<folderId>" + child + "</folderId><newParentFolderId>" + b + "</newParentFolderId>");
 			Assert.Single(Attributes(m_server.Doc("GetFoldersByParentId", "<parentFolderId>" + b + "</parentFolderId><recurse>false</recurse>"), "Folder", "Id"));
 

@@ -37,6 +37,7 @@ namespace Connectivity.Document.Util
     /// Stores the code as an int in the base restriction; Code casts it back to
     /// DocumentRestrictionCodes.
     /// </summary>
+    [System.Serializable]
     public class DocumentRestriction : Restriction
     {
         public DocumentRestriction(DocumentRestrictionCodes code, long offendingMasterId, params object[] paramList) : base((int)code, offendingMasterId, paramList)
@@ -54,6 +55,7 @@ namespace Connectivity.Document.Util
         }
     }
 
+    [System.Serializable]
     public class DocumentRestrictions : Restrictions
     {
         /// <summary>
@@ -83,6 +85,7 @@ namespace Connectivity.Document.Util
         }
     }
 
+    [System.Serializable]
     public class EncodableDocumentRestrictionsException : EncodableRestrictionsException
     {
         /// <summary>
@@ -91,6 +94,10 @@ namespace Connectivity.Document.Util
         public EncodableDocumentRestrictionsException(DocumentRestrictions restrictions) : base(DocServiceErrCodes.RESTRICTED_ROLLBACK, (Restrictions)restrictions)
         {
 
+        }
+
+        protected EncodableDocumentRestrictionsException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context)
+        {
         }
 
     }
