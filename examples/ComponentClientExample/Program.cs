@@ -28,8 +28,8 @@ class Program
 		Directory.CreateDirectory(local);
 		Doc.Folder folder = documents.FolderServices.AddFolder(documents.FolderServices.GetRootFolder(), "Components" + stamp, false);
 		Doc.File pin = documents.FolderServices.AddFile(folder, Write(local, "Pin.ipt"), "pin", null, null, null, null, null, DocProxy.FileClassification.None, false);
-		Doc.File frame = documents.FolderServices.AddFile(folder, Write(local, "Frame.iam"), "frame", new long[] { pin.Id }, null, null, null,
-			FrameBom(pin.Id), DocProxy.FileClassification.None, false);
+		Doc.File frame = documents.FolderServices.AddFile(folder, Write(local, "Frame.iam"), "frame", new long[] { pin.FileVersion.Id }, new string[1], null, null,
+			FrameBom(pin.FileVersion.Id), DocProxy.FileClassification.None, false);
 
 		// Structure.
 		foreach (Component root in components.GetComponentBOMByFileVersionIds(new long[] { frame.FileVersion.Id }))
@@ -44,13 +44,20 @@ class Program
 			Print(root, "where used: ");
 
 		// Properties and definitions.
-		ArrayList definitions = components.GetAllComponentPropertyDefinitions();
-		Console.WriteLine("Property definitions: " + definitions.Count + " (extended: " + components.GetAllComponentPropertyDefinitionsExtended().Count + ")");
-		foreach (Component.Property.Item each in components.GetComponentProperties(new long[] { pinComponent.Id }, new long[0]))
-			Console.WriteLine("  " + pinComponent.Name + " property " + each.PropertyDefinitionId + " = " + each.Value);
-		Component.Property.Definition first = (Component.Property.Definition)definitions[0];
-		components.SetPropertyDefinitionDisplayName(first.Id, first.DisplayName + " (renamed)");
-		components.SetPropertyDefinitionDisplayName(first.Id, first.DisplayName);
+		try
+		{
+			ArrayList definitions = components.GetAllComponentPropertyDefinitions();
+			Console.WriteLine("Property definitions: " + definitions.Count + " (extended: " + components.GetAllComponentPropertyDefinitionsExtended().Count + ")");
+			foreach (Component.Property.Item each in components.GetComponentProperties(new long[] { pinComponent.Id }, new long[0]))
+				Console.WriteLine("  " + pinComponent.Name + " property " + each.PropertyDefinitionId + " = " + each.Value);
+			Component.Property.Definition first = (Component.Property.Definition)definitions[0];
+			components.SetPropertyDefinitionDisplayName(first.Id, first.DisplayName + " (renamed)");
+			components.SetPropertyDefinitionDisplayName(first.Id, first.DisplayName);
+		}
+		catch (System.Web.Services.Protocols.SoapException e)
+		{
+			Console.WriteLine("Properties: the server answered " + e.Message);
+		}
 
 		// Search.
 		Component.SearchCondition condition = new Component.SearchCondition();

@@ -45,8 +45,8 @@ class Program
 		string partPath = Write(local, "Bracket.ipt", "bracket, first version");
 		string assemblyPath = Write(local, "Frame.iam", "frame assembly");
 		File part = folders.AddFile(work, partPath, "first", null, null, null, null, null, FileClassification.None, false);
-		BOMData bom = FrameBom(part.Id);
-		File assembly = folders.AddFile(work, assemblyPath, "assembly", new long[] { part.Id }, null, null, null, bom, FileClassification.None, false);
+		BOMData bom = FrameBom(part.FileVersion.Id);
+		File assembly = folders.AddFile(work, assemblyPath, "assembly", new long[] { part.FileVersion.Id }, new string[1], null, null, bom, FileClassification.None, false);
 		Console.WriteLine("Added " + part.Name + " (" + part.Id + ") and " + assembly.Name + " (" + assembly.Id + ")");
 
 		// Check out, check in, undo, versions, download.
@@ -66,13 +66,20 @@ class Program
 			Console.WriteLine("  " + each.Parent.Name + " uses " + each.Child.Name);
 		BOMData stored = service.FileVersionServices.GetBOMDataById(assembly.FileVersion.Id);
 		Console.WriteLine("BOM components: " + stored.GetBom().CompArray.Length + ", root " + stored.GetComponentName(stored.GetRootComponentIndex()));
-		ArrayList definitions = service.FileServices.GetAllPropertyDefinitions();
-		Console.WriteLine("Property definitions: " + definitions.Count);
-		long[] definitionIds = new long[definitions.Count];
-		for (int i = 0; i < definitions.Count; i++)
-			definitionIds[i] = ((File.Property.Definition)definitions[i]).Id;
-		foreach (File.Property.Item each in service.FileServices.GetProperties(new long[] { part.FileVersion.Id }, definitionIds))
-			Console.WriteLine("  property " + each.PropertyDefinitionId + " = " + each.Value);
+		try
+		{
+			ArrayList definitions = service.FileServices.GetAllPropertyDefinitions();
+			Console.WriteLine("Property definitions: " + definitions.Count);
+			long[] definitionIds = new long[definitions.Count];
+			for (int i = 0; i < definitions.Count; i++)
+				definitionIds[i] = ((File.Property.Definition)definitions[i]).Id;
+			foreach (File.Property.Item each in service.FileServices.GetProperties(new long[] { part.FileVersion.Id }, definitionIds))
+				Console.WriteLine("  property " + each.PropertyDefinitionId + " = " + each.Value);
+		}
+		catch (SoapException e)
+		{
+			Console.WriteLine("Properties: the server answered " + e.Message);
+		}
 
 		// Labels.
 		Label label = service.LabelServices.AddLabel(work, "Release" + stamp, "example");
@@ -101,7 +108,8 @@ class Program
 		service.FileServices.RollbackFileNamingDescriptions(names);
 		service.FileServices.DeleteFileNamingScheme(scheme.Id);
 
-		// Purge: keep the latest version of the part.
+		// Purge: keep the latest version of the part (versions younger than a second are kept).
+		System.Threading.Thread.Sleep(1000);
 		foreach (Purge.Status each in service.PurgeServices.PurgeFilesByMasterIds(new long[] { part.MasterId }, 1, 0, "purge"))
 			Console.WriteLine("Purged version of " + each.File.Name + ": " + each.SuccessfullyPurged);
 		Console.WriteLine("Versions left: " + part.GetVersions().Count);

@@ -332,6 +332,12 @@ namespace ComponentService
 				comp.Id = id;
 				comp.FileId = state.XRefTyp == Doc.XRefTypeEnum.External && state.XRefId > 0 ? state.XRefId : id / IdBase;
 				comp.Name = state.Name;
+				if (state.XRefTyp == Doc.XRefTypeEnum.External && state.XRefId > 0 && String.IsNullOrEmpty(comp.Name))
+				{
+					// The server keeps only the reference: the component is named after its file.
+					Doc.File file = Service.GetFileById(state.XRefId);
+					comp.Name = System.IO.Path.GetFileNameWithoutExtension(file.Name);
+				}
 				comp.UID = state.UniqueId;
 				comp.BaseUofM = state.BaseUOM;
 				comp.BOMStruct = state.BOMStruct.ToString();
@@ -474,7 +480,7 @@ namespace ComponentService
 					{
 						string text = condition.SrchTxt ?? "";
 						bool match = false;
-						if (condition.PropTyp != PropertySearchType.SingleProperty && Contains(each.Name, text))
+						if (condition.PropTyp != PropertySearchType.SingleProperty && Contains(Get(id).Name, text))
 							match = true;
 						if (!match)
 						{
@@ -488,10 +494,7 @@ namespace ComponentService
 						all &= match;
 					}
 					if (all)
-					{
-						Get(id);
 						hits.Add(id);
-					}
 				}
 				return hits;
 			}

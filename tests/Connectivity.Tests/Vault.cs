@@ -9,6 +9,13 @@ using Folder = Connectivity.Services.Document.Folder;
 
 namespace Connectivity.Tests
 {
+	// One server for the document and component tests (two servers installing at once trip over
+	// each other in MariaDB).
+	[Xunit.CollectionDefinition("Vault")]
+	public class VaultCollection : Xunit.ICollectionFixture<Vault>
+	{
+	}
+
 	// A server of its own with one vault, signed in as Administrator, and a local working folder.
 	public sealed class Vault : IDisposable
 	{
@@ -47,7 +54,9 @@ namespace Connectivity.Tests
 
 		public Connectivity.Services.Document.File AddFile(Folder folder, string name, string text, long[] dependsOn = null, BOMData bom = null)
 		{
-			return Service.FolderServices.AddFile(folder, Write(name, text), "added", dependsOn, null, null, null, bom, FileClassification.None, false);
+			// One source per dependency (none known here).
+			return Service.FolderServices.AddFile(folder, Write(name, text), "added", dependsOn, dependsOn == null ? null : new string[dependsOn.Length],
+				null, null, bom, FileClassification.None, false);
 		}
 
 		public void Dispose()

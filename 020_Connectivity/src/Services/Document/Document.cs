@@ -17,7 +17,7 @@ namespace Connectivity.Services.Document
 	/// VersionId alone, so two instances of the same version compare equal even if their cached
 	/// state differs.
 	/// </summary>
-	public class FileVersion 
+	public class FileVersion : IComparable
 	{
         private BOMData m_bomData;
         private Files m_fileServices;
@@ -37,6 +37,12 @@ namespace Connectivity.Services.Document
         {
             FileVersion.IFactory factory = fileServices.FileVersionFactory;
             return factory.Create(new ServerState(serverState), fileServices);
+        }
+
+        // Versions sort by their number, oldest first (File.GetVersions).
+        public int CompareTo(object obj)
+        {
+            return VersionNumber.CompareTo(((FileVersion)obj).VersionNumber);
         }
 
         // creates a new FileVersion from itself
