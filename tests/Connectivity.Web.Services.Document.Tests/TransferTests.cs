@@ -55,5 +55,31 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal("NeedsUpdating", Attribute(set, "SetFileStatusByMasterIdResult", "FileStatus"));
 			m_server.Doc("SetTrackFileStatus", "<trackStatus>false</trackStatus>");
 		}
+
+		[Fact]
+		public void An_uploaded_version_is_checked_in_a_checkout_is_undone_and_duplicate_names_are_listed()
+		{
+			string folder = m_server.NewFolder("Uploads"), other = m_server.NewFolder("Other");
+			string name = "dup" + m_server.Suffix + ".txt";
+			XmlDocument added = m_server.AddFile(folder, name, "one");
+			string master = Attribute(added, "AddFileResult", "MasterId");
+			m_server.AddFile(other, name, "two");
+			XmlDocument duplicates = m_server.Doc("GetLatestDuplicateFilePaths", "");
+			Assert.Equal(2, duplicates.SelectNodes("//*[local-name()='File'][@Name='" + name + "']").Count);
+
+			m_server.Doc("CheckoutFile", "<folderId>" + folder + "</folderId><fileMasterId>" + master + "</fileMasterId><machine>pc</machine><localPath>/w</localPath><comment>c</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+			XmlDocument undone = m_server.Doc("UndoCheckoutFile", "<fileMasterId>" + master + "</fileMasterId><downloadFile>true</downloadFile>");
+			Assert.Equal("false", Attribute(undone, "UndoCheckoutFileResult", "CheckedOut"));
+			Assert.Equal("1", Attribute(undone, "UndoCheckoutFileResult", "VerNum"));
+			Assert.Equal("one", Encoding.UTF8.GetString(Convert.FromBase64String(Text(undone, "fileContents"))));
+			Assert.Equal(Code(DocServiceErrCodes.ERR_UNDO_CHECKOUT_NOT_CHECKEDOUT), m_server.DocFault("UndoCheckoutFile", "<fileMasterId>" + master + "</fileMasterId><downloadFile>false</downloadFile>"));
+
+			m_server.Doc("CheckoutFile", "<folderId>" + folder + "</folderId><fileMasterId>" + master + "</fileMasterId><machine>pc</machine><localPath>/w</localPath><comment>c</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+			string upload = Text(m_server.Doc("UploadFilePart", "<uploadIdentifier>00000000-0000-0000-0000-000000000000</uploadIdentifier><filePart>" + Convert.ToBase64String(Encoding.UTF8.GetBytes("uploaded")) + "</filePart>"), "UploadFilePartResult");
+			XmlDocument checkedIn = m_server.Doc("CheckinUploadedFile", "<fileMasterId>" + master + "</fileMasterId><comment>up</comment><keepCheckedOut>false</keepCheckedOut><lastWrite>2024-05-03T10:00:00Z</lastWrite>" +
+				"<dependFileIds /><dependSources /><attachFileIds /><attachSources /><copyBom>false</copyBom><newFileName></newFileName><uploadIdentifier>" + upload + "</uploadIdentifier><fileClassification>None</fileClassification><hidden>false</hidden>");
+			Assert.Equal("2", Attribute(checkedIn, "CheckinUploadedFileResult", "VerNum"));
+			Assert.Equal("8", Attribute(checkedIn, "CheckinUploadedFileResult", "FileSize"));
+		}
 	}
 }
