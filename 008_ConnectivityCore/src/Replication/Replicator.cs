@@ -383,8 +383,8 @@ namespace Connectivity.Core.Replication
                     int chunkIndex = 1;
                     long savedFileSize = 0;
 
-                    // Error code 185 means the offset was past the end, which happens when the
-                    // previous part was exactly full-sized and last.
+                    // ResourcePartInvalidByteRange means the offset was past the end, which happens
+                    // when the previous part was exactly full-sized and last.
                     while (true)
                     {
                         byte[] buffer;
@@ -397,7 +397,7 @@ namespace Connectivity.Core.Replication
                         {
                             // Invalid file offset; it happens when theprevious DownloadResource was the LAST chunk in which 
                             //			case we exit the loop
-                            if (SoapExceptionParser.GetErrorCode(exp) == "185")
+                            if (SoapExceptionParser.GetErrorCode(exp) == ((int)Exceptions.CoreErrCodes.ResourcePartInvalidByteRange).ToString())
                             {
                                 break;
                             }
