@@ -1,6 +1,7 @@
 using System.Linq;
 using System.Xml;
 using Connectivity.Core.Exceptions;
+using MySqlConnector;
 using Xunit;
 using static Connectivity.Web.Services.Document.Tests.DocumentServer;
 
@@ -51,6 +52,21 @@ namespace Connectivity.Web.Services.Document.Tests
 			m_server.Doc("DeleteComponentCustomPropertyDefinition", "<propertyDefId>" + id + "</propertyDefId>");
 			// the file filter configuration starts empty
 			Assert.Equal("", Text(m_server.Doc("GetFilterConfigXml", ""), "GetFilterConfigXmlResult") ?? "");
+		}
+
+		[Fact]
+		public void Adding_a_file_indexes_its_properties_through_the_filter()
+		{
+			string folder = m_server.NewFolder("Indexed");
+			string fileId = Attribute(m_server.AddFile(folder, "sized.txt", "twelve bytes"), "AddFileResult", "Id");
+			// the filter's storage set: property 12 is the size; indexing made a file definition for it
+			XmlNode size = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
+				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12'][@Src='Derived']");
+			Assert.NotNull(size);
+			// the value as stored (GetProperties reads values back through 008's property builder, see the README)
+			using (MySqlConnection connection = m_server.Connect())
+				Assert.Equal("12", new MySqlCommand("SELECT Value FROM `" + m_server.VaultName.ToLowerInvariant() + "`.Property WHERE EntityId = " + fileId +
+					" AND PropertyDefId = " + size.Attributes["Id"].Value, connection).ExecuteScalar());
 		}
 	}
 }
