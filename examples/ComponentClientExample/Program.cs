@@ -102,7 +102,7 @@ class Program
 		Doc.BOMData bom = new Doc.BOMData();
 		bom.GetBom().CompArray = new DocProxy.BOMComp[] { Comp(1, "Frame", DocProxy.ComponentTypeEnum.Assembly, -1), Comp(2, "Pin", DocProxy.ComponentTypeEnum.Part, pinId) };
 		bom.AddInstance(1, 2, 2);
-		bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "5", "Part Number", "Part Number", DocProxy.PropertyTypeEnum.Text, "PN-7");
+		bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "Part Number", "Part Number", "Part Number", DocProxy.PropertyTypeEnum.Text, "PN-7");
 		bom.AddStructuredScheme(1);
 		return bom;
 	}

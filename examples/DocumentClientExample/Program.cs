@@ -166,7 +166,7 @@ class Program
 		bracket.XRefId = partId;
 		bom.GetBom().CompArray = new BOMComp[] { frame, bracket };
 		bom.AddInstance(1, 2, 2);
-		bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "5", "Part Number", "Part Number", PropertyTypeEnum.Text, "BR-100");
+		bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "Part Number", "Part Number", "Part Number", PropertyTypeEnum.Text, "BR-100");
 		bom.AddStructuredScheme(1);
 		return bom;
 	}

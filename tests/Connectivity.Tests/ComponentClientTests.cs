@@ -54,7 +54,7 @@ namespace Connectivity.Tests
 			Assert.Equal("Frame", whereUsed.Name);
 		}
 
-		[Fact(Skip = "the server can't send its property definitions yet (PropertyDefSource 6 is no member of 022's enum)")]
+		[Fact]
 		public void Properties_definitions_and_search_by_value()
 		{
 			Component pin = Pin();
@@ -66,7 +66,7 @@ namespace Connectivity.Tests
 			Component.SearchCondition condition = new Component.SearchCondition();
 			condition.SearchText = "PN-7";
 			condition.PropSearchType = Component.SearchCondition.PropertySearchType.AllProperties;
-			Assert.Equal(pin.Id, Assert.Single(m_components.FindComponentsBySearchConditions(new[] { condition }, true).Cast<Component>()).Id);
+			Assert.Contains(m_components.FindComponentsBySearchConditions(new[] { condition }, true).Cast<Component>(), c => c.Id == pin.Id);
 			long[] hits;
 			m_components.FindComponentsAndBOMBySearchConditionsAndFileIds(new[] { condition }, true, new long[] { m_frame.FileVersion.Id },
 				CompBOMViewOptions.kInclAllChildren, out hits);

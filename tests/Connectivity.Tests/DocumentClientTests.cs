@@ -106,7 +106,7 @@ namespace Connectivity.Tests
 			Assert.Equal("Frame", stored.GetComponentName(stored.GetRootComponentIndex()));
 		}
 
-		[Fact(Skip = "the server can't send its property definitions yet (PropertyDefSource 6 is no member of 022's enum)")]
+		[Fact(Skip = "the server's GetProperties answers 109 (a database error) yet")]
 		public void Properties_come_back_under_the_vaults_definitions()
 		{
 			Folder folder = m_vault.NewFolder("Properties");
@@ -184,7 +184,7 @@ namespace Connectivity.Tests
 			BOMData bom = new BOMData();
 			bom.GetBom().CompArray = new[] { Comp(1, "Frame", ComponentTypeEnum.Assembly, -1), Comp(2, "Pin", ComponentTypeEnum.Part, partId) };
 			bom.AddInstance(1, 2, 2);
-			bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "5", "Part Number", "Part Number", PropertyTypeEnum.Text, "PN-7");
+			bom.AddComponentAttribute(2, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "Part Number", "Part Number", "Part Number", PropertyTypeEnum.Text, "PN-7");
 			bom.AddStructuredScheme(1);
 			return bom;
 		}
