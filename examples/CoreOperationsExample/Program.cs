@@ -3,6 +3,8 @@ using System.Collections;
 using System.IO;
 using System.Xml;
 
+using Connectivity.Core.Database;
+using Connectivity.Core.DataAccess;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using Connectivity.Core.Services;
@@ -52,6 +54,7 @@ namespace CoreOperationsExample
 				{
 					Console.WriteLine("signed in to vault " + vault);
 					WorkflowCase();
+					Constraints();
 					VaultMaintenance();
 				}
 			}
@@ -139,10 +142,35 @@ namespace CoreOperationsExample
 			}
 		}
 
+		static void Constraints()
+		{
+			// A text property of file iterations (the document part's), as the vault defines them.
+			PropertyDefinition text = null;
+			using (new Transaction(TransactionReqs.RequiresNone, DatabaseReqs.RequiresVault))
+				foreach (PropertyDefinition definition in PropertyDefinitions.GetPropertyDefinitions(EntityClass.FileIteration, PropertyDefinitions.GetOptions.Default))
+					if (text == null && string.Compare(definition.DataType, "nvarchar", true) == 0)
+						text = definition;
+			if (text == null)
+			{
+				Console.WriteLine("constraints: the vault has no text property of file iterations");
+				return;
+			}
+			PropertyService properties = new PropertyService(EntityClass.FileIteration);
+			PropertyConstraint constraint = properties.AddPropertyConstraint(text.Id, -1, PropertyConstraintType.MaximumLength, "200");
+			Console.WriteLine("constraint " + constraint.Id + " on " + text.SystemName + ": " + constraint.ConstraintType + " " + constraint.ConstraintExpression);
+			constraint = properties.UpdatePropertyConstraint(constraint.Id, "250");
+			Console.WriteLine("constraint updated: " + constraint.ConstraintExpression);
+			properties.DeletePropertyConstraint(constraint.Id);
+			Console.WriteLine("constraint deleted");
+		}
+
 		static void VaultMaintenance()
 		{
 			KnowledgeMasterService master = new KnowledgeMasterService();
 			Console.WriteLine("vault indexes fragmented: " + master.IsDBIndexesFragmented());
+			KnowledgeVaultService vaults = new KnowledgeVaultService();
+			foreach (VaultSite site in vaults.GetAllVaultSites(Environment.MachineName))
+				Console.WriteLine("vault " + site.DatabaseName + " at " + site.Server + ": " + site.RootPath + ", database " + vaults.GetVaultDatabaseSize(site.DatabaseName) + " bytes");
 		}
 
 		static void Maintenance()
