@@ -110,6 +110,8 @@ class Program
 
 		// Purge: keep the latest version of the part (versions younger than a second are kept).
 		System.Threading.Thread.Sleep(1000);
+		foreach (Purge.Restriction each in service.PurgeServices.GetFilePurgeRestrictionsByMasterIds(new long[] { part.MasterId }, 1, 0, null))
+			Console.WriteLine("Purge restriction on version " + each.FileVersionNumber + ": code " + each.Code);
 		foreach (Purge.Status each in service.PurgeServices.PurgeFilesByMasterIds(new long[] { part.MasterId }, 1, 0, "purge"))
 			Console.WriteLine("Purged version of " + each.File.Name + ": " + each.SuccessfullyPurged);
 		Console.WriteLine("Versions left: " + part.GetVersions().Count);
