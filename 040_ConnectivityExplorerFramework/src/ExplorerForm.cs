@@ -85,14 +85,34 @@ namespace Connectivity.Explorer.Framework
 			m_tree.SelectedNode = node;
 		}
 
-		/// <summary>Re-reads the tree, keeping the expanded and selected nodes (by name).</summary>
+		/// <summary>
+		/// Re-reads the tree, keeping the expanded and selected nodes (by name). WinForms also calls
+		/// Refresh to repaint (when the window is disabled behind a dialog and enabled again): while
+		/// disabled or already re-reading it only repaints.
+		/// </summary>
 		public override void Refresh()
 		{
-			if (m_root == null)
+			if (m_root == null || m_refreshing || !Enabled)
 			{
 				base.Refresh();
 				return;
 			}
+			m_refreshing = true;
+			try
+			{
+				RefreshTree();
+			}
+			finally
+			{
+				m_refreshing = false;
+			}
+			base.Refresh();
+		}
+
+		private bool m_refreshing;
+
+		private void RefreshTree()
+		{
 			string selected = m_tree.SelectedNode == null ? null : m_tree.SelectedNode.FullPath;
 			ArrayList expanded = new ArrayList();
 			CollectExpanded(m_tree.Nodes, expanded);
@@ -104,7 +124,6 @@ namespace Connectivity.Explorer.Framework
 			m_tree.EndUpdate();
 			TreeNode found = selected == null ? null : Find(m_tree.Nodes, selected);
 			m_tree.SelectedNode = found ?? root;
-			base.Refresh();
 		}
 
 		/// <summary>Selects the node of obj among the shown nodes; false when it isn't shown.</summary>
@@ -179,6 +198,13 @@ namespace Connectivity.Explorer.Framework
 
 		private void OnAfterSelect(object sender, TreeViewEventArgs e)
 		{
+			object current = m_selectionSet.GetSingleSelection();
+			if (e.Node != null && current != null && current.Equals(e.Node.Tag))
+			{
+				// The same object again (the tree was re-read): keep it, the view stays as it is.
+				m_selectionSet.Objects[0] = e.Node.Tag;
+				return;
+			}
 			m_selectionSet.Set(e.Node == null ? new object[0] : new object[] { e.Node.Tag });
 		}
 
@@ -292,9 +318,12 @@ namespace Connectivity.Explorer.Framework
 			}
 		}
 
+		/// <summary>Re-reads the navigation tree and the shown view.</summary>
 		public void RefreshContents()
 		{
 			m_navigation.Refresh();
+			if (m_view != null)
+				m_view.Refresh();
 		}
 
 		private void OnNavigationChanged(object sender, EventArgs e)

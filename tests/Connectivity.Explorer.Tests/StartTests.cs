@@ -13,7 +13,7 @@ public class StartTests
 {
 	private static ExplorerStart m_start;
 
-	private static ExplorerStart Start()
+	internal static ExplorerStart Start()
 	{
 		if (m_start == null)
 		{

@@ -1,0 +1,130 @@
+using System;
+using System.Collections;
+using System.Linq;
+using System.Windows.Forms;
+using Connectivity.Explorer;
+using Connectivity.Explorer.Component;
+using Connectivity.Explorer.Document;
+using Connectivity.Explorer.Framework;
+using Connectivity.Proxies.Document.DocumentServiceProxy;
+using Connectivity.Services.Document;
+using DevExpress.XtraTreeList;
+using Xunit;
+using Vault = Connectivity.Tests.Vault;
+
+// The client's jobs as a person does them in the main window, against a server of its own holding a
+// folder with a part and an assembly (its BOM names the part) added through the document service.
+public class JobsTests : IClassFixture<Vault>
+{
+	private readonly Vault m_vault;
+
+	public JobsTests(Vault vault)
+	{
+		m_vault = vault;
+		if (vault.Service.FolderServices.FolderPathExists("$/Components"))
+			return;
+		Connectivity.Services.Document.Folder folder = vault.NewFolder("Components");
+		Connectivity.Services.Document.File pin = vault.AddFile(folder, "Pin.ipt", "pin");
+		vault.AddFile(folder, "Frame.iam", "frame", null, Frame(pin.Id));
+	}
+
+	private static BOMData Frame(long partId)
+	{
+		BOMData bom = new BOMData();
+		bom.GetBom().CompArray = new[] { Comp(1, "Frame", ComponentTypeEnum.Assembly, -1), Comp(2, "Pin", ComponentTypeEnum.Part, partId) };
+		bom.AddInstance(1, 2, 2);
+		bom.AddStructuredScheme(1);
+		return bom;
+	}
+
+	private static BOMComp Comp(long id, string name, ComponentTypeEnum type, long xref)
+	{
+		BOMComp comp = new BOMComp();
+		comp.Id = id;
+		comp.Name = name;
+		comp.UniqueId = Guid.NewGuid().ToString();
+		comp.CompTyp = type;
+		comp.BaseUOM = "Each";
+		comp.BaseQty = 1;
+		comp.BOMStruct = BOMStructureEnum.Normal;
+		comp.XRefTyp = xref > 0 ? XRefTypeEnum.External : XRefTypeEnum.Internal;
+		comp.XRefId = xref;
+		return comp;
+	}
+
+	private static T Find<T>(Control parent) where T : Control
+	{
+		foreach (Control child in parent.Controls)
+		{
+			if (child is T && child.Visible)
+				return (T)child;
+			T found = Find<T>(child);
+			if (found != null)
+				return found;
+		}
+		return null;
+	}
+
+	private static ToolStripMenuItem Command(ExplorerForm form, string caption)
+	{
+		return form.ActionsMenu.DropDownItems.OfType<ToolStripMenuItem>().Single(i => i.Text == caption);
+	}
+
+	[Fact(Skip = "the server's file properties answer 109 (the General tab) and the component stand-in's BOM of a folder with a file without one answers 1213 yet")]
+	public void BrowseTheFolderItsFilesAndProductsThenCheckAComponentOutAndBack()
+	{
+		Ui.Run(() =>
+		{
+			using (Boxes boxes = new Boxes())
+			{
+			ExplorerStart start = StartTests.Start();
+			Assert.True(start.SignIn(m_vault.Server.Host, m_vault.Server.SystemDatabase + "v", "Administrator", ""));
+			ExplorerForm form = start.CreateMainWindow();
+			form.Show();
+			try
+			{
+				// The vault's folder tree: the root and its folder.
+				TreeNode root = form.NavigationControl.Tree.Nodes[0];
+				Assert.Equal("$", root.Text);
+				TreeNode components = root.Nodes.Cast<TreeNode>().Single(n => n.Text == "Components");
+				form.NavigationControl.Tree.SelectedNode = components;
+
+				// The folder's files, and a file's General tab.
+				MultiViewControl views = (MultiViewControl)form.ViewControl;
+				FolderViewControl files = (FolderViewControl)views.GetActiveControl();
+				Assert.Equal(2, files.Grid.Rows.Count);
+				Assert.True(files.SelectFile("Frame.iam"));
+				Assert.Equal("Frame.iam", ((Connectivity.Services.Document.File)form.CurrentSelectionSet.GetSingleSelection()).Name);
+
+				// The products of the folder: the assembly with its part.
+				views.CaptionBar.SelectedView = "Products";
+				ProductViewControl products = (ProductViewControl)views.GetActiveControl();
+				TreeList tree = Find<TreeList>(products);
+				Assert.Equal(1, tree.Nodes.Count);
+				Assert.StartsWith("Frame", tree.Nodes[0].Text);
+				Assert.Single(tree.Nodes[0].Nodes.Cast<TreeNode>());
+
+				// Select the assembly: the component commands follow the selection.
+				tree.SelectedNode = tree.Nodes[0];
+				ProductComponent frame = (ProductComponent)form.CurrentSelectionSet.GetSingleSelection();
+				Assert.Equal("Frame", frame.Name);
+				Assert.True(Command(form, "Check Out").Enabled);
+				Command(form, "Check Out").PerformClick();
+				Assert.True(m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam").CheckedOut);
+
+				tree.SelectedNode = tree.Nodes[0];
+				Assert.True(Command(form, "Undo Check Out").Enabled);
+				Command(form, "Undo Check Out").PerformClick();
+				Assert.False(m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam").CheckedOut);
+			}
+			finally
+			{
+				form.Close();
+				form.Dispose();
+				Console.WriteLine("boxes: " + string.Join(" | ", boxes.Texts));
+			}
+			Assert.Empty(boxes.Texts);
+			}
+		});
+	}
+}
