@@ -19,8 +19,7 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
     using System.Web.Services.Protocols;
     using System.ComponentModel;
     using System;
-    
-    
+
     /// <remarks/>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
@@ -30,20 +29,6 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
     public partial class SecurityService : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         private SecurityHeader securityHeaderValueField;
-        
-        private System.Threading.SendOrPostCallback SignInOperationCompleted;
-        
-        private System.Threading.SendOrPostCallback SignIn2OperationCompleted;
-        
-        private System.Threading.SendOrPostCallback SignOutOperationCompleted;
-        
-        private System.Threading.SendOrPostCallback GetACLsByEntityIdsOperationCompleted;
-        
-        private System.Threading.SendOrPostCallback UpdateACLOperationCompleted;
-        
-        private System.Threading.SendOrPostCallback GetACLUpdateRestrictionsOperationCompleted;
-        
-        private System.Threading.SendOrPostCallback GetAllAccessPermissionsAndGroupsOperationCompleted;
         
         /// <remarks/>
         public SecurityService() {
@@ -60,27 +45,6 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
         }
         
         /// <remarks/>
-        public event SignInCompletedEventHandler SignInCompleted;
-        
-        /// <remarks/>
-        public event SignIn2CompletedEventHandler SignIn2Completed;
-        
-        /// <remarks/>
-        public event SignOutCompletedEventHandler SignOutCompleted;
-        
-        /// <remarks/>
-        public event GetACLsByEntityIdsCompletedEventHandler GetACLsByEntityIdsCompleted;
-        
-        /// <remarks/>
-        public event UpdateACLCompletedEventHandler UpdateACLCompleted;
-        
-        /// <remarks/>
-        public event GetACLUpdateRestrictionsCompletedEventHandler GetACLUpdateRestrictionsCompleted;
-        
-        /// <remarks/>
-        public event GetAllAccessPermissionsAndGroupsCompletedEventHandler GetAllAccessPermissionsAndGroupsCompleted;
-        
-        /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("SecurityHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.Out)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://AutodeskDM/Services/Security/01/02/2007/SignIn", RequestNamespace="http://AutodeskDM/Services/Security/01/02/2007/", ResponseNamespace="http://AutodeskDM/Services/Security/01/02/2007/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void SignIn(string userName, string userPassword, string knowledgeVault) {
@@ -88,29 +52,6 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
                         userName,
                         userPassword,
                         knowledgeVault});
-        }
-        
-        /// <remarks/>
-        public void SignInAsync(string userName, string userPassword, string knowledgeVault) {
-            this.SignInAsync(userName, userPassword, knowledgeVault, null);
-        }
-        
-        /// <remarks/>
-        public void SignInAsync(string userName, string userPassword, string knowledgeVault, object userState) {
-            if ((this.SignInOperationCompleted == null)) {
-                this.SignInOperationCompleted = new System.Threading.SendOrPostCallback(this.OnSignInOperationCompleted);
-            }
-            this.InvokeAsync("SignIn", new object[] {
-                        userName,
-                        userPassword,
-                        knowledgeVault}, this.SignInOperationCompleted, userState);
-        }
-        
-        private void OnSignInOperationCompleted(object arg) {
-            if ((this.SignInCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.SignInCompleted(this, new System.ComponentModel.AsyncCompletedEventArgs(invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
         }
         
         /// <remarks/>
@@ -123,52 +64,10 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
         }
         
         /// <remarks/>
-        public void SignIn2Async(string userName, string userPassword) {
-            this.SignIn2Async(userName, userPassword, null);
-        }
-        
-        /// <remarks/>
-        public void SignIn2Async(string userName, string userPassword, object userState) {
-            if ((this.SignIn2OperationCompleted == null)) {
-                this.SignIn2OperationCompleted = new System.Threading.SendOrPostCallback(this.OnSignIn2OperationCompleted);
-            }
-            this.InvokeAsync("SignIn2", new object[] {
-                        userName,
-                        userPassword}, this.SignIn2OperationCompleted, userState);
-        }
-        
-        private void OnSignIn2OperationCompleted(object arg) {
-            if ((this.SignIn2Completed != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.SignIn2Completed(this, new System.ComponentModel.AsyncCompletedEventArgs(invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
-        }
-        
-        /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("SecurityHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://AutodeskDM/Services/Security/01/02/2007/SignOut", RequestNamespace="http://AutodeskDM/Services/Security/01/02/2007/", ResponseNamespace="http://AutodeskDM/Services/Security/01/02/2007/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public void SignOut() {
             this.Invoke("SignOut", new object[0]);
-        }
-        
-        /// <remarks/>
-        public void SignOutAsync() {
-            this.SignOutAsync(null);
-        }
-        
-        /// <remarks/>
-        public void SignOutAsync(object userState) {
-            if ((this.SignOutOperationCompleted == null)) {
-                this.SignOutOperationCompleted = new System.Threading.SendOrPostCallback(this.OnSignOutOperationCompleted);
-            }
-            this.InvokeAsync("SignOut", new object[0], this.SignOutOperationCompleted, userState);
-        }
-        
-        private void OnSignOutOperationCompleted(object arg) {
-            if ((this.SignOutCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.SignOutCompleted(this, new System.ComponentModel.AsyncCompletedEventArgs(invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
         }
         
         /// <remarks/>
@@ -178,27 +77,6 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
             object[] results = this.Invoke("GetACLsByEntityIds", new object[] {
                         entityIds});
             return ((ACL[])(results[0]));
-        }
-        
-        /// <remarks/>
-        public void GetACLsByEntityIdsAsync(long[] entityIds) {
-            this.GetACLsByEntityIdsAsync(entityIds, null);
-        }
-        
-        /// <remarks/>
-        public void GetACLsByEntityIdsAsync(long[] entityIds, object userState) {
-            if ((this.GetACLsByEntityIdsOperationCompleted == null)) {
-                this.GetACLsByEntityIdsOperationCompleted = new System.Threading.SendOrPostCallback(this.OnGetACLsByEntityIdsOperationCompleted);
-            }
-            this.InvokeAsync("GetACLsByEntityIds", new object[] {
-                        entityIds}, this.GetACLsByEntityIdsOperationCompleted, userState);
-        }
-        
-        private void OnGetACLsByEntityIdsOperationCompleted(object arg) {
-            if ((this.GetACLsByEntityIdsCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.GetACLsByEntityIdsCompleted(this, new GetACLsByEntityIdsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
         }
         
         /// <remarks/>
@@ -212,28 +90,6 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
         }
         
         /// <remarks/>
-        public void UpdateACLAsync(long entityId, ACE[] entries) {
-            this.UpdateACLAsync(entityId, entries, null);
-        }
-        
-        /// <remarks/>
-        public void UpdateACLAsync(long entityId, ACE[] entries, object userState) {
-            if ((this.UpdateACLOperationCompleted == null)) {
-                this.UpdateACLOperationCompleted = new System.Threading.SendOrPostCallback(this.OnUpdateACLOperationCompleted);
-            }
-            this.InvokeAsync("UpdateACL", new object[] {
-                        entityId,
-                        entries}, this.UpdateACLOperationCompleted, userState);
-        }
-        
-        private void OnUpdateACLOperationCompleted(object arg) {
-            if ((this.UpdateACLCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.UpdateACLCompleted(this, new UpdateACLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
-        }
-        
-        /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("SecurityHeaderValue")]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://AutodeskDM/Services/Security/01/02/2007/GetACLUpdateRestrictions", RequestNamespace="http://AutodeskDM/Services/Security/01/02/2007/", ResponseNamespace="http://AutodeskDM/Services/Security/01/02/2007/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public SecRestric[] GetACLUpdateRestrictions(long entityId, ACE[] entries) {
@@ -244,58 +100,11 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
         }
         
         /// <remarks/>
-        public void GetACLUpdateRestrictionsAsync(long entityId, ACE[] entries) {
-            this.GetACLUpdateRestrictionsAsync(entityId, entries, null);
-        }
-        
-        /// <remarks/>
-        public void GetACLUpdateRestrictionsAsync(long entityId, ACE[] entries, object userState) {
-            if ((this.GetACLUpdateRestrictionsOperationCompleted == null)) {
-                this.GetACLUpdateRestrictionsOperationCompleted = new System.Threading.SendOrPostCallback(this.OnGetACLUpdateRestrictionsOperationCompleted);
-            }
-            this.InvokeAsync("GetACLUpdateRestrictions", new object[] {
-                        entityId,
-                        entries}, this.GetACLUpdateRestrictionsOperationCompleted, userState);
-        }
-        
-        private void OnGetACLUpdateRestrictionsOperationCompleted(object arg) {
-            if ((this.GetACLUpdateRestrictionsCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.GetACLUpdateRestrictionsCompleted(this, new GetACLUpdateRestrictionsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
-        }
-        
-        /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("SecurityHeaderValue")]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://AutodeskDM/Services/Security/01/02/2007/GetAllAccessPermissionsAndGroups", RequestNamespace="http://AutodeskDM/Services/Security/01/02/2007/", ResponseNamespace="http://AutodeskDM/Services/Security/01/02/2007/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public AccessPermisAndGrp GetAllAccessPermissionsAndGroups() {
             object[] results = this.Invoke("GetAllAccessPermissionsAndGroups", new object[0]);
             return ((AccessPermisAndGrp)(results[0]));
-        }
-        
-        /// <remarks/>
-        public void GetAllAccessPermissionsAndGroupsAsync() {
-            this.GetAllAccessPermissionsAndGroupsAsync(null);
-        }
-        
-        /// <remarks/>
-        public void GetAllAccessPermissionsAndGroupsAsync(object userState) {
-            if ((this.GetAllAccessPermissionsAndGroupsOperationCompleted == null)) {
-                this.GetAllAccessPermissionsAndGroupsOperationCompleted = new System.Threading.SendOrPostCallback(this.OnGetAllAccessPermissionsAndGroupsOperationCompleted);
-            }
-            this.InvokeAsync("GetAllAccessPermissionsAndGroups", new object[0], this.GetAllAccessPermissionsAndGroupsOperationCompleted, userState);
-        }
-        
-        private void OnGetAllAccessPermissionsAndGroupsOperationCompleted(object arg) {
-            if ((this.GetAllAccessPermissionsAndGroupsCompleted != null)) {
-                System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.GetAllAccessPermissionsAndGroupsCompleted(this, new GetAllAccessPermissionsAndGroupsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
-            }
-        }
-        
-        /// <remarks/>
-        public new void CancelAsync(object userState) {
-            base.CancelAsync(userState);
         }
     }
     
@@ -644,120 +453,5 @@ namespace Connectivity.Proxies.Security.SecurityServiceProxy {
             }
         }
     }
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void SignInCompletedEventHandler(object sender, System.ComponentModel.AsyncCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void SignIn2CompletedEventHandler(object sender, System.ComponentModel.AsyncCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void SignOutCompletedEventHandler(object sender, System.ComponentModel.AsyncCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void GetACLsByEntityIdsCompletedEventHandler(object sender, GetACLsByEntityIdsCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    public partial class GetACLsByEntityIdsCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        internal GetACLsByEntityIdsCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        /// <remarks/>
-        public ACL[] Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((ACL[])(this.results[0]));
-            }
-        }
-    }
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void UpdateACLCompletedEventHandler(object sender, UpdateACLCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    public partial class UpdateACLCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        internal UpdateACLCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        /// <remarks/>
-        public ACL Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((ACL)(this.results[0]));
-            }
-        }
-    }
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void GetACLUpdateRestrictionsCompletedEventHandler(object sender, GetACLUpdateRestrictionsCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    public partial class GetACLUpdateRestrictionsCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        internal GetACLUpdateRestrictionsCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        /// <remarks/>
-        public SecRestric[] Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((SecRestric[])(this.results[0]));
-            }
-        }
-    }
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    public delegate void GetAllAccessPermissionsAndGroupsCompletedEventHandler(object sender, GetAllAccessPermissionsAndGroupsCompletedEventArgs e);
-    
-    /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "0.0.0.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    public partial class GetAllAccessPermissionsAndGroupsCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
-        
-        private object[] results;
-        
-        internal GetAllAccessPermissionsAndGroupsCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
-                base(exception, cancelled, userState) {
-            this.results = results;
-        }
-        
-        /// <remarks/>
-        public AccessPermisAndGrp Result {
-            get {
-                this.RaiseExceptionIfNecessary();
-                return ((AccessPermisAndGrp)(this.results[0]));
-            }
-        }
-    }
+
 }
