@@ -1,0 +1,64 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using ClientLibraries.Tests;
+using Xunit;
+
+// 017 and the example second add-in in the host program (InventorHost.exe) as a user runs it with
+// piped commands, against a server of its own with a vault: Log In (a wrong password first), Status,
+// Log Out.
+public class HostSignInTests
+{
+    private static string RunHost(string input)
+    {
+        string bin = AppDomain.CurrentDomain.BaseDirectory;
+        string config = Path.Combine(Path.GetTempPath(), "edmhost-" + Guid.NewGuid().ToString("N"));
+        ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(bin, "InventorHost.exe") + "\" \"" +
+            Path.Combine(bin, "Connectivity.InventorAddin.EdmAddin.dll") + "\" \"" + Path.Combine(bin, "EdmSecurityClientAddIn.dll") + "\"");
+        start.UseShellExecute = false;
+        start.RedirectStandardInput = true;
+        start.RedirectStandardOutput = true;
+        start.EnvironmentVariables["XDG_CONFIG_HOME"] = config;
+        try
+        {
+            using (Process host = Process.Start(start))
+            {
+                host.StandardInput.Write(input);
+                host.StandardInput.Close();
+                string output = host.StandardOutput.ReadToEnd();
+                Assert.True(host.WaitForExit(60000), output);
+                return output;
+            }
+        }
+        finally
+        {
+            if (Directory.Exists(config))
+                Directory.Delete(config, true);
+        }
+    }
+
+    [Fact]
+    public void LogInAfterARefusedPasswordThenStatusAndLogOutReachTheSecondAddIn()
+    {
+        using (ClientServer server = new ClientServer())
+        {
+            string vault = server.CreateVault("v");
+            string login = "m_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=";
+            string output = RunHost("press Log In\n" + login + "wrong;OK\nOK\n" + login + ";OK\npress Status\nOK\npress Log Out\nClose\nquit\n");
+
+            // The refusal (the server's fault code), nothing signed in, then the dialog again.
+            int refused = output.IndexOf("  301");
+            Assert.True(refused > 0, output);
+            int signedIn = output.IndexOf("client add-in: signed in, user id ");
+            Assert.True(signedIn > output.IndexOf("dialog: Log In", refused), output);
+            Assert.Contains("client add-in: signed in, user id 2 on " + server.Host, output);
+            string status = output.Substring(output.IndexOf("dialog: Status"));
+            Assert.Contains("serverNameLabel = " + server.Host, status);
+            Assert.Contains("vaultNameLabel = " + vault, status);
+            Assert.Contains("userLogonNameLabel = Administrator", status);
+            int signedOut = output.IndexOf("client add-in: signed out");
+            Assert.True(signedOut > output.IndexOf("dialog: Status"), output);
+            Assert.Contains("You are signed out of vault \"" + vault + "\" on server \"" + server.Host + "\" as \"Administrator\".", output.Substring(signedOut));
+        }
+    }
+}
