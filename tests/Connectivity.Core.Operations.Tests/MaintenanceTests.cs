@@ -113,6 +113,8 @@ namespace Connectivity.Core.Operations.Tests
 					Assert.False(master.IsValidSqllogin("root", "wrong"));
 					Assert.True(master.CheckSQLPermissions());
 					Site site = Assert.IsType<Site>(Assert.Single(master.GetAllSites()));
+					// Where other sites reach this one (connectivity.web/server).
+					Assert.Equal(new Uri(m_server.BaseUrl).Port, site.Port);
 					master.SetSiteDescription(site.Server, "Main office");
 					Assert.Equal("Main office", master.GetSite(site.Server).Description);
 

@@ -61,6 +61,10 @@ namespace Connectivity.Core.Operations.Tests
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			SiteFolder = Path.Combine(m_dir, "site");
 			Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
+			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+			probe.Start();
+			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+			probe.Stop();
 			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
 			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + SystemDatabase + "\"");
 			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
@@ -68,13 +72,11 @@ namespace Connectivity.Core.Operations.Tests
 			config = Regex.Replace(config, "<resourceinfo [^>]*/>", string.Empty);
 			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
 			config = Regex.Replace(config, "<smtpserver name=\"127.0.0.1\" port=\"\\d+\"", "<smtpserver name=\"127.0.0.1\" port=\"" + ((IPEndPoint)m_smtp.LocalEndpoint).Port + "\"");
+			// The site's port (connectivity.web/server, kept on the site's row): where other sites reach it.
+			config = Regex.Replace(config, "<server port=\"\\d+\"", "<server port=\"" + port + "\"");
 			config = config.Replace("\"../../", "\"" + Root + "/");
 			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);
 
-			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-			probe.Start();
-			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-			probe.Stop();
 			ProcessStartInfo start = new ProcessStartInfo("mono",
 				"\"" + typeof(WebHost.Program).Assembly.Location + "\" --site \"" + SiteFolder + "\" --port " + port);
 			start.UseShellExecute = false;

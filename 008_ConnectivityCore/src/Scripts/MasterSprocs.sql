@@ -450,12 +450,13 @@ END$$
 
 CREATE OR REPLACE PROCEDURE GetAllSites()
 BEGIN
-  SELECT SiteId, Server, Description, PublicKey, UserName, CreateUserId, Enabled FROM Site ORDER BY Server;
+  -- Column 6 is the port: Sites.BuildSite hands it to Site's port.
+  SELECT SiteId, Server, Description, PublicKey, UserName, Port, Enabled FROM Site ORDER BY Server;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetSite(IN p_Server VARCHAR(255))
 BEGIN
-  SELECT SiteId, Server, Description, PublicKey, UserName, CreateUserId, Enabled FROM Site WHERE Server = p_Server;
+  SELECT SiteId, Server, Description, PublicKey, UserName, Port, Enabled FROM Site WHERE Server = p_Server;
 END$$
 
 CREATE OR REPLACE PROCEDURE UpdateSite(IN p_Server VARCHAR(255), IN p_Description VARCHAR(1024), IN p_PublicKey TEXT, IN p_Enabled TINYINT(1))
