@@ -1,7 +1,6 @@
 using System.Linq;
 using System.Xml;
 using Connectivity.Core.Exceptions;
-using MySqlConnector;
 using Xunit;
 using static Connectivity.Web.Services.Document.Tests.DocumentServer;
 
@@ -32,8 +31,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			XmlDocument group = m_server.Doc("AddPropertyGroup", "<displayName>Titles</displayName><documentColumnName>Titles</documentColumnName><state>1</state><propertyDefIds><long>" + titleId + "</long></propertyDefIds>");
 			Assert.Contains(Attribute(group, "AddPropertyGroupResult", "Id"), Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropGrp", "Id").Concat(Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropertyGroup", "Id")));
 
-			// an operator the search does not know is refused before any query (the query itself is 008's
-			// generated T-SQL, which MariaDB does not run: see the README)
+			// an operator the search does not know is refused before any query (searches: SearchTests)
 			Assert.Equal(Code(DocServiceErrCodes.UnrecognizedSearchOperator), m_server.DocFault("FindFilesBySearchConditions", "<folderIds /><recurseFolders>false</recurseFolders>" +
 				"<conditions><SrchCond PropDefId=\"-30\" SrchOper=\"99\" SrchTxt=\"x\" PropTyp=\"SingleProperty\" /></conditions><latestOnly>true</latestOnly><includeCheckedOutVersions>false</includeCheckedOutVersions>"));
 			m_server.Doc("ReIndexProperties", "");
@@ -63,10 +61,19 @@ namespace Connectivity.Web.Services.Document.Tests
 			XmlNode size = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
 				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12'][@Src='Derived']");
 			Assert.NotNull(size);
-			// the value as stored (GetProperties reads values back through 008's property builder, see the README)
-			using (MySqlConnection connection = m_server.Connect())
-				Assert.Equal("12", new MySqlCommand("SELECT Value FROM `" + m_server.VaultName.ToLowerInvariant() + "`.Property WHERE EntityId = " + fileId +
-					" AND PropertyDefId = " + size.Attributes["Id"].Value, connection).ExecuteScalar());
+			string modified = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
+				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='14'][@Src='Derived']/@Id").Value;
+			// read back in the definitions' types: the size a long, the write time a date, the name (intrinsic -30) text
+			XmlDocument values = m_server.Doc("GetProperties", "<fileIds><long>" + fileId + "</long></fileIds><propertyDefinitionIds><long>" + size.Attributes["Id"].Value +
+				"</long><long>" + modified + "</long><long>-30</long></propertyDefinitionIds>");
+			XmlNode sizeValue = values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='" + size.Attributes["Id"].Value + "']/*[local-name()='Val']");
+			Assert.True(sizeValue != null, values.OuterXml);
+			Assert.Equal("12", sizeValue.InnerText);
+			Assert.Equal("xsd:long", sizeValue.Attributes["xsi:type"].Value);
+			XmlNode modifiedValue = values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='" + modified + "']/*[local-name()='Val']");
+			Assert.Equal("xsd:dateTime", modifiedValue.Attributes["xsi:type"].Value);
+			Assert.Equal(new System.DateTime(2024, 5, 1, 10, 0, 0, System.DateTimeKind.Utc), XmlConvert.ToDateTime(modifiedValue.InnerText, XmlDateTimeSerializationMode.Utc));
+			Assert.Equal("sized.txt", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-30']/*[local-name()='Val']").InnerText);
 		}
 	}
 }

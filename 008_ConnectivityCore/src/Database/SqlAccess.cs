@@ -20,7 +20,7 @@ namespace Connectivity.Core.Database
 	/// as they are, a stored procedure parameter @Foo being the MariaDB parameter p_Foo and the
 	/// return value the last parameter OUT p_RETURN_VALUE (0 when the procedure has none).
 	/// </summary>
-	public static class SqlAccess
+	public static partial class SqlAccess
 	{
 		private const string PARAMETER_PREFIX = "p_";
 		private const string RETURN_VALUE_PARAMETER = "p_RETURN_VALUE";
@@ -63,11 +63,11 @@ namespace Connectivity.Core.Database
 			DbCommand command = CreateCommand(commandType, commandText, DefaultTimeout, commandParameters, out outputs);
 			if (outputs.Count == 0)
 			{
-				return command.ExecuteReader();
+				return Typed(command.ExecuteReader());
 			}
 			DataSet set = Fill(command);
 			CopyOutputs(outputs);
-			return set.CreateDataReader();
+			return Typed(set.CreateDataReader());
 		}
 
 		public static int ExecuteNonQuery(CommandType commandType, string commandText)
@@ -286,6 +286,7 @@ namespace Connectivity.Core.Database
 				return drops.ToString();
 			}
 			text = MapTableVariables(text);
+			text = MapSearchDialect(text);
 			string use = string.Empty;
 			Match useMatch = s_useDatabase.Match(text);
 			if (useMatch.Success)

@@ -507,10 +507,15 @@ END$$
 CREATE OR REPLACE PROCEDURE AddQueryKnowledge(IN p_JoinTable VARCHAR(4000), IN p_JoinColumn VARCHAR(255), IN p_SourceTableId BIGINT, IN p_SourceColumn VARCHAR(255))
 BEGIN
   DECLARE v_id BIGINT;
-  INSERT INTO QueryKnowledge (JoinTable, JoinTableAlias, JoinColumn, SourceTableId, SourceColumn)
-  VALUES (p_JoinTable, '', p_JoinColumn, p_SourceTableId, p_SourceColumn);
-  SET v_id = LAST_INSERT_ID();
-  UPDATE QueryKnowledge SET JoinTableAlias = CONCAT('a', v_id) WHERE QueryKnowledgeId = v_id;
+  -- a table already known with the same join (core and product both register Entity/Iteration/Master) keeps its id
+  SELECT MIN(QueryKnowledgeId) INTO v_id FROM QueryKnowledge
+   WHERE JoinTable = p_JoinTable AND JoinColumn <=> p_JoinColumn AND SourceTableId <=> p_SourceTableId AND SourceColumn <=> p_SourceColumn;
+  IF v_id IS NULL THEN
+    INSERT INTO QueryKnowledge (JoinTable, JoinTableAlias, JoinColumn, SourceTableId, SourceColumn)
+    VALUES (p_JoinTable, '', p_JoinColumn, p_SourceTableId, p_SourceColumn);
+    SET v_id = LAST_INSERT_ID();
+    UPDATE QueryKnowledge SET JoinTableAlias = CONCAT('a', v_id) WHERE QueryKnowledgeId = v_id;
+  END IF;
   SELECT v_id;
 END$$
 
