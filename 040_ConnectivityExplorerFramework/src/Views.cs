@@ -187,12 +187,12 @@ namespace Connectivity.Explorer.Framework
 
 		private void Arrange()
 		{
-			int x = m_label.Right + 8;
+			int x = m_label.Left + m_label.PreferredWidth + 8;
 			m_image2.Location = new Point(x, 4);
 			if (m_image2.Image != null)
 				x += 20;
 			m_label2.Location = new Point(x, 5);
-			m_supplementaryImage.Location = new Point(m_label2.Right + 4, 4);
+			m_supplementaryImage.Location = new Point(m_label2.Left + m_label2.PreferredWidth + 4, 4);
 		}
 
 		private void OnViewChosen(object sender, EventArgs e)
@@ -321,7 +321,16 @@ namespace Connectivity.Explorer.Framework
 						m_active.Control.Deactivate();
 					Show(view);
 					if (shown != null)
-						view.Control.Activate(shown);
+					{
+						try
+						{
+							view.Control.Activate(shown);
+						}
+						catch (Exception ex)
+						{
+							Connectivity.Common.CommonMessageBox.Show(ex);
+						}
+					}
 					EventHandler handler = ActiveViewChanged;
 					if (handler != null)
 						handler(this, EventArgs.Empty);
