@@ -60,13 +60,22 @@ namespace ClientLibraries.Tests
 			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
 			m_process.BeginOutputReadLine();
 			m_process.BeginErrorReadLine();
-			if (!ready.WaitOne(60000))
-				throw new Exception("web host did not start: " + Output);
 			Host = "127.0.0.1:" + port;
-			string answer = Soap("KnowledgeVaultService.asmx", "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/", "CreateKnowledgeVaultMaster",
-				"<dbUser>root</dbUser><dbPassword></dbPassword>");
-			if (answer.Contains("Fault>"))
-				throw new Exception("no system database: " + answer + Output);
+			try
+			{
+				if (!ready.WaitOne(60000))
+					throw new Exception("web host did not start: " + Output);
+				string answer = Soap("KnowledgeVaultService.asmx", "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/", "CreateKnowledgeVaultMaster",
+					"<dbUser>root</dbUser><dbPassword></dbPassword>");
+				if (answer.Contains("Fault>"))
+					throw new Exception("no system database: " + answer + Output);
+			}
+			catch (Exception)
+			{
+				// xunit disposes no fixture whose constructor failed.
+				Dispose();
+				throw;
+			}
 		}
 
 		// A new vault (its database is named after it, so the name starts with the system database's).
