@@ -205,9 +205,29 @@ CREATE TABLE IF NOT EXISTS ResourceChangeLog (
   ChangeTime DATETIME NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
-SET @kv_sysdb = (SELECT MIN(t.TABLE_SCHEMA) FROM information_schema.TABLES t
+-- v_User reads the vault's own system database: the one whose KnowledgeVault names this database (the vault's row
+-- is written before its scripts run), else the first one found.
+SET @kv_sysdb = NULL;
+DELIMITER $$
+BEGIN NOT ATOMIC
+  DECLARE CONTINUE HANDLER FOR SQLEXCEPTION BEGIN END;
+  FOR s IN (SELECT t.TABLE_SCHEMA AS db FROM information_schema.TABLES t
+              JOIN information_schema.TABLES u ON u.TABLE_SCHEMA = t.TABLE_SCHEMA AND u.TABLE_NAME = 'usergroup'
+             WHERE t.TABLE_NAME = 'knowledgevault' AND t.TABLE_SCHEMA <> DATABASE() ORDER BY t.TABLE_SCHEMA) DO
+    SET @kv_n = 0;
+    SET @kv_stmt = CONCAT('SELECT COUNT(*) INTO @kv_n FROM `', REPLACE(s.db, '`', '``'), '`.KnowledgeVault WHERE Name = DATABASE()');
+    PREPARE kv_st FROM @kv_stmt;
+    EXECUTE kv_st;
+    DEALLOCATE PREPARE kv_st;
+    IF @kv_n > 0 AND @kv_sysdb IS NULL THEN
+      SET @kv_sysdb = s.db;
+    END IF;
+  END FOR;
+END$$
+DELIMITER ;
+SET @kv_sysdb = IFNULL(@kv_sysdb, (SELECT MIN(t.TABLE_SCHEMA) FROM information_schema.TABLES t
                   JOIN information_schema.TABLES u ON u.TABLE_SCHEMA = t.TABLE_SCHEMA AND u.TABLE_NAME = 'usergroup'
-                 WHERE t.TABLE_NAME = 'knowledgevault' AND t.TABLE_SCHEMA <> DATABASE());
+                 WHERE t.TABLE_NAME = 'knowledgevault' AND t.TABLE_SCHEMA <> DATABASE()));
 SET @kv_stmt = IF(@kv_sysdb IS NULL,
   'CREATE OR REPLACE VIEW v_User AS SELECT CAST(NULL AS SIGNED) AS UserGroupID, CAST(NULL AS CHAR(255)) AS UserGroupName, CAST(NULL AS CHAR(255)) AS FirstName, CAST(NULL AS CHAR(255)) AS LastName FROM DUAL WHERE 1 = 0',
   CONCAT('CREATE OR REPLACE VIEW v_User AS SELECT UserGroupId AS UserGroupID, Name AS UserGroupName, FirstName, LastName FROM `',
