@@ -70,8 +70,47 @@ public class JobsTests : IClassFixture<Vault>
 		return form.ActionsMenu.DropDownItems.OfType<ToolStripMenuItem>().Single(i => i.Text == caption);
 	}
 
-	[Fact(Skip = "the server's file properties answer 109 (the General tab) and the component stand-in's BOM of a folder with a file without one answers 1213 yet")]
-	public void BrowseTheFolderItsFilesAndProductsThenCheckAComponentOutAndBack()
+	[Fact]
+	public void BrowseTheVaultsFoldersAFoldersFilesAndAFilesGeneralTab()
+	{
+		Ui.Run(() =>
+		{
+			using (Boxes boxes = new Boxes())
+			{
+				ExplorerStart start = StartTests.Start();
+				Assert.True(start.SignIn(m_vault.Server.Host, m_vault.Server.SystemDatabase + "v", "Administrator", ""));
+				ExplorerForm form = start.CreateMainWindow();
+				form.Show();
+				try
+				{
+					TreeNode root = form.NavigationControl.Tree.Nodes[0];
+					Assert.Equal("$", root.Text);
+					form.NavigationControl.Tree.SelectedNode = root.Nodes.Cast<TreeNode>().Single(n => n.Text == "Components");
+					FolderViewControl files = (FolderViewControl)((MultiViewControl)form.ViewControl).GetActiveControl();
+					Assert.Equal(new[] { "Frame.iam", "Pin.ipt" }, Enumerable.Range(0, files.Grid.Rows.Count).Select(r => files.Grid.Rows[r].Cells[1].Value.ToString()).OrderBy(n => n).ToArray());
+					Assert.True(files.SelectFile("Pin.ipt"));
+					Assert.Equal("Pin.ipt", ((Connectivity.Services.Document.File)form.CurrentSelectionSet.GetSingleSelection()).Name);
+
+					// The file's General tab lists its properties.
+					Assert.Equal("General", files.FileView.Tabs.TabPages[0].Text);
+					FileGeneralTabControl general = (FileGeneralTabControl)files.FileView.Tabs.TabPages[0].Controls[0];
+					Assert.True(Find<DevExpress.XtraGrid.GridControl>(general).Rows.Count > 0);
+
+					// A file the folder doesn't hold (a harmless mistake): nothing is selected.
+					Assert.False(files.SelectFile("Missing.ipt"));
+				}
+				finally
+				{
+					form.Close();
+					form.Dispose();
+				}
+				Assert.Empty(boxes.Texts);
+			}
+		});
+	}
+
+	[Fact(Skip = "the component stand-in answers 1213 for the BOM of an assembly that references a part file")]
+	public void ProductsOfAFolderThenCheckAComponentOutAndBack()
 	{
 		Ui.Run(() =>
 		{
