@@ -72,7 +72,7 @@ namespace Connectivity.Tests
 			Assert.Equal("one", System.IO.File.ReadAllText(Path.Combine(first, "Plate.ipt")));
 		}
 
-		[Fact(Skip = "008's FILE_SIZE_EXCEEDS_SERVICE_LIMIT is 1179; the client takes the part path on 1101 (DownloadFileSizeExceedsServerLimit)")]
+		[Fact]
 		public void A_file_over_the_servers_limit_goes_up_in_pieces_and_comes_down_in_parts()
 		{
 			// 4.5 MB: more than one upload part and more than the site's 4 MB download limit (1101).
