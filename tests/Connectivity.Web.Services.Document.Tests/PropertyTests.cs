@@ -63,9 +63,10 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.NotNull(size);
 			string modified = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
 				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='14'][@Src='Derived']/@Id").Value;
-			// read back in the definitions' types: the size a long, the write time a date, the name (intrinsic -30) text
+			// read back in the definitions' types: the size a long, the write time a date, the name (intrinsic -30) text,
+			// status (-45) and item link (-33) through the casts of the document product's query knowledge
 			XmlDocument values = m_server.Doc("GetProperties", "<fileIds><long>" + fileId + "</long></fileIds><propertyDefinitionIds><long>" + size.Attributes["Id"].Value +
-				"</long><long>" + modified + "</long><long>-30</long></propertyDefinitionIds>");
+				"</long><long>" + modified + "</long><long>-30</long><long>-45</long><long>-33</long></propertyDefinitionIds>");
 			XmlNode sizeValue = values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='" + size.Attributes["Id"].Value + "']/*[local-name()='Val']");
 			Assert.True(sizeValue != null, values.OuterXml);
 			Assert.Equal("12", sizeValue.InnerText);
@@ -74,6 +75,8 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal("xsd:dateTime", modifiedValue.Attributes["xsi:type"].Value);
 			Assert.Equal(new System.DateTime(2024, 5, 1, 10, 0, 0, System.DateTimeKind.Utc), XmlConvert.ToDateTime(modifiedValue.InnerText, XmlDateTimeSerializationMode.Utc));
 			Assert.Equal("sized.txt", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-30']/*[local-name()='Val']").InnerText);
+			Assert.Equal("Unknown", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-45']/*[local-name()='Val']").InnerText);
+			Assert.Equal("false", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-33']/*[local-name()='Val']").InnerText);
 		}
 	}
 }
