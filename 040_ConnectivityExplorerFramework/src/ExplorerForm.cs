@@ -487,6 +487,8 @@ namespace Connectivity.Explorer.Framework
 		{
 			if (m_view != null)
 				m_view.Deactivate();
+			// The views belong to their object types (shared), not to this window: they outlive it.
+			m_split.Panel2.Controls.Clear();
 			base.OnFormClosed(e);
 		}
 	}
