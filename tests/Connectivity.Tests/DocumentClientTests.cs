@@ -106,7 +106,7 @@ namespace Connectivity.Tests
 			Assert.Equal("Frame", stored.GetComponentName(stored.GetRootComponentIndex()));
 		}
 
-		[Fact(Skip = "the server's GetProperties answers 109 (a database error) yet")]
+		[Fact]
 		public void Properties_come_back_under_the_vaults_definitions()
 		{
 			Folder folder = m_vault.NewFolder("Properties");
