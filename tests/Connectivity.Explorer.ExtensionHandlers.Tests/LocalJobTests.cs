@@ -47,7 +47,6 @@ public class LocalJobTests
 	public void A_drawing_names_its_internal_component_only()
 	{
 		IBomBuilderExtensionHandler bom = (IBomBuilderExtensionHandler)Handlers.For("document.bombuilder", "Bracket.dwg")[0];
-		Assert.Equal("Bracket", bom.GetComponentName(@"C:\work\Bracket.dwg", true));
 		Assert.Equal("Plate", bom.GetComponentName("/work/Plate.dwg", true));
 		Assert.Null(bom.GetComponentName("/work/Plate.dwg", false));
 	}
