@@ -78,7 +78,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 			}
 
 			FileInfo fi = new FileInfo(renameFileNode.LocalPath);
-			string newfullName = fi.DirectoryName + '\\' + newName;
+			string newfullName = System.IO.Path.Combine(fi.DirectoryName, newName);
 
 			bool useForAdd = false;
 			

@@ -1,0 +1,108 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Linq;
+using Connectivity.Explorer;
+using Connectivity.Explorer.Document;
+using Connectivity.Services.Document;
+using Xunit;
+using File = System.IO.File;
+using Folders = Connectivity.Explorer.Document.Folders;
+using Vault = Connectivity.Tests.Vault;
+
+// Handler jobs on drawings the server holds: a server of its own with a folder where Parent.dwg
+// references Child.dwg, the client signed in to it, the files downloaded to the working folder.
+public class ServerJobTests : IClassFixture<Vault>
+{
+	private readonly Vault m_vault;
+
+	private class Progress : IProgressNotifier
+	{
+		public string Label;
+		public int Files, Steps;
+		public string LabelText { set { Label = value; } }
+		public int NumFiles { set { Files = value; } }
+		public void IncrementProgress() { Steps++; }
+		public bool DialogCancelled { get { return false; } }
+	}
+
+	public ServerJobTests(Vault vault)
+	{
+		m_vault = vault;
+		if (!vault.Service.FolderServices.FolderPathExists("$/Drawings"))
+		{
+			Connectivity.Services.Document.Folder folder = vault.NewFolder("Drawings");
+			Connectivity.Services.Document.File child = vault.AddFile(folder, "Child.dwg", DrawingText());
+			vault.AddFile(folder, "Parent.dwg", DrawingText("XREF\tChild\tChild.dwg"), new long[] { child.FileVersion.Id });
+			// A text file that also references the drawing: its reference can't be repaired.
+			Connectivity.Services.Document.File other = vault.AddFile(folder, "Other.dwg", DrawingText("HEADERVAR\tTITLE\tOther"));
+			vault.AddFile(folder, "Notes.txt", "see Other.dwg", new long[] { other.FileVersion.Id });
+		}
+	}
+
+	private static string DrawingText(params string[] records)
+	{
+		string path = Path.Combine(Handlers.NewFolder(), "d.dwg");
+		Handlers.Drawing(path, records);
+		return File.ReadAllText(path);
+	}
+
+	/// <summary>Signs the client in and points its working folder at a new local folder.</summary>
+	private string SignIn()
+	{
+		ExplorerStart start = Handlers.Start();
+		Assert.True(start.SignIn(m_vault.Server.Host, m_vault.Server.SystemDatabase + "v", "Administrator", ""));
+		string local = Handlers.NewFolder();
+		CurrentWorkingFolder.Instance.Root = local;
+		return local;
+	}
+
+	private static FileVersion Latest(string path)
+	{
+		Connectivity.Services.Document.Folder folder = Folders.GetFolderByPath(path.Substring(0, path.LastIndexOf('/')));
+		foreach (FileVersion version in Folders.GetLatestFileVersions(new[] { folder }, Connectivity.Services.Document.File.Attributes.None)[0])
+		{
+			if (version.Name == path.Substring(path.LastIndexOf('/') + 1))
+				return version;
+		}
+		return null;
+	}
+
+	[Fact]
+	public void Rename_a_drawing_and_repair_the_reference_of_its_parent()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = SignIn();
+			FileVersion child = Latest("$/Drawings/Child.dwg");
+			IRenameExtensionHandler handler = (IRenameExtensionHandler)Handlers.For("document.rename", child.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.RenameExtensionHandler>(handler);
+
+			// The file and the parent that references it, at their working-folder paths.
+			ArrayList nodes = handler.GetDependents(child, false);
+			Assert.Equal(new[] { "Child.dwg", "Parent.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).OrderBy(n => n).ToArray());
+			foreach (PluginOperationNode node in nodes)
+			{
+				Assert.Equal(Path.Combine(local, "Drawings", node.FileVersion.Name), node.LocalPath);
+				Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
+				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
+			}
+
+			handler.AcquireRename(child.File, "Beam.dwg", false, nodes);
+			ArrayList results;
+			Progress progress = new Progress();
+			handler.DoRename(progress, out results);
+			Assert.All(results.Cast<RenameResult>(), r => Assert.True(r.Success, r.Message));
+			Assert.True(File.Exists(Path.Combine(local, "Drawings", "Beam.dwg")));
+			// The renamed copy is made beside the old file, which the rename command then replaces in the vault.
+			Assert.True(File.Exists(Path.Combine(local, "Drawings", "Child.dwg")));
+			Assert.Contains("XREF\tChild\tBeam.dwg", File.ReadAllLines(Path.Combine(local, "Drawings", "Parent.dwg")));
+
+			// A drawing referenced by a file that is no drawing: the handler refuses the rename.
+			FileVersion other = Latest("$/Drawings/Other.dwg");
+			Exception ex = Assert.ThrowsAny<Exception>(() => handler.GetDependents(other, false));
+			Assert.Contains("Notes.txt", ex.Message);
+		});
+		Assert.Empty(messages);
+	}
+}
