@@ -105,4 +105,52 @@ public class ServerJobTests : IClassFixture<Vault>
 		});
 		Assert.Empty(messages);
 	}
+
+	private static ArrayList Download(ArrayList nodes)
+	{
+		foreach (PluginOperationNode node in nodes)
+		{
+			Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
+			if (!File.Exists(node.LocalPath))
+				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
+		}
+		return nodes;
+	}
+
+	[Fact]
+	public void Copy_a_drawing_with_its_reference_and_point_the_copy_at_the_copied_child()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = SignIn();
+			FileVersion parent = Latest("$/Drawings/Parent.dwg");
+			ICopyExtensionHandler handler = (ICopyExtensionHandler)Handlers.For("document.copy", parent.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.CopyExtensionHandler>(handler);
+
+			ArrayList nodes = Download(handler.GetDependents(parent, FileVersion.DependencyRelationEnum.Children, false));
+			Assert.Equal(new[] { "Parent.dwg", "Child.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
+			// The dialog's defaults: the selected drawing copied, its reference left where it is.
+			Assert.Equal(PluginOperationNode.FileOperationType.FixedCopy, ((PluginOperationNode)nodes[0]).OperationType);
+			Assert.Equal(PluginOperationNode.FileOperationType.OutOfScopeCopy, ((PluginOperationNode)nodes[1]).OperationType);
+			string target = Path.Combine(local, "Copy");
+			foreach (PluginOperationNode node in nodes)
+			{
+				// The user copies the reference too; the command hands both on as copies.
+				node.OperationType = PluginOperationNode.FileOperationType.Copy;
+				node.NewFilePath = target;
+				node.NewFileName = "New" + node.OriginalFileName;
+			}
+
+			ArrayList results;
+			Progress progress = new Progress();
+			Assert.False(handler.DoCopy(nodes, progress, out results));
+			Assert.Empty(results.Cast<object>().OfType<PluginStatus>().Where(r => !r.Success));
+			Assert.False(handler.PostCopy(out results));
+			Assert.True(File.Exists(Path.Combine(target, "NewChild.dwg")));
+			Assert.Contains("XREF\tChild\tNewChild.dwg", File.ReadAllLines(Path.Combine(target, "NewParent.dwg")));
+			// The source drawing keeps its reference.
+			Assert.Contains("XREF\tChild\tChild.dwg", File.ReadAllLines(Path.Combine(local, "Drawings", "Parent.dwg")));
+		});
+		Assert.Empty(messages);
+	}
 }
