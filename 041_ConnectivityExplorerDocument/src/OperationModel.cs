@@ -310,9 +310,11 @@ namespace Connectivity.Explorer.Document
 			m_root = root;
 		}
 
-		/// <summary>The node of fileVersion's file, made once.</summary>
+		/// <summary>The node of fileVersion's file, made once; the first node built is the root when none was given.</summary>
 		public PluginOperationNode BuildNode(FileVersion fileVersion)
 		{
+			if (m_root == null)
+				m_root = fileVersion;
 			long key = fileVersion.File.MasterId;
 			PluginOperationNode node = m_nodes[key] as PluginOperationNode;
 			if (node == null)

@@ -153,4 +153,35 @@ public class ServerJobTests : IClassFixture<Vault>
 		});
 		Assert.Empty(messages);
 	}
+
+	[Fact]
+	public void Replace_a_drawings_reference_with_another_drawing()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = SignIn();
+			FileVersion child = Latest("$/Drawings/Child.dwg");
+			IReplaceExtensionHandler handler = (IReplaceExtensionHandler)Handlers.For("document.replace", child.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.ReplaceExtensionHandler>(handler);
+
+			// The replaced file first, then the parents whose references change.
+			ArrayList nodes = Download(handler.GetDependents(child));
+			Assert.Equal(new[] { "Child.dwg", "Parent.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
+			string other = Path.Combine(local, "Drawings", "Other.dwg");
+			Latest("$/Drawings/Other.dwg").DownloadFileVersion(Path.GetDirectoryName(other), null);
+			Assert.Null(handler.GetReplaceFileRestriction(other));
+
+			PluginOperationNode replaced = (PluginOperationNode)nodes[0];
+			replaced.OperationType = PluginOperationNode.FileOperationType.UnchangedButReplacedDependent;
+			replaced.NewFileName = "Other.dwg";
+			ArrayList errors = handler.UpdateReferences(nodes, new Progress());
+			Assert.Empty(errors.Cast<PluginStatus>().Where(e => !e.Success));
+			Assert.Contains("XREF\tChild\tOther.dwg", File.ReadAllLines(Path.Combine(local, "Drawings", "Parent.dwg")));
+
+			// A drawing of the electrical variant can't be the replacement.
+			string electrical = Handlers.Drawing(Path.Combine(local, "Electrical.dwg"), "HEADERVAR\tFILETYPE\t2");
+			Assert.Equal("Electrical.dwg was made by another application of the CAD family and can't replace a plain drawing.", handler.GetReplaceFileRestriction(electrical));
+		});
+		Assert.Empty(messages);
+	}
 }
