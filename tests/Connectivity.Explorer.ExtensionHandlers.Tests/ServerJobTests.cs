@@ -184,4 +184,40 @@ public class ServerJobTests : IClassFixture<Vault>
 		});
 		Assert.Empty(messages);
 	}
+
+	[Fact]
+	public void Move_a_drawing_and_repair_the_reference_of_the_parent_left_behind()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = SignIn();
+			FileVersion child = Latest("$/Drawings/Child.dwg");
+			IMoveExtensionHandler handler = (IMoveExtensionHandler)Handlers.For("document.move", child.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.MoveExtensionHandler>(handler);
+
+			// The moved drawing and its parent, as the move command gathers them.
+			ArrayList children, parents;
+			ArrayList nodes = RenameExtHandler.GetDependentOperationNodes(child, false, null, out children, out parents);
+			new GetFileVersionDependentsHelper().GetVirtualPaths(nodes);
+			Download(nodes);
+			PluginOperationNode moved = (PluginOperationNode)nodes[0];
+			PluginOperationNode parent = (PluginOperationNode)nodes[1];
+			Assert.Equal("Parent.dwg", parent.FileVersion.Name);
+			string target = Path.Combine(local, "Drawings", "Sub");
+			moved.OperationType = PluginOperationNode.FileOperationType.Move;
+			moved.NewFilePath = target;
+			parent.OperationType = PluginOperationNode.FileOperationType.Nothing;
+			Assert.True(handler.CanUpdateReferences(parent));
+			Assert.Equal(string.Empty, handler.IsTargetLocationValid(null));
+
+			ArrayList results;
+			Progress progress = new Progress();
+			Assert.False(handler.GatherReferences(nodes, progress, out results));
+			Directory.CreateDirectory(target);
+			File.Move(moved.LocalPath, moved.FullyQualifiedNewFile);
+			Assert.False(handler.UpdateReferences(nodes, progress, out results));
+			Assert.Contains("XREF\tChild\tSub/Child.dwg", File.ReadAllLines(parent.LocalPath));
+		});
+		Assert.Empty(messages);
+	}
 }
