@@ -95,7 +95,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
         {
             try
             {
-                ehi.FileVersion.DownloadFileVersion(ehi.LocalPath, VaultUtils.CommandMultiSiteSyncProvider);
+                ehi.FileVersion.DownloadFileVersion(System.IO.Path.GetDirectoryName(ehi.LocalPath), System.IO.Path.GetFileName(ehi.LocalPath), VaultUtils.CommandMultiSiteSyncProvider);
                 FileInfo localFileInfo = new FileInfo(ehi.LocalPath);
                 // Downloaded copies are marked read-only.
                 if (localFileInfo.Exists)

@@ -117,9 +117,12 @@ namespace Connectivity.Explorer.Document
 				paths = fileVersion.GetPathsByDependencies(relations, getLatest, fileAttribs);
 			foreach (FileVersion.Path path in paths)
 			{
+				// The server gives a related file's path as its folder's path or as the file's own.
+				string virtualPath = path.VirtualPath.EndsWith("/" + path.FileVersion.Name, StringComparison.OrdinalIgnoreCase)
+					? path.VirtualPath : path.VirtualPath.TrimEnd('/') + "/" + path.FileVersion.Name;
 				EnhancedHierarchyItem match;
-				if (FindMatchingFileInList(items, path.VirtualPath, null, out match) < 0)
-					items.Add(new EnhancedHierarchyItem(path.VirtualPath, path.FileVersion));
+				if (FindMatchingFileInList(items, virtualPath, path.FileVersion.File, out match) < 0)
+					items.Add(new EnhancedHierarchyItem(virtualPath, path.FileVersion));
 			}
 			return items;
 		}

@@ -220,4 +220,27 @@ public class ServerJobTests : IClassFixture<Vault>
 		});
 		Assert.Empty(messages);
 	}
+
+	[Fact]
+	public void View_downloads_a_drawing_with_its_references_and_hands_it_to_the_viewer_launcher()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			SignIn();
+			FileVersion parent = Latest("$/Drawings/Parent.dwg");
+			IViewExtensionHandler handler = (IViewExtensionHandler)Handlers.For("document.view", parent.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.ViewExtensionHandler>(handler);
+			// No viewer is installed here: the launcher of 013 takes its not-installed path.
+			IViewLauncherExtensionHandler launcher = (IViewLauncherExtensionHandler)Handlers.For("document.viewlauncher", "a.txt")[0];
+			string dir = ViewUtils.GetViewerTempDir(parent);
+			if (Directory.Exists(dir))
+				Directory.Delete(dir, true);
+			handler.View(parent, launcher);
+
+			string[] files = Directory.GetFiles(dir, "*.dwg", SearchOption.AllDirectories).Select(Path.GetFileName).OrderBy(n => n).ToArray();
+			Assert.Equal(new[] { "Child.dwg", "Parent.dwg" }, files);
+			Assert.True(File.Exists(Directory.GetFiles(dir, "avwin.ini", SearchOption.AllDirectories).Single()));
+		});
+		Assert.Equal(new[] { "The viewer is not installed on this computer." }, messages);
+	}
 }
