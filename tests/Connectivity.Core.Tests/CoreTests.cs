@@ -39,7 +39,7 @@ namespace Connectivity.Core.Tests
 			using (SystemPrincipal.Assign(Name))
 			using (Transaction transaction = new Transaction(TransactionReqs.Requires, DatabaseReqs.RequiresLibrary))
 			{
-				SQLScript.ExecuteScript(Path.Combine(folder, Path.Combine("Scripts", "ParamsRowset.sql")));
+				SQLScript.ExecuteScript(Path.Combine(folder, Path.Combine("Scripts", "VersionSprocs.sql")));
 				SQLScript.ExecuteScript(Path.Combine(folder, "CoreTest.sql"));
 				transaction.SetComplete();
 			}
