@@ -396,7 +396,7 @@ namespace Connectivity.Explorer.Document
 		{
 			foreach (object dependent in m_dependents)
 			{
-				FileVersion version = dependent as FileVersion;
+				FileVersion version = dependent is FileVersion.Dependency ? ((FileVersion.Dependency)dependent).Child : dependent as FileVersion;
 				if (version == null)
 					continue;
 				Folder[] parents = version.File.ParentFolders;

@@ -37,6 +37,7 @@ public class ServerJobTests : IClassFixture<Vault>
 			// A text file that also references the drawing: its reference can't be repaired.
 			Connectivity.Services.Document.File other = vault.AddFile(folder, "Other.dwg", DrawingText("HEADERVAR\tTITLE\tOther"));
 			vault.AddFile(folder, "Notes.txt", "see Other.dwg", new long[] { other.FileVersion.Id });
+			vault.AddFile(folder, "Broken.dwg", "not a drawing");
 		}
 	}
 
@@ -242,5 +243,39 @@ public class ServerJobTests : IClassFixture<Vault>
 			Assert.True(File.Exists(Directory.GetFiles(dir, "avwin.ini", SearchOption.AllDirectories).Single()));
 		});
 		Assert.Equal(new[] { "The viewer is not installed on this computer." }, messages);
+	}
+
+	[Fact]
+	public void Edit_checks_a_drawing_out_with_its_references_and_opens_it_with_the_desktops_program()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = SignIn();
+			FileVersion parent = Latest("$/Drawings/Parent.dwg");
+			IEditExtensionHandler handler = (IEditExtensionHandler)Handlers.For("document.edit", parent.Name)[0];
+			Assert.Equal("CAD application", handler.GetEditorName());
+			EditCommandHelper helper = new EditCommandHelper(parent, Folders.GetFolderByPath("$/Drawings"));
+			try
+			{
+				// No CAD host is registered here and the desktop has no program for drawings:
+				// the shell's refusal reaches the caller once the file is checked out.
+				Exception ex = Record.Exception(() => handler.OnExecute(helper));
+				Assert.True(ex == null || ex is System.ComponentModel.Win32Exception, ex == null ? "" : ex.ToString());
+				Assert.True(File.Exists(Path.Combine(local, "Drawings", "Parent.dwg")));
+				Assert.True(File.Exists(Path.Combine(local, "Drawings", "Child.dwg")));
+				Assert.True(Latest("$/Drawings/Parent.dwg").File.CheckedOut);
+			}
+			finally
+			{
+				helper.UndoCheckoutEditFile();
+			}
+			Assert.False(Latest("$/Drawings/Parent.dwg").File.CheckedOut);
+
+			// A drawing the host can't read: its open error is shown and the check-out undone.
+			FileVersion broken = Latest("$/Drawings/Broken.dwg");
+			handler.OnExecute(new EditCommandHelper(broken, Folders.GetFolderByPath("$/Drawings")));
+			Assert.False(Latest("$/Drawings/Broken.dwg").File.CheckedOut);
+		});
+		Assert.Equal(new[] { "The drawing could not be opened." }, messages);
 	}
 }
