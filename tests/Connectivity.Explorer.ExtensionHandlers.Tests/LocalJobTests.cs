@@ -108,6 +108,16 @@ public class LocalJobTests
 		Assert.Contains("device=Plotter", plot);
 		Assert.Contains("scale=ac1_50", plot);
 		Assert.Contains("copies=2", plot);
+		// With a stamp, a stamped copy of the drawing is plotted; the source stays as it was.
+		string before = File.ReadAllText(dwg);
+		Page stamped = handler.Pages(new FileInfo(dwg)).Single(p => p.Sheet == "Layout1");
+		stamped.Stamp.Enabled = true;
+		stamped.Location = "$/Plans";
+		stamped.Device = "Plotter";
+		handler.Print(stamped);
+		((IDisposable)handler).Dispose();
+		Assert.Equal(before, File.ReadAllText(dwg));
+		Assert.Single(Directory.GetFiles(Path.Combine(dir, "plots"), "*Layout1.plt").Where(f => Path.GetFileName(f) != "Plan-Layout1.plt"));
 		// A file that is no drawing gives the handler's own message.
 		File.WriteAllText(Path.Combine(dir, "Bad.dwg"), "text");
 		Exception ex = Assert.ThrowsAny<Exception>(() => handler.Pages(new FileInfo(Path.Combine(dir, "Bad.dwg"))));
