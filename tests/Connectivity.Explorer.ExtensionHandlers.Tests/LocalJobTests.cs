@@ -168,4 +168,15 @@ public class StartTests
 		Assert.Contains(Handlers.Start().ExtensionHandlers, h => h is Connectivity.Explorer.ExtensionHandlerAutocad.AutocadExtHandler);
 		Assert.Contains(Handlers.Start().ExtensionHandlers, h => h is Connectivity.Explorer.ExtensionHandlerCimmetry.CimmetryExtHandler);
 	}
+
+	[Fact]
+	public void A_drawings_own_handler_comes_first_then_the_others_that_answer()
+	{
+		object[] forDwg = Handlers.For("document.viewlauncher", "/work/Plan.DWG");
+		Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.ViewLauncherExtHandler>(forDwg[0]);
+		Assert.IsType<Connectivity.Explorer.ExtensionHandlerCimmetry.ViewLauncherExtHandler>(forDwg[1]);
+		// The drawing handler is not asked for other files; a command nobody has gives nothing.
+		Assert.DoesNotContain(Handlers.For("document.viewlauncher", "/work/notes.txt"), h => h is Connectivity.Explorer.ExtensionHandlerAutocad.ViewLauncherExtHandler);
+		Assert.Empty(Handlers.For("document.packandgo", "/work/Plan.dwg"));
+	}
 }
