@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -10,6 +9,7 @@ using System.Threading;
 using System.Xml;
 using MySqlConnector;
 using Xunit;
+using BackEnd.Tests;
 
 using Connectivity.Core.Security;
 using Connectivity.Core.Services;
@@ -31,8 +31,7 @@ namespace Connectivity.Core.Operations.Tests
 		public const string JobNs = "http://AutodeskDM/Services/Job/01/02/2007/";
 		public const string SiteNs = "http://AutodeskDM/Services/Site/01/02/2007/";
 
-		readonly Process m_process;
-		readonly StringBuilder m_output = new StringBuilder();
+		readonly SiteServer m_server;
 		readonly string m_dir;
 		readonly TcpListener m_smtp;
 		readonly List<string> m_mails = new List<string>();
@@ -44,9 +43,7 @@ namespace Connectivity.Core.Operations.Tests
 
 		public OperationsServer()
 		{
-			Root = AppDomain.CurrentDomain.BaseDirectory;
-			while (!File.Exists(Path.Combine(Root, "BackEnd.slnx")))
-				Root = Path.GetDirectoryName(Root.TrimEnd(Path.DirectorySeparatorChar));
+			Root = SiteServer.Root();
 			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
 			// App.config's scripts store (Scripts, with Migration/) is taken from the current folder.
 			Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
@@ -60,11 +57,8 @@ namespace Connectivity.Core.Operations.Tests
 
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			SiteFolder = Path.Combine(m_dir, "site");
-			Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
-			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-			probe.Start();
-			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-			probe.Stop();
+			SiteServer.Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
+			int port = SiteServer.FreePort();
 			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
 			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + SystemDatabase + "\"");
 			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
@@ -77,18 +71,8 @@ namespace Connectivity.Core.Operations.Tests
 			config = config.Replace("\"../../", "\"" + Root + "/");
 			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);
 
-			ProcessStartInfo start = new ProcessStartInfo("mono",
-				"\"" + typeof(WebHost.Program).Assembly.Location + "\" --site \"" + SiteFolder + "\" --port " + port);
-			start.UseShellExecute = false;
-			start.RedirectStandardOutput = true;
-			start.RedirectStandardError = true;
-			m_process = Process.Start(start);
-			ManualResetEvent ready = new ManualResetEvent(false);
-			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
-			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
-			m_process.BeginOutputReadLine();
-			m_process.BeginErrorReadLine();
-			if (!ready.WaitOne(60000))
+			m_server = new SiteServer(typeof(WebHost.Program).Assembly.Location, SiteFolder, port);
+			if (!m_server.Ready())
 				throw new Exception("web host did not start: " + Output);
 			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
 
@@ -99,7 +83,7 @@ namespace Connectivity.Core.Operations.Tests
 
 		public string Output
 		{
-			get { lock (m_output) return m_output.ToString(); }
+			get { return m_server.Output; }
 		}
 
 		// The mails the SMTP listener took (headers and body as sent).
@@ -173,20 +157,7 @@ namespace Connectivity.Core.Operations.Tests
 		// Posts a SOAP 1.1 request (with a header when given) and returns the status and the envelope.
 		public HttpStatusCode Soap(string service, string ns, string method, string bodyXml, out XmlDocument answer, string headerXml = "")
 		{
-			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
-				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
-				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
-			HttpWebRequest request = (HttpWebRequest)WebRequest.Create(BaseUrl + service);
-			request.Method = "POST";
-			request.ContentType = "text/xml; charset=utf-8";
-			request.Headers.Add("SOAPAction", "\"" + ns + method + "\"");
-			request.Timeout = 300000;
-			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
-			using (Stream s = request.GetRequestStream())
-				s.Write(bytes, 0, bytes.Length);
-			HttpWebResponse response;
-			try { response = (HttpWebResponse)request.GetResponse(); }
-			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
+			HttpWebResponse response = SiteServer.Soap(BaseUrl + service, ns + method, ns, method, bodyXml, headerXml, 300000);
 			using (response)
 			{
 				answer = new XmlDocument();
@@ -262,19 +233,9 @@ namespace Connectivity.Core.Operations.Tests
 			}
 		}
 
-		static void Copy(string from, string to)
-		{
-			Directory.CreateDirectory(to);
-			foreach (string file in Directory.GetFiles(from))
-				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-			foreach (string dir in Directory.GetDirectories(from))
-				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
-		}
-
 		public void Dispose()
 		{
-			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
-			m_process.WaitForExit(10000);
+			m_server.Dispose();
 			m_smtp.Stop();
 			try { DropDatabases(); } catch (Exception) { }
 			try { Directory.Delete(m_dir, true); } catch (Exception) { }

@@ -1,15 +1,13 @@
 using System;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.IO;
 using System.Net;
-using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
-using System.Threading;
 using System.Xml;
 using MySqlConnector;
 using Xunit;
+using BackEnd.Tests;
 
 namespace Connectivity.Web.Services.Admin.Tests
 {
@@ -28,8 +26,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 		public const string InformationNs = "http://AutodeskDM/Services/InformationService";
 		public const string DbAdmin = "<dbUser>root</dbUser><dbPassword></dbPassword>";
 
-		readonly Process m_process;
-		readonly StringBuilder m_output = new StringBuilder();
+		readonly SiteServer m_server;
 		readonly string m_dir;
 
 		public string Suffix { get; private set; }
@@ -43,9 +40,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 
 		public AdminServer()
 		{
-			string root = AppDomain.CurrentDomain.BaseDirectory;
-			while (!File.Exists(Path.Combine(root, "BackEnd.slnx")))
-				root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
+			string root = SiteServer.Root();
 			DbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
 			Suffix = Guid.NewGuid().ToString("N").Substring(0, 8);
 			SystemDatabase = "admintest_" + Suffix;
@@ -53,7 +48,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 			SiteUser = "admsite_" + Suffix;
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			SiteFolder = Path.Combine(m_dir, "site");
-			Copy(Path.Combine(root, "022_ConnectivityWebServices", "site"), SiteFolder);
+			SiteServer.Copy(Path.Combine(root, "022_ConnectivityWebServices", "site"), SiteFolder);
 			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
 			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + SystemDatabase + "\"");
 			config = Regex.Replace(config, "<systemSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<systemSecurity user=\"" + SystemUser + "\" password=\"pw-" + Suffix + "\"");
@@ -64,25 +59,12 @@ namespace Connectivity.Web.Services.Admin.Tests
 			config = config.Replace("\"../../", "\"" + root + "/");
 			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);
 
-			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-			probe.Start();
-			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-			probe.Stop();
-			ProcessStartInfo start = new ProcessStartInfo("mono",
-				"\"" + typeof(WebHost.Program).Assembly.Location + "\" --site \"" + SiteFolder + "\" --port " + port);
-			start.UseShellExecute = false;
-			start.RedirectStandardOutput = true;
-			start.RedirectStandardError = true;
-			m_process = Process.Start(start);
-			ManualResetEvent ready = new ManualResetEvent(false);
-			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
-			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
-			m_process.BeginOutputReadLine();
-			m_process.BeginErrorReadLine();
+			int port = SiteServer.FreePort();
+			m_server = new SiteServer(typeof(WebHost.Program).Assembly.Location, SiteFolder, port);
 			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
 			try
 			{
-				if (!ready.WaitOne(60000))
+				if (!m_server.Ready())
 					throw new Exception("web host did not start: " + Output);
 				XmlDocument answer;
 				ExistedBeforeCreate = Soap("KnowledgeVaultService.asmx", VaultNs, "DoesKnowledgeVaultMasterExist", DbAdmin, out answer) == HttpStatusCode.OK &&
@@ -100,7 +82,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 
 		public string Output
 		{
-			get { lock (m_output) return m_output.ToString(); }
+			get { return m_server.Output; }
 		}
 
 		public static string Text(XmlNode doc, string localName)
@@ -142,20 +124,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 		// Posts a SOAP 1.1 request (with a header when given) and returns the status and the envelope.
 		public HttpStatusCode Soap(string service, string ns, string method, string bodyXml, out XmlDocument answer, string headerXml = "")
 		{
-			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
-				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
-				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
-			HttpWebRequest request = (HttpWebRequest)WebRequest.Create(BaseUrl + service);
-			request.Method = "POST";
-			request.ContentType = "text/xml; charset=utf-8";
-			request.Headers.Add("SOAPAction", "\"" + ns + (ns.EndsWith("/") ? "" : "/") + method + "\"");
-			request.Timeout = 300000;
-			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
-			using (Stream s = request.GetRequestStream())
-				s.Write(bytes, 0, bytes.Length);
-			HttpWebResponse response;
-			try { response = (HttpWebResponse)request.GetResponse(); }
-			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
+			HttpWebResponse response = SiteServer.Soap(BaseUrl + service, ns + (ns.EndsWith("/") ? "" : "/") + method, ns, method, bodyXml, headerXml, 300000);
 			using (response)
 			{
 				answer = new XmlDocument();
@@ -211,19 +180,9 @@ namespace Connectivity.Web.Services.Admin.Tests
 				return new MySqlCommand(sql, connection).ExecuteScalar();
 		}
 
-		static void Copy(string from, string to)
-		{
-			Directory.CreateDirectory(to);
-			foreach (string file in Directory.GetFiles(from))
-				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-			foreach (string dir in Directory.GetDirectories(from))
-				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
-		}
-
 		public void Dispose()
 		{
-			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
-			m_process.WaitForExit(10000);
+			m_server.Dispose();
 			try
 			{
 				using (MySqlConnection connection = Connect())
