@@ -208,17 +208,7 @@ namespace Connectivity.Web.Services.Document.Tests
 			try
 			{
 				using (MySqlConnection connection = Connect())
-				{
-					List<string> drops = new List<string>();
-					using (MySqlDataReader reader = new MySqlCommand("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE '%" + Suffix + "%'", connection).ExecuteReader())
-						while (reader.Read())
-							drops.Add("DROP DATABASE `" + reader.GetString(0) + "`");
-					using (MySqlDataReader reader = new MySqlCommand("SELECT User, Host FROM mysql.user WHERE User LIKE '%" + Suffix + "%'", connection).ExecuteReader())
-						while (reader.Read())
-							drops.Add("DROP USER '" + reader.GetString(0) + "'@'" + reader.GetString(1) + "'");
-					foreach (string drop in drops)
-						new MySqlCommand(drop, connection).ExecuteNonQuery();
-				}
+					SiteDatabases.DropBySuffix(connection, Suffix);
 			}
 			catch (Exception) { }
 			try { Directory.Delete(m_dir, true); } catch (Exception) { }
