@@ -5,8 +5,6 @@ using System.Diagnostics;
 using System.Text;
 using Inventor;
 using Connectivity.Explorer.Document;
-using Connectivity.Services.Document.File;
-using Connectivity.Services.Document.File.Property;
 using Connectivity.Explorer.ExtensionHandlerInventor.XmlHelpers;
 using System.Xml.Serialization;
 using System.IO;
@@ -14,10 +12,7 @@ using System.Runtime.InteropServices;
 using System.Web.Services.Discovery;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.BatchPlot;
-using Connectivity.Common.BatchPlot.FormatResolver;
 using Connectivity.Common.BatchPlot;
-using Connectivity.Explorer.BatchPlot.Viewer;
-using Connectivity.Explorer.BatchPlot.Viewer.Controls;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {
@@ -143,7 +138,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 				{
 					// The collection is fetched only so the engine fills in reference metadata; it
 					// is released straight away.
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(allReferencedFiles);
+					if (System.Runtime.InteropServices.Marshal.IsComObject(allReferencedFiles)) System.Runtime.InteropServices.Marshal.ReleaseComObject(allReferencedFiles);
 					allReferencedFiles = null;
 				}
 			}
@@ -623,7 +618,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 			Server.Close();
 
 			// Release the document
-			Marshal.ReleaseComObject(m_openDoc);
+			if (Marshal.IsComObject(m_openDoc)) Marshal.ReleaseComObject(m_openDoc);
 			m_openDoc = null;
         }
 
@@ -1043,6 +1038,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 			FAILED_UPDATE_VALUE = 0,
 			FAILED_ADD_PROP = 1,
 			FAILED_WRITE_FILE = 2,
+			READONLY = 4,
 			SUCCESS = 3
 
 		}

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.Document;
 using Connectivity.Common.Utils;
-using Utilities;
 using Inventor;
 using Apprentice = Connectivity.Explorer.ExtensionHandlerInventor.Apprentice;
 

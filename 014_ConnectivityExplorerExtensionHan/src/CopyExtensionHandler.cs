@@ -2,15 +2,16 @@ using System;
 using System.Collections;
 using System.Windows.Forms;
 
-using Utilities;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 using Connectivity.Explorer.Framework;
 using Connectivity.Services.Document;
-using Connectivity.Proxies.Document;
-using Connectivity.Com.ApprenticeServer;
 using Connectivity.Common.Utils;
+using static Connectivity.Explorer.ExtensionHandlerInventor.Utilities;
+using DocumentServiceProxy = Connectivity.Proxies.Document.DocumentServiceProxy;
 using Folder = Connectivity.Services.Document.Folder;
-using Interop_Project = Inventor.Project;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {

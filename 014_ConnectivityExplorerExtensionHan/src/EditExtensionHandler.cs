@@ -9,6 +9,9 @@ using Connectivity.Common;
 using Connectivity.Common.BatchPlot;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {

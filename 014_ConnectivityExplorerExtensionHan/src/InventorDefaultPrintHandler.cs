@@ -5,7 +5,6 @@ using System.Management;
 using Connectivity.Common.BatchPlot;
 using Connectivity.Explorer.Document;
 using Inventor;
-using RedirectStreamUtil;
 using System.Windows.Forms;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor

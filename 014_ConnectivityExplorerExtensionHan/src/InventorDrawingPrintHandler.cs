@@ -424,7 +424,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
             printMgr.SubmitPrint();
 
             // Add it for close the document
-            (InventorApplication.ActiveDocument as Document).Close(true);
+            (InventorApplication.ActiveDocument as global::Inventor.Document).Close(true);
 
             if (m_previousProjectFile != null)
             {

@@ -5,6 +5,7 @@ using System.Diagnostics;
 using Connectivity.Common.BatchPlot;
 using Connectivity.Explorer.BatchPlot;
 using Connectivity.Services.Document;
+using Connectivity.Explorer.Document;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {
@@ -33,8 +34,8 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                 // The process list is taken before and after the COM activation so the Inventor
                 // process can be matched to this handler.
                 Process[] previousInventorProcess = Process.GetProcessesByName("Inventor");
-                Type inventorType = Type.GetTypeFromProgID("Inventor.Application");
-                m_inventorApp = Activator.CreateInstance(inventorType) as Inventor.Application;
+                // Creation by ProgID ("Inventor.Application"): attaches to the running host or starts one.
+                m_inventorApp = Inventor.Application.GetOrCreate();
 
                 Process[] allInventorProcess = Process.GetProcessesByName("Inventor");
                 // No Inventor was running before, so the first process found is taken as the one

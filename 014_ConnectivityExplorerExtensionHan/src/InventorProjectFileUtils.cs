@@ -3,8 +3,10 @@ using System.Text;
 using System.Collections;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 using Connectivity.Common.Utils;
-using Utilities;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {
@@ -362,7 +364,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 
             ResetIpjFile();
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
+            if (System.Runtime.InteropServices.Marshal.IsComObject(apprentice)) System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
             apprentice = null;
             // The COM object is released and finalizers are forced, so the Apprentice server lets
             // go of the .ipj before the caller uses the file.
@@ -459,7 +461,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
             // active project file.
             ResetIpjFile();
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
+            if (System.Runtime.InteropServices.Marshal.IsComObject(apprentice)) System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
             apprentice = null;
             GC.Collect();
             GC.WaitForPendingFinalizers();
@@ -575,7 +577,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 
                 fileLocations.FileLocationsFile = m_prevIpjFile;
 
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
+                if (System.Runtime.InteropServices.Marshal.IsComObject(apprentice)) System.Runtime.InteropServices.Marshal.ReleaseComObject(apprentice);
 
                 apprentice = null;
                 GC.Collect();

@@ -5,6 +5,9 @@ using System.Diagnostics;
 using System.IO;
 using Connectivity.Common;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {

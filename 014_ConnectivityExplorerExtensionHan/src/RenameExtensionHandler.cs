@@ -3,8 +3,11 @@ using System.Collections;
 using System.Windows.Forms;
 using Connectivity.Services.Document;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 using Connectivity.Common.Utils;
-using Utilities;
+using static Connectivity.Explorer.ExtensionHandlerInventor.Utilities;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {

@@ -3,6 +3,9 @@
 using System;
 using System.Collections;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 using Connectivity.Services.Document;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor

@@ -9,10 +9,14 @@ using Connectivity.Common.BatchPlot;
 using Connectivity.Explorer.BatchPlot;
 using Connectivity.Explorer.Framework;
 using Connectivity.Explorer.Document;
+using Files = Connectivity.Explorer.Document.Files;
+using Folders = Connectivity.Explorer.Document.Folders;
+using FileVersions = Connectivity.Explorer.Document.FileVersions;
 using Connectivity.Proxies.Document;
 using Connectivity.Services.Document;
 using Path = Connectivity.Common.Utils.Path;
 using Connectivity.Common.Utils;
+using ResourceUtil = Connectivity.Common.ResourceUtil;
 
 namespace Connectivity.Explorer.ExtensionHandlerInventor
 {

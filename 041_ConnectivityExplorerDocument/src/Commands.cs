@@ -386,10 +386,11 @@ namespace Connectivity.Explorer.Document
 			return true;
 		}
 
-		public FileVersion AddAdditionalDependent(FileVersion version, string path)
+		/// <summary>Adds a file to download with the edit file; path is its vault path.</summary>
+		public EnhancedHierarchyItem AddAdditionalDependent(FileVersion version, string path)
 		{
 			m_dependents.Add(version);
-			return version;
+			return new EnhancedHierarchyItem(path, version);
 		}
 
 		public bool DownloadDependents()

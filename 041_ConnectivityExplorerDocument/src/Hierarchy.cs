@@ -33,6 +33,13 @@ namespace Connectivity.Explorer.Document
 			string folder = slash < 0 ? "$" : virtualPath.Substring(0, slash);
 			return Path.Combine(CurrentWorkingFolder.Instance.Retrieve(folder), virtualPath.Substring(slash + 1));
 		}
+
+		/// <summary>The local path of a vault path under virtualRoot, placed under localRoot.</summary>
+		public static string FormLocalPathFromVirtualPath(string virtualPath, string virtualRoot, string localRoot)
+		{
+			string relative = virtualPath.Substring(Math.Min(virtualRoot.Length, virtualPath.Length)).TrimStart('/');
+			return Path.Combine(localRoot, relative.Replace('/', Path.DirectorySeparatorChar));
+		}
 	}
 
 	public delegate bool EnhancedHierarchyItemDownloadDelegate(EnhancedHierarchyItem item);
@@ -87,6 +94,12 @@ namespace Connectivity.Explorer.Document
 				}
 			}
 			return -1;
+		}
+
+		/// <summary>The index of the item of the file version's file in list, or -1.</summary>
+		public static int FindMatchingFileInList(ArrayList list, FileVersion fileVersion, out EnhancedHierarchyItem match)
+		{
+			return FindMatchingFileInList(list, null, fileVersion.File, out match);
 		}
 
 		/// <summary>Sets each item's size from its file version.</summary>

@@ -62,6 +62,11 @@ namespace Connectivity.Explorer.Document
 		{
 			return DocumentServices.Service.FileServices.GetFileVersions(file);
 		}
+
+		public static File.Property.Definition FindPropertyDefinition(string propSetId, string propId, string dataType)
+		{
+			return DocumentServices.Service.FileServices.FindPropertyDefinition(propSetId, propId, dataType);
+		}
 	}
 
 	/// <summary>Folder calls of the signed-in vault.</summary>
@@ -121,6 +126,11 @@ namespace Connectivity.Explorer.Document
 		public static ArrayList[] GetDependencyAssociations(FileVersion[] fileVersions, FileVersion.DependencyRelationEnum relations, bool recurse, bool getLatest, File.Attributes attributes)
 		{
 			return DocumentServices.Service.FileVersionServices.GetDependencyAssociations(fileVersions, relations, recurse, getLatest, attributes);
+		}
+
+		public static ArrayList[] GetPathAssociations(FileVersion[] fileVersions, FileVersion.DependencyRelationEnum relations, bool recurse, bool getLatest, File.Attributes attributes)
+		{
+			return DocumentServices.Service.FileVersionServices.GetPathAssociations(fileVersions, relations, recurse, getLatest, attributes);
 		}
 	}
 

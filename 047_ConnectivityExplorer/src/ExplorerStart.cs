@@ -165,7 +165,9 @@ namespace Connectivity.Explorer
 		{
 			List<Type> found = new List<Type>();
 			string dir = AppDomain.CurrentDomain.BaseDirectory;
-			foreach (string file in Directory.GetFiles(dir, "Connectivity.*.dll"))
+			string[] files = Directory.GetFiles(dir, "Connectivity.*.dll");
+			Array.Sort(files, StringComparer.Ordinal); // a fixed order: the drawing handler before the 3D host's for .dwg
+			foreach (string file in files)
 			{
 				Assembly assembly;
 				try

@@ -174,9 +174,11 @@ public class StartTests
 	{
 		object[] forDwg = Handlers.For("document.viewlauncher", "/work/Plan.DWG");
 		Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.ViewLauncherExtHandler>(forDwg[0]);
-		Assert.IsType<Connectivity.Explorer.ExtensionHandlerCimmetry.ViewLauncherExtHandler>(forDwg[1]);
+		// The 3D host's handler is asked for drawings too (it writes .dwg files of its own).
+		Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.ViewLauncherExtHandler>(forDwg[1]);
+		Assert.IsType<Connectivity.Explorer.ExtensionHandlerCimmetry.ViewLauncherExtHandler>(forDwg[2]);
 		// The drawing handler is not asked for other files; a command nobody has gives nothing.
 		Assert.DoesNotContain(Handlers.For("document.viewlauncher", "/work/notes.txt"), h => h is Connectivity.Explorer.ExtensionHandlerAutocad.ViewLauncherExtHandler);
-		Assert.Empty(Handlers.For("document.packandgo", "/work/Plan.dwg"));
+		Assert.Empty(Handlers.For("document.unknown", "/work/Plan.dwg"));
 	}
 }

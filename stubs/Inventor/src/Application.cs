@@ -117,6 +117,8 @@ namespace Inventor
             get { return s_fileLocationsFile; }
             set
             {
+                if (value == s_fileLocationsFile)
+                    return; // the active project again (also none): nothing changes
                 if (string.IsNullOrEmpty(value) || !System.IO.File.Exists(value))
                     throw new ArgumentException("Project file not found: " + value);
                 s_fileLocationsFile = value;

@@ -510,7 +510,10 @@ namespace Connectivity.Services.Document
 			Children = 0,
 			Parents = 1,
 			All = 2,
-			ParentsAndChildren = All
+			ParentsAndChildren = All,
+			Parent = Parents,
+			Child = Children,
+			ParentDependencies = Parents
 		}
 
 

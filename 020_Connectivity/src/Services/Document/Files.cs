@@ -182,6 +182,7 @@ namespace Connectivity.Services.Document
             AssociationStatusKnown = 0x4,
             Commented = 0x8,
             Dep_Synched = 0x10,
+            HeadFile = 0x20,
         }
 
         public enum RenameSettings
