@@ -29,7 +29,7 @@ namespace Connectivity.Explorer.Framework
 			Key = key;
 			DisplayName = displayName;
 			DataType = dataType;
-			Source = PropertyDefinitionSource.Server;
+			Source = PropertyDefinitionSource.System;
 		}
 
 		public long Id { get; private set; }

@@ -380,12 +380,15 @@ namespace Connectivity.Explorer.Document
 			get { return new MultiSiteSyncProvider(null, true); }
 		}
 
-		/// <summary>The latest state of the file versions of the given version ids.</summary>
-		public static ArrayList RefreshFileVersionListFromSelectionSet(ArrayList versionIds)
+		/// <summary>The latest file version of each file the ids name (File.Id, the file's master id).</summary>
+		public static ArrayList RefreshFileVersionListFromSelectionSet(ArrayList fileIds)
 		{
-			if (versionIds == null || versionIds.Count == 0)
-				return new ArrayList();
-			return FileVersions.GetFileVersionsByIDs((long[])versionIds.ToArray(typeof(long)));
+			ArrayList versions = new ArrayList();
+			if (fileIds == null)
+				return versions;
+			foreach (long fileId in fileIds)
+				versions.Add(Files.GetFileByMasterId(fileId).FileVersion);
+			return versions;
 		}
 	}
 }

@@ -73,7 +73,9 @@ namespace ComponentService
 			List<PropInst> result = new List<PropInst>();
 			foreach (long id in componentIds)
 			{
-				foreach (PropInst each in bom.Properties(id, defs))
+				List<PropInst> values = bom.SystemProperties(id);
+				values.AddRange(bom.Properties(id, defs));
+				foreach (PropInst each in values)
 				{
 					if (propertyDefIds.Length == 0 || Array.IndexOf(propertyDefIds, each.PropDefId) >= 0)
 						result.Add(each);
@@ -85,19 +87,60 @@ namespace ComponentService
 		[WebMethod, SoapHeader("securityHeader", Direction = SoapHeaderDirection.In)]
 		public PropDef[] GetAllComponentPropertyDefinitions()
 		{
-			return Convert(Documents().GetAllPropertyDefinitions());
+			return WithSystem(Convert(Documents().GetAllPropertyDefinitions()));
 		}
 
 		[WebMethod, SoapHeader("securityHeader", Direction = SoapHeaderDirection.In)]
 		public PropDef[] GetAllComponentPropertyDefinitionsExtended()
 		{
-			return Convert(Documents().GetAllPropertyDefinitionsExtended());
+			return WithSystem(Convert(Documents().GetAllPropertyDefinitionsExtended()));
 		}
 
 		[WebMethod, SoapHeader("securityHeader", Direction = SoapHeaderDirection.In)]
 		public void SetPropertyDefinitionDisplayName(long propertyDefinitionId, string displayName)
 		{
-			Documents().SetPropertyDefinitionDisplayName(propertyDefinitionId, displayName);
+			PropDef system = Array.Find(s_system, d => d.Id == propertyDefinitionId);
+			if (system != null)
+				system.DispName = displayName;
+			else
+				Documents().SetPropertyDefinitionDisplayName(propertyDefinitionId, displayName);
+		}
+
+		/// <summary>
+		/// The component's own properties (set ba2bb64e-..., the keys the client's product views
+		/// name): not in the document service, so this stand-in keeps them, under negative ids (the
+		/// client's default properties).
+		/// </summary>
+		static readonly PropDef[] s_system =
+		{
+			SystemDef(-1, "0", "Create Date", "CreateDate", "datetime"),
+			SystemDef(-2, "1", "Created By", "CreateUserName", "nvarchar"),
+			SystemDef(-3, "2", "Name", "Name", "nvarchar"),
+			SystemDef(-4, "3", "Type", "Type", "nvarchar"),
+			SystemDef(-5, "4", "Multiple Definitions", "MultipleDefinitions", "bit"),
+		};
+
+		const string SystemSetId = "ba2bb64e-24a2-4ca1-9bfe-b73038a9eb1d";
+
+		static PropDef SystemDef(long id, string propId, string name, string sysName, string type)
+		{
+			PropDef def = new PropDef();
+			def.Id = id;
+			def.PropId = propId;
+			def.SetId = SystemSetId;
+			def.DispName = name;
+			def.SysName = sysName;
+			def.Typ = type;
+			def.IsAct = true;
+			return def;
+		}
+
+		static PropDef[] WithSystem(PropDef[] defs)
+		{
+			List<PropDef> all = new List<PropDef>(s_system);
+			if (defs != null)
+				all.AddRange(defs);
+			return all.ToArray();
 		}
 
 		[WebMethod, SoapHeader("securityHeader", Direction = SoapHeaderDirection.In)]
@@ -428,6 +471,30 @@ namespace ComponentService
 						foreach (Comp deeper in Below(inst.CldCompId))
 							yield return deeper;
 					}
+			}
+
+			/// <summary>
+			/// The component's own properties: its name and type, the creation of the file version
+			/// that holds it, and one definition each (the stand-in keeps no other).
+			/// </summary>
+			public List<PropInst> SystemProperties(long id)
+			{
+				List<PropInst> result = new List<PropInst>();
+				Comp comp = Get(id);
+				if (comp == null)
+					return result;
+				Doc.File file = Service.GetFileById(comp.FileId);
+				object[] values = { file.CreateDate, file.CreateUserName, comp.Name, comp.Typ.ToString(), false };
+				for (int i = 0; i < s_system.Length; i++)
+				{
+					PropInst inst = new PropInst();
+					inst.EntityId = id;
+					inst.PropDefId = s_system[i].Id;
+					inst.Val = values[i];
+					inst.ValTyp = s_system[i].Typ;
+					result.Add(inst);
+				}
+				return result;
 			}
 
 			/// <summary>

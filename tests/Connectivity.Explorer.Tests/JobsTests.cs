@@ -25,13 +25,15 @@ public class JobsTests : IClassFixture<Vault>
 			return;
 		Connectivity.Services.Document.Folder folder = vault.NewFolder("Components");
 		Connectivity.Services.Document.File pin = vault.AddFile(folder, "Pin.ipt", "pin");
-		vault.AddFile(folder, "Frame.iam", "frame", null, Frame(pin.Id));
+		// A BOM's external reference and a dependency name the part's version (File.Id is its master).
+		long pinVersion = pin.FileVersion.Id;
+		vault.AddFile(folder, "Frame.iam", "frame", new[] { pinVersion }, Frame(pinVersion));
 	}
 
-	private static BOMData Frame(long partId)
+	private static BOMData Frame(long partVersionId)
 	{
 		BOMData bom = new BOMData();
-		bom.GetBom().CompArray = new[] { Comp(1, "Frame", ComponentTypeEnum.Assembly, -1), Comp(2, "Pin", ComponentTypeEnum.Part, partId) };
+		bom.GetBom().CompArray = new[] { Comp(1, "Frame", ComponentTypeEnum.Assembly, -1), Comp(2, "Pin", ComponentTypeEnum.Part, partVersionId) };
 		bom.AddInstance(1, 2, 2);
 		bom.AddStructuredScheme(1);
 		return bom;
@@ -109,7 +111,7 @@ public class JobsTests : IClassFixture<Vault>
 		});
 	}
 
-	[Fact(Skip = "the component stand-in answers 1213 for the BOM of an assembly that references a part file")]
+	[Fact]
 	public void ProductsOfAFolderThenCheckAComponentOutAndBack()
 	{
 		Ui.Run(() =>
@@ -158,6 +160,8 @@ public class JobsTests : IClassFixture<Vault>
 			}
 			finally
 			{
+				// The object types' views outlive the window: leave the files view chosen.
+				((MultiViewControl)form.ViewControl).CaptionBar.SelectedView = "Files";
 				form.Close();
 				form.Dispose();
 				Console.WriteLine("boxes: " + string.Join(" | ", boxes.Texts));
