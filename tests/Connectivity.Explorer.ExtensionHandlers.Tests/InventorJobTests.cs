@@ -1,5 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
+using System.Linq;
+using Connectivity.Common.BatchPlot;
 using System.Xml;
 using Connectivity.Explorer.Document;
 using Connectivity.Proxies.Document.DocumentServiceProxy;
@@ -33,6 +36,24 @@ public class InventorJobTests
 		Assert.True(again.Success, again.Reason);
 		Assert.Equal("Boiler room", PropertyValue(ipt, "{D5CDD505-2E9C-101B-9397-08002B2CF9AE}", "Project"));
 		Assert.Equal("SH-100", PropertyValue(ipt, "{32853F0F-3444-11D1-9E93-0060B03C1CA6}", "5"));
+	}
+
+	[Fact]
+	public void Batch_plot_lists_a_drawings_sheets_with_their_sizes_and_orientation()
+	{
+		string dir = Handlers.NewFolder();
+		string idw = Path.Combine(dir, "Frame.idw");
+		File.WriteAllText(idw, "<Model><Sheet Name=\"Sheet:1\" Width=\"29.7\" Height=\"21\" Orientation=\"Landscape\" />"
+			+ "<Sheet Name=\"Sheet:2\" Width=\"21\" Height=\"29.7\" Orientation=\"Portrait\" /></Model>");
+		IPrintHandler handler = Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.InventorDrawingPrintHandler>(Handlers.For("document.batchplot", idw)[0]);
+
+		List<Page> pages = handler.Pages(new FileInfo(idw));
+		Assert.Equal(new[] { "Sheet:1", "Sheet:2" }, pages.Select(p => p.Sheet).ToArray());
+		// Centimetres become hundredths of an inch.
+		Assert.Equal(1169, (int)Math.Round(pages[0].Size.Width));
+		Assert.Equal(827, (int)Math.Round(pages[0].Size.Height));
+		Assert.Equal(PageSetup.SetupOrientation.Landscape, pages[0].Setup.Orientation);
+		Assert.Equal(PageSetup.SetupOrientation.Portrait, pages[1].Setup.Orientation);
 	}
 
 	/// <summary>A value the host stand-in keeps beside the model (by property id, or name for added ones).</summary>
