@@ -99,9 +99,17 @@ namespace Connectivity.Explorer.Framework
 			get { return m_byId[id] as PropertyDefinition; }
 		}
 
+		/// <summary>One definition per id (the first added), in the order added: callers key them by id.</summary>
 		public ICollection Values
 		{
-			get { return ArrayList.ReadOnly(m_order); }
+			get
+			{
+				ArrayList values = new ArrayList();
+				foreach (PropertyDefinition def in m_order)
+					if (m_byId[def.Id] == def)
+						values.Add(def);
+				return ArrayList.ReadOnly(values);
+			}
 		}
 
 		public int Count

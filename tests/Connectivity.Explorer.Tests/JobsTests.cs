@@ -170,4 +170,67 @@ public class JobsTests : IClassFixture<Vault>
 			}
 		});
 	}
+
+	[Fact]
+	public void AComponentsGeneralBomAndWhereUsedTabs()
+	{
+		Ui.Run(() =>
+		{
+			using (Boxes boxes = new Boxes())
+			{
+				ExplorerStart start = StartTests.Start();
+				Assert.True(start.SignIn(m_vault.Server.Host, m_vault.Server.SystemDatabase + "v", "Administrator", ""));
+				ExplorerForm form = start.CreateMainWindow();
+				form.Show();
+				MultiViewControl views = (MultiViewControl)form.ViewControl;
+				try
+				{
+					form.NavigationControl.Tree.SelectedNode = form.NavigationControl.Tree.Nodes[0].Nodes.Cast<TreeNode>().Single(n => n.Text == "Components");
+					views.CaptionBar.SelectedView = "Products";
+					TreeList tree = Find<TreeList>((Control)views.GetActiveControl());
+					TreeNode pinNode = tree.Nodes[0].Nodes[0];
+					ProductComponent pin = (ProductComponent)pinNode.Tag;
+					ProductComponent frame = (ProductComponent)tree.Nodes[0].Tag;
+					if (Environment.GetEnvironmentVariable("JOBS_SHOT") != null)
+					{
+						tree.ExpandAll();
+						Application.DoEvents();
+						System.Diagnostics.Process.Start("import", "-window root " + Environment.GetEnvironmentVariable("JOBS_SHOT")).WaitForExit();
+					}
+
+					// The component's view, as the main window shows a component object: its tabs.
+					IExplorerControl view = ExplorerApp.Application.ExplorerTypeManager[typeof(ProductComponent)].ViewProvider.Control;
+					using (Form host = new Form())
+					{
+						view.Control.Dock = DockStyle.Fill;
+						host.Controls.Add(view.Control);
+						host.Show();
+						view.Activate(pin);
+						TabControl tabs = Find<TabControl>(view.Control);
+						Assert.Equal(4, tabs.TabPages.Count);
+						// General: the part's properties.
+						Assert.True(Find<DevExpress.XtraGrid.GridControl>(tabs.TabPages[0]).Rows.Count > 0);
+						// Where used: the part's tree.
+						tabs.SelectedIndex = 2;
+						TreeList whereUsed = Find<TreeList>(tabs.TabPages[2]);
+						Assert.StartsWith("Pin", whereUsed.Nodes[0].Text);
+						// BOM of the assembly: its part; the part's own BOM holds no children.
+						view.Activate(frame);
+						tabs.SelectedIndex = 1;
+						TreeList bom = Find<TreeList>(tabs.TabPages[1]);
+						Assert.Contains(bom.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>()), n => n.Text.StartsWith("Pin"));
+						host.Controls.Remove(view.Control);
+					}
+				}
+				finally
+				{
+					views.CaptionBar.SelectedView = "Files";
+					form.Close();
+					form.Dispose();
+					Console.WriteLine("boxes: " + string.Join(" | ", boxes.Texts));
+				}
+				Assert.Empty(boxes.Texts);
+			}
+		});
+	}
 }
