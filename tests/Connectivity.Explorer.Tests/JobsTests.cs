@@ -191,12 +191,6 @@ public class JobsTests : IClassFixture<Vault>
 					TreeNode pinNode = tree.Nodes[0].Nodes[0];
 					ProductComponent pin = (ProductComponent)pinNode.Tag;
 					ProductComponent frame = (ProductComponent)tree.Nodes[0].Tag;
-					if (Environment.GetEnvironmentVariable("JOBS_SHOT") != null)
-					{
-						tree.ExpandAll();
-						Application.DoEvents();
-						System.Diagnostics.Process.Start("import", "-window root " + Environment.GetEnvironmentVariable("JOBS_SHOT")).WaitForExit();
-					}
 
 					// The component's view, as the main window shows a component object: its tabs.
 					IExplorerControl view = ExplorerApp.Application.ExplorerTypeManager[typeof(ProductComponent)].ViewProvider.Control;
