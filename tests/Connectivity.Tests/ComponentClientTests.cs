@@ -60,8 +60,11 @@ namespace Connectivity.Tests
 			Component pin = Pin();
 			ArrayList definitions = m_components.GetAllComponentPropertyDefinitions();
 			Assert.NotEmpty(definitions);
-			Component.Property.Item value = Assert.Single(m_components.GetComponentProperties(new long[] { pin.Id }, new long[0]).Cast<Component.Property.Item>());
+			Component.Property.Item[] values = m_components.GetComponentProperties(new long[] { pin.Id }, new long[0]).Cast<Component.Property.Item>().ToArray();
+			// The vault's property from the BOM, beside the component's own (name, type, ...).
+			Component.Property.Item value = Assert.Single(values, v => v.PropertyDefinitionId > 0);
 			Assert.Equal("PN-7", value.Value);
+			Assert.Contains(values, v => "Pin".Equals(v.Value));
 
 			Component.SearchCondition condition = new Component.SearchCondition();
 			condition.SearchText = "PN-7";
