@@ -8,6 +8,8 @@ public sealed class Boxes : IDisposable
 {
 	private readonly Timer m_timer = new Timer();
 	public readonly List<string> Texts = new List<string>();
+	// Answers a dialog as a person would (true when it did); the rest are closed.
+	public Func<Form, bool> Answer;
 
 	public Boxes()
 	{
@@ -19,7 +21,8 @@ public sealed class Boxes : IDisposable
 				if (form.Modal || form.GetType().Name.Contains("MessageBox"))
 				{
 					Texts.Add(form.Text + ": " + AllText(form));
-					form.Close();
+					if (Answer == null || !Answer(form))
+						form.Close();
 					return;
 				}
 			}
