@@ -10,35 +10,10 @@ using Xunit;
 using Vault = Connectivity.Tests.Vault;
 
 // More of a component's commands as a person runs them from the main window's Actions menu, on the
-// products of the folder JobsTests adds (its constructor adds them when they aren't there).
-public class ComponentCommandsTests : IClassFixture<Vault>
+// products of the folder JobsTests adds.
+// (One class with JobsTests: the same server and vault, as the client signs in to one at a time.)
+public partial class JobsTests
 {
-	private readonly Vault m_vault;
-
-	public ComponentCommandsTests(Vault vault)
-	{
-		m_vault = vault;
-		new JobsTests(vault);
-	}
-
-	private static T Find<T>(Control parent) where T : Control
-	{
-		foreach (Control child in parent.Controls)
-		{
-			if (child is T && child.Visible)
-				return (T)child;
-			T found = Find<T>(child);
-			if (found != null)
-				return found;
-		}
-		return null;
-	}
-
-	private static ToolStripMenuItem Command(ExplorerForm form, string caption)
-	{
-		return form.ActionsMenu.DropDownItems.OfType<ToolStripMenuItem>().Single(i => i.Text == caption);
-	}
-
 	// Signs in, opens the main window on the Products view of $/Components and runs the job.
 	private void InProducts(Action<ExplorerForm, TreeList, Boxes> job)
 	{
@@ -86,6 +61,51 @@ public class ComponentCommandsTests : IClassFixture<Vault>
 			Command(form, "Go To Folder...").PerformClick();
 			Assert.Equal(new[] { "$/Components" }, folders);
 			Assert.Equal("Components", form.NavigationControl.Tree.SelectedNode.Text);
+			Assert.Single(boxes.Texts);
+		});
+	}
+
+	// Presses a dialog's button (by its text), as a person would.
+	private static bool Press(Form dialog, string text)
+	{
+		Button button = Controls(dialog).OfType<Button>().FirstOrDefault(b => b.Text == text);
+		if (button == null)
+			return false;
+		button.PerformClick();
+		return true;
+	}
+
+	private static System.Collections.Generic.IEnumerable<Control> Controls(Control parent)
+	{
+		foreach (Control child in parent.Controls)
+		{
+			yield return child;
+			foreach (Control grandChild in Controls(child))
+				yield return grandChild;
+		}
+	}
+
+	[Fact]
+	public void CheckAComponentOutThenIn()
+	{
+		InProducts((form, tree, boxes) =>
+		{
+			tree.SelectedNode = tree.Nodes[0];
+			// Not checked out yet: nothing to check in.
+			Assert.False(Command(form, "Check In...").Enabled);
+			long version = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam").FileVersion.VersionNumber;
+			Command(form, "Check Out").PerformClick();
+			Connectivity.Services.Document.File before = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam");
+			Assert.True(before.CheckedOut, "checked out");
+
+			tree.SelectedNode = tree.Nodes[0];
+			Assert.True(Command(form, "Check In...").Enabled, "check in enabled");
+			boxes.Answer = dialog => dialog is CheckInExtForm && Press(dialog, "OK");
+			Command(form, "Check In...").PerformClick();
+			Connectivity.Services.Document.File after = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam");
+			Assert.False(after.CheckedOut);
+			// A new version, and the dialog was the only one shown.
+			Assert.Equal(version + 1, after.FileVersion.VersionNumber);
 			Assert.Single(boxes.Texts);
 		});
 	}

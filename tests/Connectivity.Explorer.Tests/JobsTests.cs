@@ -14,7 +14,7 @@ using Vault = Connectivity.Tests.Vault;
 
 // The client's jobs as a person does them in the main window, against a server of its own holding a
 // folder with a part and an assembly (its BOM names the part) added through the document service.
-public class JobsTests : IClassFixture<Vault>
+public partial class JobsTests : IClassFixture<Vault>
 {
 	private readonly Vault m_vault;
 
