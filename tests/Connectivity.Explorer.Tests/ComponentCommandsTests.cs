@@ -109,4 +109,16 @@ public partial class JobsTests
 			Assert.Single(boxes.Texts);
 		});
 	}
+
+	[Fact]
+	public void TheComponentOptionsDialogOpensAndCloses()
+	{
+		InProducts((form, tree, boxes) =>
+		{
+			tree.SelectedNode = tree.Nodes[0];
+			Command(form, "Options...").PerformClick();
+			Assert.Single(boxes.Texts);
+			Assert.StartsWith("Options", boxes.Texts[0]);
+		});
+	}
 }
