@@ -121,4 +121,20 @@ public partial class JobsTests
 			Assert.StartsWith("Options", boxes.Texts[0]);
 		});
 	}
+
+	[Fact]
+	public void AShortcutToAComponent()
+	{
+		InProducts((form, tree, boxes) =>
+		{
+			int count = ExplorerApp.ShortcutMgr.Shortcuts.Count;
+			tree.SelectedNode = tree.Nodes[0];
+			Command(form, "Create Shortcut").PerformClick();
+			Assert.Equal(count + 1, ExplorerApp.ShortcutMgr.Shortcuts.Count);
+			Connectivity.Explorer.Framework.ShortcutMgr.Shortcut shortcut = (Connectivity.Explorer.Framework.ShortcutMgr.Shortcut)ExplorerApp.ShortcutMgr.Shortcuts[count];
+			Assert.Equal("Frame", shortcut.Name);
+			Assert.StartsWith("componentpath:", shortcut.Uri);
+			Assert.Empty(boxes.Texts);
+		});
+	}
 }
