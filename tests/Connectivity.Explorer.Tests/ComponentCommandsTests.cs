@@ -137,4 +137,21 @@ public partial class JobsTests
 			Assert.Empty(boxes.Texts);
 		});
 	}
+
+	[Fact]
+	public void AComponentsMultipleDefinitions()
+	{
+		InProducts((form, tree, boxes) =>
+		{
+			// The dialog lists the component's definitions in its grid.
+			int rows = -1;
+			boxes.Answer = dialog => { rows = Controls(dialog).OfType<DevExpress.XtraGrid.GridControl>().Single().Rows.Count; return false; };
+			tree.SelectedNode = tree.Nodes[0].Nodes[0];
+			Command(form, "Multiple Definitions...").PerformClick();
+			Assert.Single(boxes.Texts);
+			// A part is its own definition: it has no other ones, and the grid is empty.
+			Assert.Equal(0, ((ProductComponent)tree.Nodes[0].Nodes[0].Tag).NumComponentDefinitions);
+			Assert.Equal(0, rows);
+		});
+	}
 }
