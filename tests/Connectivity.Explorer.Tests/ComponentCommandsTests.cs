@@ -154,4 +154,19 @@ public partial class JobsTests
 			Assert.Equal(0, rows);
 		});
 	}
+
+	[Fact]
+	public void TheReportWizardOfAComponentOpensOnItsTemplatePage()
+	{
+		InProducts((form, tree, boxes) =>
+		{
+			tree.SelectedNode = tree.Nodes[0];
+			// The wizard opens on its first page, the choice of a template.
+			Command(form, "Report...").PerformClick();
+			Assert.Single(boxes.Texts);
+			Assert.StartsWith("Report Wizard", boxes.Texts[0]);
+			Assert.Contains("Template", boxes.Texts[0]);
+			Assert.Contains("Next >", boxes.Texts[0]);
+		});
+	}
 }
