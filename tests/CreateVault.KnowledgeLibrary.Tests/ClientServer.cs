@@ -1,10 +1,7 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Net;
-using System.Net.Sockets;
-using System.Text;
-using System.Threading;
+using BackEnd.Tests;
 using MySqlConnector;
 
 namespace ClientLibraries.Tests
@@ -16,8 +13,7 @@ namespace ClientLibraries.Tests
 	// BACKEND_SITE names another site folder to copy.
 	public sealed class ClientServer : IDisposable
 	{
-		readonly Process m_process;
-		readonly StringBuilder m_output = new StringBuilder();
+		readonly SiteServer m_server;
 		readonly string m_dir;
 		readonly string m_dbPort;
 
@@ -27,15 +23,13 @@ namespace ClientLibraries.Tests
 
 		public ClientServer()
 		{
-			string root = AppDomain.CurrentDomain.BaseDirectory;
-			while (!File.Exists(Path.Combine(root, "BackEnd.slnx")))
-				root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
+			string root = SiteServer.Root();
 			Root = root;
 			m_dbPort = Environment.GetEnvironmentVariable("BACKEND_DB_PORT") ?? "3330";
 			SystemDatabase = "clienttest_" + Guid.NewGuid().ToString("N").Substring(0, 8);
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			string site = Path.Combine(m_dir, "site");
-			Copy(Environment.GetEnvironmentVariable("BACKEND_SITE") ?? Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
+			SiteServer.Copy(Environment.GetEnvironmentVariable("BACKEND_SITE") ?? Path.Combine(root, "022_ConnectivityWebServices", "site"), site);
 			string config = File.ReadAllText(Path.Combine(site, "web.config"));
 			config = config.Replace("\"KnowledgeVaultMaster\"", "\"" + SystemDatabase + "\"")
 				.Replace("\"127.0.0.1,3330\"", "\"127.0.0.1," + m_dbPort + "\"")
@@ -45,25 +39,12 @@ namespace ClientLibraries.Tests
 				.Replace("maxRequestLength=\"51200\"", "maxRequestLength=\"5120\"");
 			File.WriteAllText(Path.Combine(site, "web.config"), config);
 
-			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-			probe.Start();
-			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-			probe.Stop();
-			ProcessStartInfo start = new ProcessStartInfo("mono",
-				"\"" + Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe") + "\" --site \"" + site + "\" --port " + port);
-			start.UseShellExecute = false;
-			start.RedirectStandardOutput = true;
-			start.RedirectStandardError = true;
-			m_process = Process.Start(start);
-			ManualResetEvent ready = new ManualResetEvent(false);
-			m_process.OutputDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); if (e.Data != null && e.Data.StartsWith("Serving")) ready.Set(); };
-			m_process.ErrorDataReceived += (s, e) => { lock (m_output) m_output.AppendLine(e.Data); };
-			m_process.BeginOutputReadLine();
-			m_process.BeginErrorReadLine();
+			int port = SiteServer.FreePort();
+			m_server = new SiteServer(Path.Combine(root, "stubs", "WebHost", "bin", "Debug", "WebHost.exe"), site, port);
 			Host = "127.0.0.1:" + port;
 			try
 			{
-				if (!ready.WaitOne(60000))
+				if (!m_server.Ready())
 					throw new Exception("web host did not start: " + Output);
 				string answer = Soap("KnowledgeVaultService.asmx", "http://AutodeskDM/Services/KnowledgeVault/01/02/2007/", "CreateKnowledgeVaultMaster",
 					"<dbUser>root</dbUser><dbPassword></dbPassword>");
@@ -98,44 +79,20 @@ namespace ClientLibraries.Tests
 
 		public string Output
 		{
-			get { lock (m_output) return m_output.ToString(); }
+			get { return m_server.Output; }
 		}
 
 		// Posts a SOAP 1.1 request; returns the answer's envelope (a fault too).
 		public string Soap(string service, string ns, string method, string bodyXml, string headerXml = "")
 		{
-			string envelope = "<?xml version=\"1.0\" encoding=\"utf-8\"?>" +
-				"<soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Header>" + headerXml + "</soap:Header><soap:Body>" +
-				"<" + method + " xmlns=\"" + ns + "\">" + bodyXml + "</" + method + "></soap:Body></soap:Envelope>";
-			HttpWebRequest request = (HttpWebRequest)WebRequest.Create("http://" + Host + "/AutodeskDM/Services/" + service);
-			request.Method = "POST";
-			request.ContentType = "text/xml; charset=utf-8";
-			request.Headers.Add("SOAPAction", "\"" + ns + method + "\"");
-			request.Timeout = 300000;
-			byte[] bytes = Encoding.UTF8.GetBytes(envelope);
-			using (Stream s = request.GetRequestStream())
-				s.Write(bytes, 0, bytes.Length);
-			HttpWebResponse response;
-			try { response = (HttpWebResponse)request.GetResponse(); }
-			catch (WebException e) when (e.Response != null) { response = (HttpWebResponse)e.Response; }
-			using (response)
+			using (HttpWebResponse response = SiteServer.Soap("http://" + Host + "/AutodeskDM/Services/" + service, ns + method, ns, method, bodyXml, headerXml, 300000))
 			using (StreamReader reader = new StreamReader(response.GetResponseStream()))
 				return reader.ReadToEnd();
 		}
 
-		static void Copy(string from, string to)
-		{
-			Directory.CreateDirectory(to);
-			foreach (string file in Directory.GetFiles(from))
-				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-			foreach (string dir in Directory.GetDirectories(from))
-				Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
-		}
-
 		public void Dispose()
 		{
-			try { if (!m_process.HasExited) m_process.Kill(); } catch (Exception) { }
-			m_process.WaitForExit(10000);
+			m_server.Dispose();
 			try
 			{
 				using (MySqlConnection connection = new MySqlConnection("Server=127.0.0.1;Port=" + m_dbPort + ";User ID=root;Database=mysql"))
