@@ -24,6 +24,14 @@ internal class CShortcutEventSink : IDisposable
         ExplorerApp.ShortcutMgr.Load();
     }
 
+    /// <summary>
+    /// Hooked to the shortcut control's SelectShortcut. The selection goes to the owning
+    /// native dialog, whose part is out of the build.
+    /// </summary>
+    public void OnSelectShortcut(Connectivity.Explorer.Framework.ShortcutMgr.Shortcut shortcut)
+    {
+    }
+
     // IDisposable overrides
     protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
@@ -37,14 +45,4 @@ internal class CShortcutEventSink : IDisposable
     }
 }
 
-internal class CFileChangeEventSink
-{
-    // Methods
-    public unsafe void OnChanged(object pSender, FileSystemEventArgs pEventArgs)
-    {
-        Module1.cly(Module1.clt());
-    }
-
-
-}
 }
