@@ -571,8 +571,9 @@ namespace Connectivity.Explorer.Framework
 
 		public void ClearObjects()
 		{
-			m_objects.Clear();
+			// The rows go first: their selection changes still read the objects.
 			m_grid.DataSource = null;
+			m_objects.Clear();
 		}
 
 		public ICollection GetObjects()

@@ -451,8 +451,15 @@ namespace Connectivity.Explorer.Document
 			return true;
 		}
 
+		/// <summary>The file type's edit handler (its CAD host's) edits the file; without one it is checked out and opened with the desktop's program.</summary>
 		public static void EditFileVersion(EditCommandHelper helper)
 		{
+			IEditExtensionHandler handler = FileTypeHandlers.Get<IEditExtensionHandler>("document.edit", helper.FileVersion.Name);
+			if (handler != null)
+			{
+				handler.OnExecute(helper);
+				return;
+			}
 			helper.CheckoutEditFile();
 			try
 			{
@@ -507,13 +514,35 @@ namespace Connectivity.Explorer.Document
 			return dir;
 		}
 
-		/// <summary>Downloads the version to the viewer folder and opens it (in a window of its own with inWindow).</summary>
+		/// <summary>
+		/// Shows the version: in a window of its own (inWindow) through the DWF viewer when the
+		/// version has a DWF; else the file type's view handler hands it to its viewer launcher;
+		/// without those it is downloaded to the viewer folder and opened there.
+		/// </summary>
 		public static void ViewFileVersion(FileVersion fileVersion, bool inWindow, bool readOnly)
 		{
+			FileVersion viewable;
+			if (inWindow && DWFControl.IsFileVersionViewable(fileVersion, out viewable) && !new DWFControl().IsDWFViewerInstalled)
+			{
+				CommonMessageBox.Show(Utilities.ResourceUtil.GetString("DWFViewerNotInstalled"), Utilities.ResourceUtil.GetString("errorDlgTitle"));
+				return;
+			}
+			IViewExtensionHandler view = FileTypeHandlers.Get<IViewExtensionHandler>("document.view", fileVersion.Name);
+			IViewLauncherExtensionHandler launcher = FileTypeHandlers.Get<IViewLauncherExtensionHandler>("document.viewlauncher", fileVersion.Name);
+			if (view != null && launcher != null)
+			{
+				view.View(fileVersion, launcher);
+				return;
+			}
 			string dir = Path.Combine(GetTempViewerDirectory(), fileVersion.Id.ToString());
 			Directory.CreateDirectory(dir);
 			fileVersion.DownloadFileVersion(dir, VaultUtils.CommandMultiSiteSyncProvider);
 			LastViewedFile = Path.Combine(dir, fileVersion.Name);
+			if (launcher != null)
+			{
+				launcher.LaunchViewer(LastViewedFile, null);
+				return;
+			}
 			try
 			{
 				EditCommand.OpenLocalFile(LastViewedFile);

@@ -19,6 +19,7 @@ namespace Connectivity.Explorer.Document
 		public FolderObjectType()
 		{
 			m_menu.Add("Refresh", new RefreshCommand());
+			m_menu.Add("Add Files...", new AddFilesCommand());
 		}
 
 		public override ISearchProvider SearchProvider { get { return null; } }
@@ -103,6 +104,12 @@ namespace Connectivity.Explorer.Document
 	{
 		private ViewProvider m_viewProvider;
 		private readonly CommandMenu m_menu = new CommandMenu("File");
+
+		public FileObjectType()
+		{
+			m_menu.Add("Check Out", new FileCheckOutCommand());
+			m_menu.Add("Check In...", new FileCheckInCommand());
+		}
 
 		public override ISearchProvider SearchProvider { get { return null; } }
 		public override ITreenodeProvider TreenodeProvider { get { return null; } }
