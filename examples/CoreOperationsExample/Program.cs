@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Web.Hosting;
 using System.Xml;
 
 using Connectivity.Core.Database;
@@ -42,7 +43,7 @@ namespace CoreOperationsExample
 				Console.WriteLine("signed in: " + user + " (" + userId + ")");
 				Events(userId);
 				WorkflowDefinitions(Path.Combine(baseDir, "Workflow.xml"));
-				Configuration(webConfig);
+				Configuration(webConfig, user, password);
 				Maintenance();
 			}
 			if (vault != null)
@@ -111,7 +112,7 @@ namespace CoreOperationsExample
 			Console.WriteLine("after Submit: state " + workflows.GetWorkflowCaseByEntity(entityId).CurrentStateId);
 		}
 
-		static void Configuration(string webConfig)
+		static void Configuration(string webConfig, string user, string password)
 		{
 			ConfigService config = new ConfigService();
 			Console.WriteLine("incremental backup/restore: " + config.GetIncrementalBackupRestoreConfiguration() +
@@ -119,26 +120,43 @@ namespace CoreOperationsExample
 			config.SetIncrementalBackupRestoreConfiguration(false);
 			Console.WriteLine("incremental backup/restore after set: " + config.GetIncrementalBackupRestoreConfiguration());
 
-			// The web.config settings are read and written in the web services' folder (the current
-			// folder outside a web application): a copy of the site's, in a folder of its own. Mono's
-			// mapped web configuration yields machine.config there, so these calls fail here (README).
+			// The web.config settings are read and written in the web services' folder: the site's
+			// application's (ASP.NET's domain over a site folder, as the web host makes it; Mono maps a
+			// web configuration to its folder only in such a domain). Here a site of the example's own:
+			// a copy of the site's web.config, the example's assemblies as its bin/.
 			string folder = Path.Combine(Path.GetTempPath(), "CoreOperationsExample");
-			Directory.CreateDirectory(folder);
+			string bin = Path.Combine(folder, "bin");
+			Directory.CreateDirectory(bin);
 			File.Copy(webConfig, Path.Combine(folder, "web.config"), true);
-			string current = Directory.GetCurrentDirectory();
-			Directory.SetCurrentDirectory(folder);
-			try
+			File.Delete(Path.Combine(folder, "web.config.def"));
+			foreach (string file in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory))
+				if (file.EndsWith(".dll") || file.EndsWith(".exe"))
+					File.Copy(file, Path.Combine(bin, Path.GetFileName(file)), true);
+			SiteConfiguration site = (SiteConfiguration)ApplicationHost.CreateApplicationHost(typeof(SiteConfiguration), "/AutodeskDM/Services", folder);
+			site.Show(user, password);
+		}
+
+		// ConfigService's web.config settings, called in the site's application after a sign-in there.
+		public class SiteConfiguration : MarshalByRefObject
+		{
+			public void Show(string user, string password)
 			{
-				EmailConfiguration email = config.GetEmailConfiguration();
-				Console.WriteLine("e-mail: " + email.EnableEmailNotification + " " + email.SmtpServerName + ":" + email.SmtpServerPort + " from " + email.EmailFrom);
-			}
-			catch (Exception e)
-			{
-				Console.WriteLine("e-mail configuration: " + e.GetType().Name);
-			}
-			finally
-			{
-				Directory.SetCurrentDirectory(current);
+				SecurityService security = new SecurityService();
+				Token token;
+				using (SystemPrincipal.Assign())
+					token = security.SignIn(user, password);
+				using (SystemPrincipal.Assign(token))
+				{
+					ConfigService config = new ConfigService();
+					EmailConfiguration email = config.GetEmailConfiguration();
+					Console.WriteLine("e-mail: " + email.EnableEmailNotification + " " + email.SmtpServerName + ":" + email.SmtpServerPort + " from " + email.EmailFrom);
+					ImpersonatingUser impersonating = config.GetImpersonatingUser();
+					Console.WriteLine("impersonating user: " + (impersonating == null ? "none" : impersonating.UserName));
+					Console.WriteLine("remote database server: " + config.GetRemoteDatabaseConfiguration().Enabled);
+					Console.WriteLine("execution timeout: " + config.GetConnectionParameter().ExecutionTimeout + " s");
+					config.SetConnectionParameter(new ConnectionParameter("900"));
+					Console.WriteLine("execution timeout after set: " + config.GetConnectionParameter().ExecutionTimeout + " s (default " + config.GetDefaultConnectionParameter().ExecutionTimeout + " s)");
+				}
 			}
 		}
 

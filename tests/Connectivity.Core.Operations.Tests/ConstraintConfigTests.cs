@@ -1,6 +1,8 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.IO;
+using System.Web.Hosting;
 using Xunit;
 
 using Connectivity.Core.Exceptions;
@@ -12,7 +14,8 @@ using static Connectivity.Core.Operations.Tests.OperationsServer;
 namespace Connectivity.Core.Operations.Tests
 {
 	// The core PropertyService's constraints in a vault, and ConfigService's settings kept in the
-	// system database, in-process as a caller signed in to the vault makes them.
+	// system database, in-process as a caller signed in to the vault makes them; its web.config
+	// settings in the site's application.
 	[Collection("server")]
 	public class ConstraintConfigTests
 	{
@@ -81,6 +84,39 @@ namespace Connectivity.Core.Operations.Tests
 				config.SetIncrementalBackupRestoreConfiguration(true);
 				Assert.False(config.GetIncrementalBackupRestoreConfiguration());
 				Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".KnowledgeOption WHERE OptionName = 'IncrementalBackupRestoreEnabled'")));
+			}
+		}
+
+		[Fact]
+		public void A_web_config_setting_is_read_set_and_read_back_in_the_sites_application()
+		{
+			// The site's application (ASP.NET's domain over the server's site folder, as the web host
+			// makes it) runs the calls: there the web services' folder is the site's.
+			string bin = Path.Combine(m_server.SiteFolder, "bin");
+			File.Copy(typeof(InSite).Assembly.Location, Path.Combine(bin, Path.GetFileName(typeof(InSite).Assembly.Location)), true);
+			InSite site = (InSite)ApplicationHost.CreateApplicationHost(typeof(InSite), "/AutodeskDM/Services", m_server.SiteFolder);
+			string webConfig = Path.Combine(m_server.SiteFolder, "web.config");
+
+			Assert.Equal(new[] { "600", "900" }, site.SetExecutionTimeout("Administrator", "", "900"));
+			Assert.Contains("executionTimeout=\"900\"", File.ReadAllText(webConfig));
+			// The first write keeps the file as it was (web.config.def, the defaults).
+			Assert.Contains("executionTimeout=\"600\"", File.ReadAllText(webConfig + ".def"));
+			Assert.Equal(new[] { "900", "600" }, site.SetExecutionTimeout("Administrator", "", "600"));
+		}
+	}
+
+	// A caller of ConfigService inside the site's application: signs in as the code does, reads the
+	// execution timeout (web.config's httpRuntime), sets another and reads it back.
+	public class InSite : MarshalByRefObject
+	{
+		public string[] SetExecutionTimeout(string user, string password, string seconds)
+		{
+			ConfigService config = new ConfigService();
+			using (SystemPrincipal.Assign(SignIn(user, password)))
+			{
+				string before = config.GetConnectionParameter().ExecutionTimeout;
+				config.SetConnectionParameter(new ConnectionParameter(seconds));
+				return new[] { before, config.GetConnectionParameter().ExecutionTimeout };
 			}
 		}
 	}
