@@ -829,9 +829,9 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
         private void CalculateVirtualConeOfInfluence()
         {
             string tempDir = Connectivity.Explorer.Document.Utilities.GetTemporaryDirName();
-            string filepath = tempDir + "\\" + m_projectNode.FileVersion.Name;
+            string filepath = System.IO.Path.Combine(tempDir, m_projectNode.FileVersion.Name);
             string workspace = string.Empty;
-            m_projectNode.FileVersion.DownloadFileVersion(filepath, Connectivity.Explorer.Document.VaultUtils.CommandMultiSiteSyncProvider);
+            m_projectNode.FileVersion.DownloadFileVersion(tempDir, Connectivity.Explorer.Document.VaultUtils.CommandMultiSiteSyncProvider);
 
             using (Apprentice apprentice = new Apprentice())
             {

@@ -377,19 +377,19 @@ namespace Connectivity.Explorer.Document
 			return result;
 		}
 
-		/// <summary>Fills each node's vault paths (one per parent folder) and its local path.</summary>
+		/// <summary>Fills each node's vault paths (its parent folders, as the handlers read them) and its local path.</summary>
 		public void GetVirtualPaths(ArrayList nodes)
 		{
 			foreach (PluginOperationNode node in nodes)
 			{
 				node.VirtualPaths = new ArrayList();
 				foreach (Folder folder in node.FileVersion.File.ParentFolders)
-					node.VirtualPaths.Add(folder.FullName.TrimEnd('/') + "/" + node.FileVersion.Name);
+					node.VirtualPaths.Add(folder.FullName.TrimEnd('/'));
 				if (node.VirtualPaths.Count > 0)
 				{
 					node.VirtualPath = (string)node.VirtualPaths[0];
 					if (node.LocalPath == null)
-						node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath);
+						node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
 				}
 			}
 		}
@@ -446,11 +446,16 @@ namespace Connectivity.Explorer.Document
 	/// <summary>The plain file copy of a copy operation.</summary>
 	public static class CopyExtHandler
 	{
-		/// <summary>Copies the node's local file to its new name; a status only when the copy fails.</summary>
+		/// <summary>
+		/// Copies the node's local file to its new name (a node kept where it is, a referenced one,
+		/// has nothing to copy); a status only when the copy fails.
+		/// </summary>
 		public static PluginStatus CopyFile(PluginOperationNode node)
 		{
 			try
 			{
+				if (string.Equals(Path.GetFullPath(node.LocalPath), Path.GetFullPath(node.FullyQualifiedNewFile), StringComparison.OrdinalIgnoreCase))
+					return null;
 				Directory.CreateDirectory(node.NewFilePath);
 				System.IO.File.Copy(node.LocalPath, node.FullyQualifiedNewFile, true);
 				System.IO.File.SetAttributes(node.FullyQualifiedNewFile, FileAttributes.Normal);
@@ -489,8 +494,7 @@ namespace Connectivity.Explorer.Document
 			{
 				if (node.VirtualPath == null)
 					continue;
-				int slash = node.VirtualPath.LastIndexOf('/');
-				string folder = slash < 0 ? node.VirtualPath : node.VirtualPath.Substring(0, slash);
+				string folder = node.VirtualPath;
 				common = common == null ? folder : FolderUtils.FindCommonPath(common, folder);
 			}
 			if (common == null)

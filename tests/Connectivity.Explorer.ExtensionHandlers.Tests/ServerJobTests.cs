@@ -12,7 +12,8 @@ using Vault = Connectivity.Tests.Vault;
 
 // Handler jobs on drawings the server holds: a server of its own with a folder where Parent.dwg
 // references Child.dwg, the client signed in to it, the files downloaded to the working folder.
-public class ServerJobTests : IClassFixture<Vault>
+[Collection("Vault")]
+public class ServerJobTests
 {
 	private readonly Vault m_vault;
 

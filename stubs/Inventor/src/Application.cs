@@ -111,7 +111,7 @@ namespace Inventor
     {
         private static string s_fileLocationsFile = string.Empty;
 
-        /// <summary>The active project file; it must exist.</summary>
+        /// <summary>The active project file; it must exist (empty: none, the host's default).</summary>
         public string FileLocationsFile
         {
             get { return s_fileLocationsFile; }
@@ -119,9 +119,9 @@ namespace Inventor
             {
                 if (value == s_fileLocationsFile)
                     return; // the active project again (also none): nothing changes
-                if (string.IsNullOrEmpty(value) || !System.IO.File.Exists(value))
+                if (!string.IsNullOrEmpty(value) && !System.IO.File.Exists(value))
                     throw new ArgumentException("Project file not found: " + value);
-                s_fileLocationsFile = value;
+                s_fileLocationsFile = value ?? string.Empty;
             }
         }
     }

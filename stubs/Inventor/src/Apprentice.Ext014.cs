@@ -200,6 +200,26 @@ namespace Inventor
                 ComponentDefinition = new AssemblyComponentDefinition(Document.Names(root, "Member"), Document.DefaultMember(root), null) { m_memberElement = MemberElement(root) };
             XmlElement redirections = root["Redirections"];
             m_redirectionInfo = redirections == null ? string.Empty : redirections.InnerText;
+            ApplyRedirections();
+        }
+
+        /// <summary>
+        /// The references the redirection info moves (each Redirection's Index is the reference's
+        /// position, its NewLoc FullPath the reference's new file) are read from their new files.
+        /// </summary>
+        private void ApplyRedirections()
+        {
+            if (m_redirectionInfo.Length == 0)
+                return;
+            XmlDocument xml = new XmlDocument();
+            xml.LoadXml(m_redirectionInfo);
+            foreach (XmlElement e in xml.DocumentElement.SelectNodes("DocumentRedirections/Redirection|DatabaseRedirections/Redirection"))
+            {
+                int index;
+                XmlElement newLoc = e["NewLoc"];
+                if (int.TryParse(e.GetAttribute("Index"), out index) && newLoc != null && index >= 0 && index < File.ReferencedFileDescriptors.Count)
+                    File.ReferencedFileDescriptors.Item(index + 1).FullFileName = newLoc.GetAttribute("FullPath");
+            }
         }
 
         private static XmlElement MemberElement(XmlElement root)
@@ -273,10 +293,21 @@ namespace Inventor
 
         private string m_redirectionInfo = string.Empty;
 
+        /// <summary>Setting it writes it into the model file at once, where the next open reads the references through it.</summary>
         public string RedirectionInfo
         {
             get { CheckOpen(); return m_redirectionInfo; }
-            set { CheckOpen(); m_redirectionInfo = value ?? string.Empty; }
+            set
+            {
+                CheckOpen();
+                m_redirectionInfo = value ?? string.Empty;
+                XmlElement root = m_xml.DocumentElement;
+                XmlElement redirections = root["Redirections"];
+                if (redirections == null)
+                    redirections = (XmlElement)root.AppendChild(m_xml.CreateElement("Redirections"));
+                redirections.InnerText = m_redirectionInfo;
+                m_xml.Save(FullFileName);
+            }
         }
 
         /// <summary>
