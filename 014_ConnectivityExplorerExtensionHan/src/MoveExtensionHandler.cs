@@ -25,10 +25,29 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 			return true;
 		}
 
+		/// <summary>
+		/// The project file each moved file is read with (found from its folder up, as copy and
+		/// rename find it) joins the move, never checked out; with none the move is refused.
+		/// </summary>
 		public ArrayList GatherAdditionalDependencies(ArrayList moveDependencies, string targetFolder, out string restriction)
 		{
 			restriction = String.Empty;
-			return new ArrayList();
+			Hashtable projects = new Hashtable();
+			foreach (PluginOperationNode opNode in moveDependencies)
+			{
+				FileVersion projectFileVersion;
+				Folder projectFolder;
+				ProjectFileTools.FindProjectFileVersion(opNode.FileVersion, Connectivity.Explorer.Document.Folders.GetFolderByPath(opNode.VirtualPath), out projectFileVersion, out projectFolder);
+				if (projectFileVersion == null)
+				{
+					restriction = Utilities.ResourceUtil.GetString("noProjectFile");
+					return new ArrayList();
+				}
+				if (projects[projectFileVersion.MasterId] == null)
+					projects[projectFileVersion.MasterId] = new PluginOperationNode(projectFileVersion, projectFolder.FullName) { CheckoutAllowed = false };
+				opNode.ProjectFile = (PluginOperationNode)projects[projectFileVersion.MasterId];
+			}
+			return new ArrayList(projects.Values);
 		}
 
 		public bool GatherReferences(ArrayList filesList, IProgressNotifier progressNotifier, out ArrayList results)

@@ -149,7 +149,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 
                 System.IO.FileInfo fi = new System.IO.FileInfo(childOpNode.LocalPath);
                 // The new name keeps the same local folder. Only the short name changes.
-                string newPath = fi.DirectoryName + "\\" + newName;
+                string newPath = System.IO.Path.Combine(fi.DirectoryName, newName);
 
                 if (childOpNode.UpdatePartNumber)
                 {

@@ -37,7 +37,7 @@ public class InventorServerJobTests
 	}
 
 	/// <summary>Signs in, points the working folder at a new local folder and puts the designs in $/name.</summary>
-	private string Designs(string name)
+	private string Designs(string name, bool project = true)
 	{
 		ExplorerStart start = Handlers.Start();
 		Assert.True(start.SignIn(m_vault.Server.Host, m_vault.Server.SystemDatabase + "v", "Administrator", ""));
@@ -45,7 +45,9 @@ public class InventorServerJobTests
 		CurrentWorkingFolder.Instance.Root = local;
 		string dir = Path.Combine(local, name);
 		Folder folder = m_vault.NewFolder(name);
-		Add(folder, "Designs.ipj", "<Project />", FileClassification.None);
+		if (project)
+			Add(folder, "Designs.ipj", "<Project />", FileClassification.None);
+		Add(folder, "Bolt.ipt", "<Model />", FileClassification.None);
 		var pin = Add(folder, "Pin.ipt", "<Model />", FileClassification.None);
 		var plate = Add(folder, "Plate.ipt", "<Model />", FileClassification.None);
 		var frame = Add(folder, "Frame.iam", Model(Path.Combine(dir, "Pin.ipt"), Path.Combine(dir, "Plate.ipt")), FileClassification.None, pin, plate);
@@ -155,6 +157,131 @@ public class InventorServerJobTests
 			Assert.False(File.Exists(Path.Combine(target, "NewPlate.ipt")));
 			// The models copied from keep their references.
 			Assert.Equal(new[] { Path.Combine(dir, "Pin.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(dir, "Frame.iam")));
+
+			// The project file itself selected: the command is off and the copy refused.
+			FileVersion ipj = Latest("$/Copy/Designs.ipj");
+			ICopyExtensionHandler other = (ICopyExtensionHandler)Handlers.For("document.copy", ipj.Name)[0];
+			var state = new Connectivity.Explorer.Framework.ExplorerCommand.CommandState { Enabled = true };
+			other.OnUpdate(ipj, ref state);
+			Assert.False(state.Enabled);
+			Assert.Equal("A project file can't be copied.", other.GetCopyRestrictions(null, new PluginOperationNode(ipj, "$/Copy")));
+		});
+		Assert.Empty(messages);
+	}
+
+	[Fact]
+	public void Rename_a_part_and_repair_the_assembly_that_uses_it()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = Designs("Rename");
+			string dir = Path.Combine(local, "Rename");
+			FileVersion pin = Latest("$/Rename/Pin.ipt");
+			IRenameExtensionHandler handler = (IRenameExtensionHandler)Handlers.For("document.rename", pin.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.RenameExtensionHandler>(handler);
+
+			// The part, the assembly that uses it and the project file the assembly is read with.
+			ArrayList nodes = Download(handler.GetDependents(pin, false));
+			Assert.Equal(new[] { "Pin.ipt", "Frame.iam", "Designs.ipj" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
+			handler.AcquireRename(pin.File, "Bolt2.ipt", false, nodes);
+			ArrayList results;
+			Assert.False(handler.DoRename(new Progress(), out results));
+			Assert.All(results.Cast<RenameResult>(), r => Assert.True(r.Success, r.Message));
+			Assert.True(File.Exists(Path.Combine(dir, "Bolt2.ipt")));
+			Assert.Equal(new[] { Path.Combine(dir, "Bolt2.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(dir, "Frame.iam")));
+			Assert.False(handler.PostProcess(new Progress(), out results));
+
+			// A part whose assembly no project file governs: the rename is refused.
+			Designs("Loose", false);
+			FileVersion loose = Latest("$/Loose/Pin.ipt");
+			IRenameExtensionHandler again = (IRenameExtensionHandler)Handlers.For("document.rename", loose.Name)[0];
+			Assert.Equal("No project file was found for the file.", Assert.ThrowsAny<Exception>(() => again.GetDependents(loose, false)).Message);
+		});
+		Assert.Empty(messages);
+	}
+
+	[Fact]
+	public void Replace_a_part_of_an_assembly_with_another_part()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = Designs("Replace");
+			string dir = Path.Combine(local, "Replace");
+			FileVersion pin = Latest("$/Replace/Pin.ipt");
+			IReplaceExtensionHandler handler = (IReplaceExtensionHandler)Handlers.For("document.replace", pin.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.ReplaceExtensionHandler>(handler);
+
+			// The replaced part, the assembly using it, the assembly's other part and the project file.
+			ArrayList nodes = handler.GetDependents(pin);
+			PluginOperationNode replaced = (PluginOperationNode)nodes[0];
+			nodes.AddRange(handler.GetAdditionalDependents(replaced));
+			Download(nodes);
+			Assert.Equal(new[] { "Designs.ipj", "Frame.iam", "Pin.ipt", "Plate.ipt" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).Distinct().OrderBy(n => n).ToArray());
+			FileVersion bolt = Latest("$/Replace/Bolt.ipt");
+			Folder folder = Folders.GetFolderByPath("$/Replace");
+			Assert.Equal("", handler.ValidateReplaceFile(pin.File, nodes, bolt.File, folder));
+			bolt.DownloadFileVersion(dir, null);
+
+			// The command re-adds the assembly pointing at the replacement.
+			replaced.OperationType = PluginOperationNode.FileOperationType.UnchangedButReplacedDependent;
+			replaced.NewFileName = "Bolt.ipt";
+			Node(nodes, "Frame.iam").OperationType = PluginOperationNode.FileOperationType.AddNew;
+			ArrayList results = handler.UpdateReferences(nodes, new Progress());
+			Assert.Empty(results.Cast<PluginStatus>().Where(r => !r.Success));
+			Assert.Equal(new[] { Path.Combine(dir, "Bolt.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(dir, "Frame.iam")));
+
+			// A replacement from a folder outside the assembly's project is refused.
+			Assert.Equal("Frame.iam has no project folder in common with the other files.",
+				handler.ValidateReplaceFile(pin.File, new ArrayList { Node(nodes, "Frame.iam") }, bolt.File, Folders.GetRootFolder()));
+		});
+		Assert.Empty(messages);
+	}
+
+	[Fact]
+	public void Move_an_assembly_with_its_drawing_and_repair_the_drawings_reference()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = Designs("Move");
+			string dir = Path.Combine(local, "Move");
+			FileVersion frame = Latest("$/Move/Frame.iam");
+			IMoveExtensionHandler handler = (IMoveExtensionHandler)Handlers.For("document.move", frame.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.MoveExtensionHandler>(handler);
+
+			// The assembly and the drawing that shows it, as the move command gathers them, and the project file.
+			ArrayList children, parents;
+			ArrayList nodes = RenameExtHandler.GetDependentOperationNodes(frame, false, null, out children, out parents);
+			new GetFileVersionDependentsHelper().GetVirtualPaths(nodes);
+			string restriction;
+			nodes.AddRange(handler.GatherAdditionalDependencies(nodes, "$/Move/Sub", out restriction));
+			Assert.Equal("", restriction);
+			Download(nodes);
+			Assert.Equal(new[] { "Frame.iam", "Frame.idw", "Designs.ipj" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
+			Assert.True(handler.CanUpdateReferences(Node(nodes, "Frame.idw")));
+			string target = Path.Combine(dir, "Sub");
+			foreach (string name in new[] { "Frame.iam", "Frame.idw" })
+			{
+				Node(nodes, name).OperationType = PluginOperationNode.FileOperationType.MoveNew;
+				Node(nodes, name).NewFilePath = target;
+			}
+
+			ArrayList results;
+			Assert.False(handler.GatherReferences(nodes, new Progress(), out results));
+			Assert.Empty(results);
+			Directory.CreateDirectory(target);
+			foreach (string name in new[] { "Frame.iam", "Frame.idw" })
+				File.Move(Node(nodes, name).LocalPath, Node(nodes, name).FullyQualifiedNewFile);
+			Assert.False(handler.UpdateReferences(nodes, new Progress(), out results));
+			Assert.Empty(results.Cast<PluginStatus>().Where(r => !r.Success));
+			Assert.Equal(new[] { Path.Combine(target, "Frame.iam") }, References(Path.Combine(target, "Frame.idw")));
+			Assert.Equal(new[] { Path.Combine(dir, "Pin.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(target, "Frame.iam")));
+
+			// Models no project file governs: the move is refused.
+			Designs("LooseMove", false);
+			ArrayList loose = RenameExtHandler.GetDependentOperationNodes(Latest("$/LooseMove/Frame.iam"), false, null, out children, out parents);
+			new GetFileVersionDependentsHelper().GetVirtualPaths(loose);
+			Assert.Empty(handler.GatherAdditionalDependencies(loose, "$/LooseMove/Sub", out restriction));
+			Assert.Equal("No project file was found for the file.", restriction);
 		});
 		Assert.Empty(messages);
 	}
