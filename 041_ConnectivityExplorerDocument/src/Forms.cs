@@ -184,6 +184,8 @@ namespace Connectivity.Explorer.Document
 			m_files.Items.Clear();
 			foreach (EnhancedHierarchyItem item in m_model.CheckInList)
 				m_files.Items.Add(new Entry(item), m_model.SelectedFiles == null || m_model.SelectedFiles.Contains(item) || ContainsPath(m_model.SelectedFiles, item));
+			// Mono's list draws a refilled item's old check state until it is painted again.
+			m_files.Invalidate();
 			m_comment.Text = m_model.Comment;
 			m_keepCheckedOut.Checked = m_model.KeepCheckedOutState;
 			m_deleteLocal.Checked = m_model.DeleteLocalCopyState;
