@@ -8,9 +8,8 @@ namespace Connectivity.InventorAddin.EdmAddin
 {
 	internal class EdmAddInServer
 	{
-        // settings to enable/disable transcripts (off: the native transcript helper
-        // EdmTranscriptWrapper.dll is not available here)
-        public static readonly bool kSupportTranscripting = false;
+        // settings to enable/disable transcripts
+        public static readonly bool kSupportTranscripting = true;
         public static readonly Guid AddinGuid = new Guid("FFFFFFFF-87FB-40FB-BC8E-F397C40B59F1");
         public static readonly string kAddinGUID_RegFormat = AddinGuid.ToString("B").ToUpper();
         private static ResourceUtil m_resourceUtil = new ResourceUtil(System.Reflection.Assembly.GetExecutingAssembly());
@@ -127,8 +126,7 @@ namespace Connectivity.InventorAddin.EdmAddin
                 m_statusChangeDefiniton.CreateChangeDefinition(status_buttonInternalName, status_buttonDisplayName);
 
                 //Necessary only for transcript support
-                if (kSupportTranscripting)
-                    CreateChangeProcessorWrapper();
+                CreateChangeProcessorWrapper();
             }
             catch (System.Exception)
             {
@@ -217,8 +215,7 @@ namespace Connectivity.InventorAddin.EdmAddin
             m_environmentsFileMenu = null;
             m_dmserverPopUpCmdBar = null;
 
-            if (kSupportTranscripting)
-                DeleteChangeProcessorWrapper();
+            DeleteChangeProcessorWrapper();
 
 			//Release references
             if (System.Runtime.InteropServices.Marshal.IsComObject(m_InventorApplication))

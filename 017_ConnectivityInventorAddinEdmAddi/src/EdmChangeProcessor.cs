@@ -23,6 +23,7 @@ namespace Connectivity.InventorAddin.EdmAddin
         protected Inventor.ChangeProcessor m_changeProcessor;
         protected EdmChangeDefinition m_parentChangeDef;
         protected EdmChangeRequest m_parentChangeRequest;
+        private Delegate[] m_callBacks;
 
 
         public Inventor.Application InventorApplication
@@ -95,6 +96,7 @@ namespace Connectivity.InventorAddin.EdmAddin
             ChangeProcessorOnWriteToScript del3 = new ChangeProcessorOnWriteToScript(OnWrite);
             ChangeProcessorOnTerminate del4 = new ChangeProcessorOnTerminate(OnTerminate);
 
+            m_callBacks = new Delegate[] { del1, del2, del3, del4 }; // native code keeps them: they must live as long
             TranscriptCallBacks(m_changeProcessor, del1, del2, del3, del4 );
         }
 
@@ -146,10 +148,13 @@ namespace Connectivity.InventorAddin.EdmAddin
         /// </summary>
         protected void OnTerminate()
         {
-            m_parentChangeRequest.Terminate();
-			if(m_parentChangeRequest.IsTranscriptReplay == true)
+            // Terminate detaches this processor, which clears both parents: read them first.
+            EdmChangeRequest request = m_parentChangeRequest;
+            EdmChangeDefinition definition = m_parentChangeDef;
+            request.Terminate();
+			if(request.IsTranscriptReplay == true)
 			{
-				m_parentChangeDef.TerminateReplay();
+				definition.TerminateReplay();
 			}
 		}
 

@@ -6,7 +6,7 @@ using Xunit;
 
 // 017 and the example second add-in in the host program (InventorHost.exe) as a user runs it with
 // piped commands, against a server of its own with a vault: Log In (a wrong password first), Status,
-// Log Out.
+// Log Out; a recorded log in replayed.
 public class HostSignInTests
 {
     private static string RunHost(string input)
@@ -59,6 +59,35 @@ public class HostSignInTests
             int signedOut = output.IndexOf("client add-in: signed out");
             Assert.True(signedOut > output.IndexOf("dialog: Status"), output);
             Assert.Contains("You are signed out of vault \"" + vault + "\" on server \"" + server.Host + "\" as \"Administrator\".", output.Substring(signedOut));
+        }
+    }
+
+    [Fact]
+    public void ARecordedLogInReplayedSignsInAgain()
+    {
+        using (ClientServer server = new ClientServer())
+        {
+            string vault = server.CreateVault("r");
+            string transcript = Path.GetTempFileName();
+            try
+            {
+                string login = "m_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=;OK\n";
+                string output = RunHost("record " + transcript + "\npress Log In\n" + login + "stop\npress Log Out\nClose\n" +
+                    "replay " + transcript + "\npress Status\nOK\nquit\n");
+
+                // What the log in wrote to the transcript (its login; this password is empty) is what the replay signs in with.
+                Assert.Contains("<UserName>Administrator</UserName><Password></Password><Server>" + server.Host + "</Server><Vault>" + vault + "</Vault>", File.ReadAllText(transcript));
+                int replayed = output.IndexOf("replayed 1 change(s)");
+                Assert.True(replayed > output.IndexOf("client add-in: signed out"), output);
+                Assert.True(output.LastIndexOf("client add-in: signed in, user id 2 on " + server.Host, replayed) > output.IndexOf("client add-in: signed out"), output);
+                string status = output.Substring(replayed);
+                Assert.Contains("vaultNameLabel = " + vault, status);
+                Assert.Contains("userLogonNameLabel = Administrator", status);
+            }
+            finally
+            {
+                File.Delete(transcript);
+            }
         }
     }
 }

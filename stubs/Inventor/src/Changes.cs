@@ -1,6 +1,7 @@
 // Stands in for the 3D CAD host's change manager: change definitions by client id, replay events, processors.
 using System;
 using System.Collections.Generic;
+using System.Runtime.InteropServices;
 
 namespace Inventor
 {
@@ -22,7 +23,7 @@ namespace Inventor
             ChangeDefinitions defs;
             if (!m_byClient.TryGetValue(ClientId, out defs))
             {
-                defs = new ChangeDefinitions();
+                defs = new ChangeDefinitions(ClientId);
                 m_byClient.Add(ClientId, defs);
             }
             return defs;
@@ -45,12 +46,19 @@ namespace Inventor
     {
         private readonly List<ChangeDefinition> m_list = new List<ChangeDefinition>();
 
+        internal ChangeDefinitions(string clientId)
+        {
+            ClientId = clientId;
+        }
+
+        public string ClientId { get; private set; }
+
         /// <summary>Throws when the internal name is taken.</summary>
         public ChangeDefinition Add(string InternalName, string DisplayName)
         {
             if (m_list.Exists(d => d.InternalName == InternalName))
                 throw new ArgumentException("A change definition named " + InternalName + " exists already.");
-            ChangeDefinition def = new ChangeDefinition(InternalName, DisplayName);
+            ChangeDefinition def = new ChangeDefinition(this, InternalName, DisplayName);
             m_list.Add(def);
             return def;
         }
@@ -75,12 +83,14 @@ namespace Inventor
 
     public partial class ChangeDefinition : ChangeDefinitionSink_Event
     {
-        internal ChangeDefinition(string internalName, string displayName)
+        internal ChangeDefinition(ChangeDefinitions parent, string internalName, string displayName)
         {
+            ClientId = parent.ClientId;
             InternalName = internalName;
             DisplayName = displayName;
         }
 
+        public string ClientId { get; private set; }
         public string InternalName { get; private set; }
         public string DisplayName { get; private set; }
 
@@ -104,14 +114,34 @@ namespace Inventor
 
     public partial class ChangeProcessor
     {
+        private static readonly Dictionary<int, ChangeProcessor> s_byId = new Dictionary<int, ChangeProcessor>();
+        private static int s_lastId;
+
         internal ChangeProcessor(ChangeDefinition definition)
         {
             Definition = definition;
             Transact = true;
+            lock (s_byId)
+            {
+                Id = ++s_lastId;
+                s_byId.Add(Id, this);
+            }
         }
 
+        /// <summary>What native code knows the processor by.</summary>
+        public int Id { get; private set; }
         public ChangeDefinition Definition { get; private set; }
         public bool Transact { get; set; }
+
+        /// <summary>The processor with that id, or null.</summary>
+        public static ChangeProcessor FromId(int id)
+        {
+            lock (s_byId)
+            {
+                ChangeProcessor processor;
+                return s_byId.TryGetValue(id, out processor) ? processor : null;
+            }
+        }
 
         public static implicit operator ChangeProcessorObject(ChangeProcessor processor)
         {
@@ -119,14 +149,20 @@ namespace Inventor
         }
     }
 
-    /// <summary>The processor as handed to native code.</summary>
+    /// <summary>The processor as handed to native code: a struct holding its id.</summary>
+    [StructLayout(LayoutKind.Sequential)]
     public partial class ChangeProcessorObject
     {
+        private int m_id;
+
         internal ChangeProcessorObject(ChangeProcessor processor)
         {
-            Processor = processor;
+            m_id = processor.Id;
         }
 
-        public ChangeProcessor Processor { get; private set; }
+        public ChangeProcessor Processor
+        {
+            get { return ChangeProcessor.FromId(m_id); }
+        }
     }
 }

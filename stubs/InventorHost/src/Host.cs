@@ -1,5 +1,5 @@
 // Stands in for the 3D CAD host program: loads add-in assemblies, activates their ApplicationAddInServer classes
-// and runs console commands (press a button by name, replay a change, open a document, list the menus).
+// and runs console commands (press a button by name, record and replay a transcript, open a document, list the menus).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -12,10 +12,12 @@ namespace InventorHost
         private readonly Inventor.Application m_application = new Inventor.Application();
         private readonly List<Inventor.ApplicationAddInServer> m_addIns = new List<Inventor.ApplicationAddInServer>();
         private readonly TextWriter m_out;
+        private readonly Transcript m_transcript;
 
         public Host(TextWriter output)
         {
             m_out = output;
+            m_transcript = new Transcript(m_application, output);
         }
 
         public Inventor.Application Application
@@ -48,6 +50,7 @@ namespace InventorHost
         /// <summary>Deactivates the add-ins, last first.</summary>
         public void Unload()
         {
+            m_transcript.Stop();
             for (int i = m_addIns.Count - 1; i >= 0; i--)
                 m_addIns[i].Deactivate();
             m_addIns.Clear();
@@ -85,6 +88,21 @@ namespace InventorHost
                         else if (!button.Execute())
                             m_out.WriteLine(button.DisplayName + " is disabled");
                         break;
+                    case "record":
+                        m_transcript.Stop();
+                        m_transcript.Record(arg);
+                        break;
+                    case "stop":
+                        if (!m_transcript.Recording)
+                            m_out.WriteLine("not recording");
+                        m_transcript.Stop();
+                        break;
+                    case "replay":
+                        if (m_transcript.Recording)
+                            m_out.WriteLine("stop recording first");
+                        else
+                            m_out.WriteLine("replayed " + m_transcript.Replay(arg) + " change(s)");
+                        break;
                     case "open":
                         Inventor.Document doc = m_application.Documents.Open(arg, true);
                         m_out.WriteLine("opened " + doc.DisplayName + " (" + doc.DocumentType + ")");
@@ -96,7 +114,7 @@ namespace InventorHost
                             m_application.ActiveDocument.Close(true);
                         break;
                     default:
-                        m_out.WriteLine("commands: load <dll> | buttons | menu [bar] | press <name> | open <file> | close | quit");
+                        m_out.WriteLine("commands: load <dll> | buttons | menu [bar] | press <name> | record <file> | stop | replay <file> | open <file> | close | quit");
                         break;
                 }
             }
