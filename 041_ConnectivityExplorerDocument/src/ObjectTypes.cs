@@ -109,6 +109,7 @@ namespace Connectivity.Explorer.Document
 		{
 			m_menu.Add("Check Out", new FileCheckOutCommand());
 			m_menu.Add("Check In...", new FileCheckInCommand());
+			m_menu.Add("Copy...", new FileCopyCommand());
 		}
 
 		public override ISearchProvider SearchProvider { get { return null; } }

@@ -285,4 +285,44 @@ public class InventorServerJobTests
 		});
 		Assert.Empty(messages);
 	}
+
+	[Fact]
+	public void The_files_Copy_command_copies_an_assembly_through_its_handler_and_adds_the_copy_to_the_folder()
+	{
+		Func<string, string> choose = FileCopyCommand.ChooseName;
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = Designs("CopyMenu");
+			Connectivity.Explorer.Framework.ExplorerForm form = Handlers.Start().CreateMainWindow();
+			form.Show();
+			try
+			{
+				form.NavigationControl.Tree.SelectedNode = form.NavigationControl.Tree.Nodes[0].Nodes.Cast<System.Windows.Forms.TreeNode>().Single(n => n.Text == "CopyMenu");
+				FolderViewControl files = (FolderViewControl)((Connectivity.Explorer.Framework.MultiViewControl)form.ViewControl).GetActiveControl();
+				Func<System.Windows.Forms.ToolStripMenuItem> copy = () => form.ActionsMenu.DropDownItems.OfType<System.Windows.Forms.ToolStripMenuItem>().Single(i => i.Text == "Copy...");
+
+				// The project file: its handler turns the command off.
+				Assert.True(files.SelectFile("Designs.ipj"));
+				Assert.False(copy().Enabled);
+				Assert.True(files.SelectFile("Frame.iam"));
+				Assert.True(copy().Enabled);
+				FileCopyCommand.ChooseName = name => "Frame2.iam";
+				copy().PerformClick();
+
+				// The copy beside the assembly, referencing its parts, is in the folder with those references.
+				string dir = Path.Combine(local, "CopyMenu");
+				Assert.Equal(new[] { Path.Combine(dir, "Pin.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(dir, "Frame2.iam")));
+				FileVersion added = Latest("$/CopyMenu/Frame2.iam");
+				Assert.Equal(new[] { "Pin.ipt", "Plate.ipt" }, added.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().Select(d => d.Child.Name).OrderBy(n => n).ToArray());
+				Assert.True(files.SelectFile("Frame2.iam"));
+			}
+			finally
+			{
+				form.Close();
+				form.Dispose();
+			}
+		});
+		FileCopyCommand.ChooseName = choose;
+		Assert.Empty(messages);
+	}
 }

@@ -1,0 +1,118 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Windows.Forms;
+using Connectivity.Common;
+using Connectivity.Explorer.Framework;
+using Connectivity.Services.Document;
+using File = Connectivity.Services.Document.File;
+
+namespace Connectivity.Explorer.Document
+{
+	/// <summary>
+	/// File command: copies the selected file under a new name in its folder through its file
+	/// type's copy handler ("document.copy"), which sets the command's state, gathers the files it
+	/// references (they stay referenced), copies and repairs; the copy is then added to the folder
+	/// with the references of the file copied.
+	/// </summary>
+	public class FileCopyCommand : ExplorerCommand
+	{
+		/// <summary>Asks for the copy's name (replaced by tests); null cancels.</summary>
+		public static Func<string, string> ChooseName = delegate(string name)
+		{
+			using (Form form = new Form())
+			{
+				TextBox box = new TextBox { Text = "Copy of " + name, Dock = DockStyle.Top };
+				Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
+				form.Text = "Copy " + name;
+				form.ClientSize = new System.Drawing.Size(320, 60);
+				form.Controls.Add(box);
+				form.Controls.Add(ok);
+				form.AcceptButton = ok;
+				return form.ShowDialog() == DialogResult.OK ? box.Text : null;
+			}
+		};
+
+		private class Progress : IProgressNotifier
+		{
+			public string LabelText { set { } }
+			public int NumFiles { set { } }
+			public void IncrementProgress() { }
+			public bool DialogCancelled { get { return false; } }
+		}
+
+		private static FileVersion Selected(ExplorerCommandContext context, out ICopyExtensionHandler handler)
+		{
+			handler = null;
+			ArrayList versions = FileGetDependencies.SelectedFileVersions(context.CurrentSelectionSet);
+			if (versions.Count != 1)
+				return null;
+			FileVersion fileVersion = (FileVersion)versions[0];
+			handler = FileTypeHandlers.Get<ICopyExtensionHandler>("document.copy", fileVersion.Name);
+			return fileVersion;
+		}
+
+		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		{
+			ICopyExtensionHandler handler;
+			FileVersion fileVersion = Selected(context, out handler);
+			commandState.Visible = true;
+			commandState.Enabled = handler != null;
+			if (handler != null)
+				handler.OnUpdate(fileVersion, ref commandState);
+		}
+
+		public override void OnExecute(ExplorerCommandContext context)
+		{
+			ICopyExtensionHandler handler;
+			FileVersion fileVersion = Selected(context, out handler);
+			if (handler == null)
+				return;
+			handler.OnExecute();
+			ArrayList nodes = handler.GetDependents(fileVersion, FileVersion.DependencyRelationEnum.Children, false);
+			foreach (PluginOperationNode node in nodes)
+			{
+				// A project file's node names its folder.
+				if (node.LocalPath == null)
+					node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
+				Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
+				if (!System.IO.File.Exists(node.LocalPath))
+					node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), node.FileVersion.Name, VaultUtils.CommandMultiSiteSyncProvider);
+			}
+			PluginOperationNode root = (PluginOperationNode)nodes[0];
+			string restriction = handler.GetCopyRestrictions(root.LocalPath, root);
+			if (!string.IsNullOrEmpty(restriction))
+			{
+				CommonMessageBox.Show(restriction, "Copy");
+				return;
+			}
+			string newName = ChooseName(fileVersion.Name);
+			if (string.IsNullOrEmpty(newName))
+				return;
+			root.NewFileName = newName;
+			ArrayList results;
+			ArrayList failures = new ArrayList();
+			handler.DoCopy(nodes, new Progress(), out results);
+			failures.AddRange(results);
+			handler.PostCopy(out results);
+			failures.AddRange(results);
+			foreach (object result in failures)
+			{
+				PluginStatus status = result as PluginStatus;
+				if (status != null && !status.Success)
+				{
+					CommonMessageBox.Show(status.ToString(), "Copy");
+					return;
+				}
+			}
+			ArrayList references = new ArrayList();
+			foreach (PluginVersionDependency dependency in root.ChildDependencies)
+				references.Add(dependency.OperationNode.FileVersion.Id);
+			long[] dependFileIds = references.Count == 0 ? null : (long[])references.ToArray(typeof(long));
+			Folder folder = Folders.GetFolderByPath(root.VirtualPath);
+			Folders.AddFile(folder, root.FullyQualifiedNewFile, "Copy of " + fileVersion.Name, dependFileIds,
+				dependFileIds == null ? null : new string[dependFileIds.Length], null, null, null, fileVersion.FileClass, false);
+			FileGetDependencies.Publish(context, null);
+		}
+	}
+}
