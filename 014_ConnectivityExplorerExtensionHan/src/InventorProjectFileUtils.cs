@@ -426,8 +426,8 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                     // The Content Center components are stored in a different place so we don't need to do a relative to absolute path conversion
                     string path = GetPathRelativeToProjectFile(libPaths[i], "/");
 
-                    // Convert to VB style / path
-                    path = path.Replace("/", "\\");
+                    // Convert to the platform's path separator
+                    path = path.Replace('/', System.IO.Path.DirectorySeparatorChar);
 
                     // Set the new content center path
                     fileLocations.ContentCenterPath = path;

@@ -191,7 +191,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 			try
 			{
 				string localPath = ehi.LocalPath;
-        		ehi.FileVersion.DownloadFileVersion( localPath, VaultUtils.CommandMultiSiteSyncProvider );
+        		ehi.FileVersion.DownloadFileVersion( System.IO.Path.GetDirectoryName(localPath), System.IO.Path.GetFileName(localPath), VaultUtils.CommandMultiSiteSyncProvider );
 
 				FileInfo info = new FileInfo( ehi.LocalPath );
 				if ( info.Exists )

@@ -325,4 +325,27 @@ public class InventorServerJobTests
 		FileCopyCommand.ChooseName = choose;
 		Assert.Empty(messages);
 	}
+
+	[Fact]
+	public void View_downloads_an_assembly_with_its_parts_and_hands_it_to_the_viewer_launcher()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			Designs("View");
+			FileVersion frame = Latest("$/View/Frame.iam");
+			IViewExtensionHandler handler = (IViewExtensionHandler)Handlers.For("document.view", frame.Name)[0];
+			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.ViewExtensionHandler>(handler);
+			IViewLauncherExtensionHandler launcher = (IViewLauncherExtensionHandler)Handlers.For("document.viewlauncher", "a.txt")[0];
+			string dir = ViewUtils.GetViewerTempDir(frame);
+			if (Directory.Exists(dir))
+				Directory.Delete(dir, true);
+			handler.View(frame, launcher);
+			string[] files = Directory.GetFiles(dir, "*", SearchOption.AllDirectories).Select(Path.GetFileName).ToArray();
+			Assert.Equal(new[] { "Frame.iam", "Pin.ipt", "Plate.ipt" }, files.Where(n => n.EndsWith(".iam") || n.EndsWith(".ipt")).OrderBy(n => n).ToArray());
+			// The launcher was handed the project file with the assembly: its settings for the viewer.
+			Assert.Contains("Designs.ipj.ini", files);
+		});
+		// No viewer is installed here: the launcher of 013 takes its not-installed path.
+		Assert.Equal(new[] { "The viewer is not installed on this computer." }, messages);
+	}
 }
