@@ -134,7 +134,7 @@ namespace Connectivity.Explorer.Component
                 // directory is kept.
                 CompUtilities.CheckingReportFileName(ref fileName);
 
-                fileNameWithPath = directory + "\\" + fileName;
+                fileNameWithPath = Path.Combine(directory, fileName);
 
                 if (fileNameWithPath != null)
                 {

@@ -66,6 +66,8 @@ namespace Connectivity.Explorer.Component
 			get
 			{
 				ArrayList arrayList = new ArrayList();
+				arrayList.Add(new Admin.CompPropertiesControl());
+				arrayList.Add(new Admin.TemplatesControl());
 
 				return arrayList;
 			}

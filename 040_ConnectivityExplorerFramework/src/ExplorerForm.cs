@@ -277,7 +277,10 @@ namespace Connectivity.Explorer.Framework
 			file.DropDownItems.Add("E&xit", null, delegate { Close(); });
 			ToolStripMenuItem view = new ToolStripMenuItem("&View");
 			view.DropDownItems.Add("&Refresh", null, delegate { RefreshContents(); });
-			m_menu.Items.AddRange(new ToolStripItem[] { file, m_actions, view });
+			ToolStripMenuItem tools = new ToolStripMenuItem("&Tools");
+			m_administration = (ToolStripMenuItem)tools.DropDownItems.Add("&Administration...", null, delegate { ShowAdministration(); });
+			tools.DropDownOpening += delegate { m_administration.Enabled = AdministrationTabs.Count > 0; };
+			m_menu.Items.AddRange(new ToolStripItem[] { file, m_actions, view, tools });
 			Controls.Add(m_split);
 			Controls.Add(m_statusBar);
 			Controls.Add(m_menu);
@@ -304,6 +307,46 @@ namespace Connectivity.Explorer.Framework
 		public ToolStripMenuItem ActionsMenu
 		{
 			get { return m_actions; }
+		}
+
+		private readonly ToolStripMenuItem m_administration;
+
+		/// <summary>The app plug-ins' administration pages (controls; their Text names the tab).</summary>
+		public readonly ArrayList AdministrationTabs = new ArrayList();
+
+		public ToolStripMenuItem AdministrationMenu
+		{
+			get { return m_administration; }
+		}
+
+		/// <summary>The administration dialog: one tab per page of the plug-ins.</summary>
+		public void ShowAdministration()
+		{
+			using (ExplorerDialog dialog = new ExplorerDialog())
+			{
+				dialog.Text = "Administration";
+				dialog.ClientSize = new Size(480, 360);
+				TabControl tabs = new TabControl();
+				tabs.Dock = DockStyle.Fill;
+				foreach (Control page in AdministrationTabs)
+				{
+					TabPage tab = new TabPage(page.Text.Length > 0 ? page.Text : page.GetType().Name);
+					page.Dock = DockStyle.Fill;
+					tab.Controls.Add(page);
+					tabs.TabPages.Add(tab);
+				}
+				Button close = new Button();
+				close.Text = "Close";
+				close.Dock = DockStyle.Bottom;
+				close.DialogResult = DialogResult.Cancel;
+				dialog.CancelButton = close;
+				dialog.Controls.Add(tabs);
+				dialog.Controls.Add(close);
+				dialog.ShowDialog(this);
+				// The pages outlive the dialog: the next one shows them again.
+				foreach (TabPage tab in tabs.TabPages)
+					tab.Controls.Clear();
+			}
 		}
 
 		/// <summary>The selection the commands work on: the view's, else the navigation's.</summary>

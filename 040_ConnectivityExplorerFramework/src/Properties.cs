@@ -18,7 +18,8 @@ namespace Connectivity.Explorer.Framework
 			Server,
 			Document,
 			UserProperty,
-			ComputedPropertyFromRead,
+			// Computed by the client from what it read (011 gives such definitions the Server branch of its value lookup).
+			ComputedPropertyFromRead = Server,
 			VDF,
 			Add
 		}

@@ -28,6 +28,7 @@ namespace Connectivity.Explorer
 
 		private readonly List<IVaultApplicationBasePlugin> m_plugins = new List<IVaultApplicationBasePlugin>();
 		private readonly List<IExtHandler> m_handlers = new List<IExtHandler>();
+		private readonly ArrayList m_administration = new ArrayList();
 
 		public IList<IVaultApplicationBasePlugin> Plugins
 		{
@@ -79,6 +80,7 @@ namespace Connectivity.Explorer
 					types.Add(objectType);
 				ArrayList navigation = plugin.NavigationItems;
 				ArrayList administration = plugin.AdministrationTabs;
+				m_administration.AddRange(administration);
 			}
 
 			ExtHandlerManager manager = ExplorerApp.Instance.ExtHandlerManager;
@@ -125,6 +127,7 @@ namespace Connectivity.Explorer
 		public ExplorerForm CreateMainWindow()
 		{
 			Form = new ExplorerForm();
+			Form.AdministrationTabs.AddRange(m_administration);
 			ExplorerApp.Application.ExplorerForm = Form;
 			VaultConnection connection = VaultExplorerAppBase.Instance.VaultManager.Connection;
 			string vault = connection.LoginPreferences.CurrentLogin.VaultName;

@@ -6,6 +6,8 @@ using System.IO;
 using System.Text;
 using Connectivity.Proxies.Utils;
 using Connectivity.Services.Document;
+using Connectivity.Services.Component;
+using CompBOMViewOptions = Connectivity.Proxies.Component.ComponentServiceProxy.CompBOMViewOptions;
 using File = Connectivity.Services.Document.File;
 
 namespace Connectivity.Services.Reporting
@@ -77,10 +79,11 @@ namespace Connectivity.Services.Reporting
 			}
 		}
 
+		/// <summary>The template folder; fault 1000 while none is set (as the client checks for).</summary>
 		public Folder GetReportTemplateFolder()
 		{
 			if (!System.IO.File.Exists(SettingsFile))
-				return null;
+				throw new System.Web.Services.Protocols.SoapException("1000", System.Web.Services.Protocols.SoapException.ServerFaultCode);
 			long id = long.Parse(System.IO.File.ReadAllText(SettingsFile).Trim());
 			return Documents.FolderServices.GetFolder(id);
 		}
@@ -93,8 +96,6 @@ namespace Connectivity.Services.Reporting
 		public File[] GetTemplateFiles()
 		{
 			Folder folder = GetReportTemplateFolder();
-			if (folder == null)
-				return new File[0];
 			ArrayList files = Documents.FolderServices.GetFiles(folder, File.Attributes.None);
 			return (File[])files.ToArray(typeof(File));
 		}
@@ -128,7 +129,7 @@ namespace Connectivity.Services.Reporting
 		private string[] ReadTemplate(long templateFileId)
 		{
 			Service<Purge.Restriction> documents = Documents;
-			File file = documents.FileServices.GetFileByMasterId(templateFileId) ?? documents.FileServices.GetFileByVersionId(templateFileId);
+			File file = documents.FileServices.GetFileByVersionId(templateFileId);
 			string dir = Path.Combine(Path.GetTempPath(), "ReportTemplates");
 			Directory.CreateDirectory(dir);
 			file.FileVersion.DownloadFileVersion(dir, null);
@@ -153,8 +154,76 @@ namespace Connectivity.Services.Reporting
 			foreach (ReportTemplateProperty property in template.DetailProperties)
 				columns.Add(property.Name);
 			text.AppendLine(string.Join("\t", columns.ToArray()));
+			foreach (string[] row in Rows(componentId, columns, sortColumn, ascending, conditions))
+				text.AppendLine(string.Join("\t", row));
 			Directory.CreateDirectory(downloadPath);
 			System.IO.File.WriteAllText(Path.Combine(downloadPath, fileName), text.ToString());
+		}
+
+		/// <summary>
+		/// One row per component of the component's structure (itself first, then its children on
+		/// all levels): a column named Name or Quantity takes the component's name or usage, another
+		/// the value of the component property of that display name. A filter keeps the rows whose
+		/// value of its property (any column when none) holds its text.
+		/// </summary>
+		private List<string[]> Rows(long componentId, List<string> columns, string sortColumn, bool ascending, File.SearchCondition[] conditions)
+		{
+			Components components = new Connectivity.Services.Component.Service(m_securityContext).ComponentServices;
+			List<Component.Component> all = new List<Component.Component>();
+			foreach (Component.Component root in components.GetComponentBOMByComponentIds(new long[] { componentId }, CompBOMViewOptions.kInclAllChildren))
+				Walk(root, all);
+			Dictionary<string, long> defIds = new Dictionary<string, long>();
+			Dictionary<long, string> defNames = new Dictionary<long, string>();
+			// One definition per display name: the first (the component's own come first).
+			foreach (Component.Component.Property.Definition def in components.GetAllComponentPropertyDefinitions())
+			{
+				if (defIds.ContainsKey(def.DisplayName))
+					continue;
+				defIds[def.DisplayName] = def.Id;
+				defNames[def.Id] = def.DisplayName;
+			}
+			long[] ids = all.ConvertAll(c => c.Id).ToArray();
+			Dictionary<long, Dictionary<string, string>> values = new Dictionary<long, Dictionary<string, string>>();
+			foreach (Component.Component c in all)
+			{
+				values[c.Id] = new Dictionary<string, string>();
+				values[c.Id]["Name"] = c.Name;
+				values[c.Id]["Quantity"] = c.UsageCount.ToString();
+			}
+			if (ids.Length > 0)
+				foreach (Component.Component.Property.Item item in components.GetComponentProperties(ids, new List<long>(defIds.Values).ToArray()))
+					if (values.ContainsKey(item.ComponentId) && defNames.ContainsKey(item.PropertyDefinitionId) && !values[item.ComponentId].ContainsKey(defNames[item.PropertyDefinitionId]))
+						values[item.ComponentId][defNames[item.PropertyDefinitionId]] = Convert.ToString(item.Value);
+			List<string[]> rows = new List<string[]>();
+			foreach (Component.Component c in all)
+			{
+				bool keep = true;
+				foreach (File.SearchCondition condition in conditions ?? new File.SearchCondition[0])
+				{
+					string text = condition.SearchText ?? string.Empty;
+					string name;
+					IEnumerable<string> held = defNames.TryGetValue(condition.PropertyDefinitionID, out name) ? new[] { values[c.Id].ContainsKey(name) ? values[c.Id][name] : null } : (IEnumerable<string>)values[c.Id].Values;
+					bool found = false;
+					foreach (string value in held)
+						found |= value != null && value.IndexOf(text, StringComparison.OrdinalIgnoreCase) >= 0;
+					keep &= found;
+				}
+				if (keep)
+					rows.Add(columns.ConvertAll(column => values[c.Id].ContainsKey(column) ? values[c.Id][column] : string.Empty).ToArray());
+			}
+			int sort = columns.IndexOf(sortColumn ?? string.Empty);
+			if (sort >= 0)
+			{
+				rows.Sort((a, b) => string.Compare(a[sort], b[sort], StringComparison.OrdinalIgnoreCase) * (ascending ? 1 : -1));
+			}
+			return rows;
+		}
+
+		private static void Walk(Component.Component component, List<Component.Component> all)
+		{
+			all.Add(component);
+			foreach (Component.Component child in component.Children)
+				Walk(child, all);
 		}
 	}
 }

@@ -67,8 +67,55 @@ namespace DevExpress.XtraGrid
 			get { return m_dataSource; }
 			set
 			{
+				IBindingList old = List(m_dataSource) as IBindingList;
+				if (old != null)
+					old.ListChanged -= OnListChanged;
 				m_dataSource = value;
+				// A bound table (a DataTable's view) shows its changes as they come.
+				IBindingList list = List(value) as IBindingList;
+				if (list != null)
+					list.ListChanged += OnListChanged;
 				RefreshData();
+			}
+		}
+
+		private static IList List(object source)
+		{
+			IList items = source as IList;
+			if (items == null && source is IListSource)
+				items = ((IListSource)source).GetList();
+			return items;
+		}
+
+		private bool m_writing;
+
+		private void OnListChanged(object sender, ListChangedEventArgs e)
+		{
+			if (!m_writing)
+				RefreshData();
+		}
+
+		/// <summary>An edited cell of an editable list (a table) goes back into its item.</summary>
+		protected override void OnCellValueChanged(DataGridViewCellEventArgs e)
+		{
+			base.OnCellValueChanged(e);
+			object item = GetRowItem(e.RowIndex);
+			GridColumn column = e.ColumnIndex < 0 ? null : Columns[e.ColumnIndex].Tag as GridColumn;
+			if (m_updateCount > 0 || m_writing || item == null || column == null || ReadOnly)
+				return;
+			PropertyDescriptor property = TypeDescriptor.GetProperties(item).Find(column.FieldName, false);
+			if (property == null || property.IsReadOnly)
+				return;
+			m_writing = true;
+			try
+			{
+				property.SetValue(item, Convert.ChangeType(Rows[e.RowIndex].Cells[e.ColumnIndex].Value, property.PropertyType));
+				if (item is IEditableObject)
+					((IEditableObject)item).EndEdit();
+			}
+			finally
+			{
+				m_writing = false;
 			}
 		}
 
@@ -102,16 +149,16 @@ namespace DevExpress.XtraGrid
 			if (view == null)
 				return;
 
-			IList items = m_dataSource as IList;
-			if (items == null && m_dataSource is IListSource)
-				items = ((IListSource)m_dataSource).GetList();
-			if (view.Columns.Count == 0 && items != null && items.Count > 0)
+			IList items = List(m_dataSource);
+			// A table has its columns before it has rows.
+			if (view.Columns.Count == 0 && items != null && (items.Count > 0 || items is ITypedList))
 			{
 				List<GridColumn> generated = new List<GridColumn>();
-				foreach (PropertyDescriptor property in TypeDescriptor.GetProperties(items[0]))
+				foreach (PropertyDescriptor property in items is ITypedList ? ((ITypedList)items).GetItemProperties(null) : TypeDescriptor.GetProperties(items[0]))
 				{
 					GridColumn column = new GridColumn();
 					column.FieldName = property.Name;
+					column.Caption = property.DisplayName;
 					column.Name = "col" + property.Name;
 					column.VisibleIndex = generated.Count;
 					generated.Add(column);
@@ -142,7 +189,10 @@ namespace DevExpress.XtraGrid
 			}
 			if (items == null)
 				return;
+			IBindingList bound = items as IBindingList;
+			ReadOnly = bound == null || !bound.AllowEdit;
 
+			m_updateCount++;
 			foreach (object item in items)
 				m_rowItems.Add(item);
 			if (sortColumn != null)
@@ -162,6 +212,7 @@ namespace DevExpress.XtraGrid
 					cells[i] = Text(item, visible[i]);
 				Rows.Add(cells);
 			}
+			m_updateCount--;
 			MultiSelect = view.OptionsSelection.MultiSelect;
 			ClearSelection();
 		}

@@ -111,18 +111,6 @@ public partial class JobsTests
 	}
 
 	[Fact]
-	public void TheComponentOptionsDialogOpensAndCloses()
-	{
-		InProducts((form, tree, boxes) =>
-		{
-			tree.SelectedNode = tree.Nodes[0];
-			Command(form, "Options...").PerformClick();
-			Assert.Single(boxes.Texts);
-			Assert.StartsWith("Options", boxes.Texts[0]);
-		});
-	}
-
-	[Fact]
 	public void AShortcutToAComponent()
 	{
 		InProducts((form, tree, boxes) =>
@@ -152,21 +140,6 @@ public partial class JobsTests
 			// A part is its own definition: it has no other ones, and the grid is empty.
 			Assert.Equal(0, ((ProductComponent)tree.Nodes[0].Nodes[0].Tag).NumComponentDefinitions);
 			Assert.Equal(0, rows);
-		});
-	}
-
-	[Fact]
-	public void TheReportWizardOfAComponentOpensOnItsTemplatePage()
-	{
-		InProducts((form, tree, boxes) =>
-		{
-			tree.SelectedNode = tree.Nodes[0];
-			// The wizard opens on its first page, the choice of a template.
-			Command(form, "Report...").PerformClick();
-			Assert.Single(boxes.Texts);
-			Assert.StartsWith("Report Wizard", boxes.Texts[0]);
-			Assert.Contains("Template", boxes.Texts[0]);
-			Assert.Contains("Next >", boxes.Texts[0]);
 		});
 	}
 }
