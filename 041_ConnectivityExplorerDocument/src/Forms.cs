@@ -180,6 +180,8 @@ namespace Connectivity.Explorer.Document
 		{
 			if (m_model == null)
 				return;
+			if (m_files.Items.Count > 0)
+				TakeDialogData();
 			m_model.Refresh();
 			m_files.Items.Clear();
 			foreach (EnhancedHierarchyItem item in m_model.CheckInList)
@@ -222,20 +224,26 @@ namespace Connectivity.Explorer.Document
 
 		private void OnOk(object sender, EventArgs e)
 		{
-			ArrayList selected = new ArrayList();
-			foreach (Entry entry in m_files.CheckedItems)
-				selected.Add(entry.Item);
-			if (selected.Count == 0)
+			if (m_files.CheckedItems.Count == 0)
 			{
 				Connectivity.Common.CommonMessageBox.Show("Choose at least one file to check in.", Text);
 				return;
 			}
+			TakeDialogData();
+			DialogResult = DialogResult.OK;
+			Close();
+		}
+
+		/// <summary>Puts the ticked files, the comment and the options shown into the model (before it is shown again, or on OK).</summary>
+		private void TakeDialogData()
+		{
+			ArrayList selected = new ArrayList();
+			foreach (Entry entry in m_files.CheckedItems)
+				selected.Add(entry.Item);
 			m_model.SelectedFiles = selected;
 			m_model.Comment = m_comment.Text;
 			m_model.KeepCheckedOutState = m_keepCheckedOut.Checked;
 			m_model.DeleteLocalCopyState = m_deleteLocal.Checked;
-			DialogResult = DialogResult.OK;
-			Close();
 		}
 	}
 

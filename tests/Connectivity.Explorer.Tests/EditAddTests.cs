@@ -260,7 +260,11 @@ public partial class JobsTests
 				dialogs.Answer = dialog =>
 				{
 					if (dialog is CheckInExtForm)
+					{
+						// The comment typed stays through Settings.
+						Controls(dialog).OfType<TextBox>().Single(t => t.Multiline).Text = "sheets revised";
 						return Press(dialog, "Settings...") && Press(dialog, "OK");
+					}
 					if (dialog is CheckinFilesSettingsForm)
 					{
 						settingsShown = true;
@@ -277,6 +281,7 @@ public partial class JobsTests
 					Connectivity.Services.Document.File file = Latest("$/Sheets/" + name);
 					Assert.False(file.CheckedOut, name);
 					Assert.Equal(2, file.FileVersion.VersionNumber);
+					Assert.Equal("sheets revised", file.FileVersion.Comment);
 				}
 				Assert.True(Latest("$/Sheets/Parts.txt").CheckedOut);
 				Assert.Contains(dialogs.Texts, t => t.StartsWith("Check In: ") && t.Contains("Parts.txt") && t.Contains("can't be checked in"));
