@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
-using System.Web.Hosting;
 using Xunit;
 
 using Connectivity.Core.Exceptions;
@@ -92,9 +91,7 @@ namespace Connectivity.Core.Operations.Tests
 		{
 			// The site's application (ASP.NET's domain over the server's site folder, as the web host
 			// makes it) runs the calls: there the web services' folder is the site's.
-			string bin = Path.Combine(m_server.SiteFolder, "bin");
-			File.Copy(typeof(InSite).Assembly.Location, Path.Combine(bin, Path.GetFileName(typeof(InSite).Assembly.Location)), true);
-			InSite site = (InSite)ApplicationHost.CreateApplicationHost(typeof(InSite), "/AutodeskDM/Services", m_server.SiteFolder);
+			InSite site = InSite.Open(m_server.SiteFolder);
 			string webConfig = Path.Combine(m_server.SiteFolder, "web.config");
 
 			Assert.Equal(new[] { "600", "900" }, site.SetExecutionTimeout("Administrator", "", "900"));
@@ -102,22 +99,6 @@ namespace Connectivity.Core.Operations.Tests
 			// The first write keeps the file as it was (web.config.def, the defaults).
 			Assert.Contains("executionTimeout=\"600\"", File.ReadAllText(webConfig + ".def"));
 			Assert.Equal(new[] { "900", "600" }, site.SetExecutionTimeout("Administrator", "", "600"));
-		}
-	}
-
-	// A caller of ConfigService inside the site's application: signs in as the code does, reads the
-	// execution timeout (web.config's httpRuntime), sets another and reads it back.
-	public class InSite : MarshalByRefObject
-	{
-		public string[] SetExecutionTimeout(string user, string password, string seconds)
-		{
-			ConfigService config = new ConfigService();
-			using (SystemPrincipal.Assign(SignIn(user, password)))
-			{
-				string before = config.GetConnectionParameter().ExecutionTimeout;
-				config.SetConnectionParameter(new ConnectionParameter(seconds));
-				return new[] { before, config.GetConnectionParameter().ExecutionTimeout };
-			}
 		}
 	}
 }

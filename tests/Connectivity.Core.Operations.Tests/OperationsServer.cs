@@ -6,13 +6,20 @@ using System.Net.Sockets;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Threading;
+using System.Web.Hosting;
+using System.Web.Services.Protocols;
 using System.Xml;
 using MySqlConnector;
 using Xunit;
 using BackEnd.Tests;
 
+using Connectivity.Core.DataAccess;
+using Connectivity.Core.Exceptions;
+using Connectivity.Core.Objects;
+using Connectivity.Core.Replication.SiteServiceProxy;
 using Connectivity.Core.Security;
 using Connectivity.Core.Services;
+using Connectivity.Proxies.Utils;
 
 namespace Connectivity.Core.Operations.Tests
 {
@@ -57,28 +64,37 @@ namespace Connectivity.Core.Operations.Tests
 
 			m_dir = Path.Combine(Path.GetTempPath(), SystemDatabase);
 			SiteFolder = Path.Combine(m_dir, "site");
-			SiteServer.Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), SiteFolder);
-			int port = SiteServer.FreePort();
-			string config = File.ReadAllText(Path.Combine(SiteFolder, "web.config"));
-			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + SystemDatabase + "\"");
-			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
-			config = Regex.Replace(config, "<product .*?</product>", string.Empty, RegexOptions.Singleline);
-			config = Regex.Replace(config, "<resourceinfo [^>]*/>", string.Empty);
-			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
-			config = Regex.Replace(config, "<smtpserver name=\"127.0.0.1\" port=\"\\d+\"", "<smtpserver name=\"127.0.0.1\" port=\"" + ((IPEndPoint)m_smtp.LocalEndpoint).Port + "\"");
-			// The site's port (connectivity.web/server, kept on the site's row): where other sites reach it.
-			config = Regex.Replace(config, "<server port=\"\\d+\"", "<server port=\"" + port + "\"");
-			config = config.Replace("\"../../", "\"" + Root + "/");
-			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);
-
-			m_server = new SiteServer(typeof(WebHost.Program).Assembly.Location, SiteFolder, port);
-			if (!m_server.Ready())
-				throw new Exception("web host did not start: " + Output);
+			int port;
+			m_server = StartSite(SiteFolder, SystemDatabase, ((IPEndPoint)m_smtp.LocalEndpoint).Port, out port);
 			BaseUrl = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
 
 			XmlDocument answer;
 			if (Soap("KnowledgeVaultService.asmx", VaultNs, "CreateKnowledgeVaultMaster", "<dbUser>root</dbUser><dbPassword></dbPassword>", out answer) != HttpStatusCode.OK)
 				throw new Exception("no system database: " + answer.OuterXml + Output);
+		}
+
+		// A copy of the site in the folder, its web.config naming the system database, this MariaDB,
+		// the file store beside it, the SMTP port and the site's own port; served by the web host.
+		public SiteServer StartSite(string folder, string systemDatabase, int smtpPort, out int port)
+		{
+			SiteServer.Copy(Path.Combine(Root, "022_ConnectivityWebServices", "site"), folder);
+			port = SiteServer.FreePort();
+			string config = File.ReadAllText(Path.Combine(folder, "web.config"));
+			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + systemDatabase + "\"");
+			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
+			config = Regex.Replace(config, "<product .*?</product>", string.Empty, RegexOptions.Singleline);
+			config = Regex.Replace(config, "<resourceinfo [^>]*/>", string.Empty);
+			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(Path.GetDirectoryName(folder), "filestore") + "\"");
+			config = Regex.Replace(config, "<smtpserver name=\"127.0.0.1\" port=\"\\d+\"", "<smtpserver name=\"127.0.0.1\" port=\"" + smtpPort + "\"");
+			// The site's port (connectivity.web/server, kept on the site's row): where other sites reach it.
+			config = Regex.Replace(config, "<server port=\"\\d+\"", "<server port=\"" + port + "\"");
+			config = config.Replace("\"../../", "\"" + Root + "/");
+			File.WriteAllText(Path.Combine(folder, "web.config"), config);
+
+			SiteServer server = new SiteServer(typeof(WebHost.Program).Assembly.Location, folder, port);
+			if (!server.Ready())
+				throw new Exception("web host did not start: " + server.Output);
+			return server;
 		}
 
 		public string Output
@@ -239,6 +255,86 @@ namespace Connectivity.Core.Operations.Tests
 			m_smtp.Stop();
 			try { DropDatabases(); } catch (Exception) { }
 			try { Directory.Delete(m_dir, true); } catch (Exception) { }
+		}
+	}
+
+	// Calls made in a site's application (ASP.NET's domain over the site's folder, as the web host
+	// makes it), where the code's web services' folder is the site's: a caller inside the site.
+	public class InSite : MarshalByRefObject
+	{
+		public static InSite Open(string siteFolder)
+		{
+			string assembly = typeof(InSite).Assembly.Location;
+			File.Copy(assembly, Path.Combine(siteFolder, "bin", Path.GetFileName(assembly)), true);
+			return Apart().Create(siteFolder);
+		}
+
+		// One in a plain domain of its own, for calls that take over the configuration system of
+		// their domain (ASP.NET's start-up, a SOAP client's first call: Mono's web configuration then
+		// answers, and the tests' in-process calls would no longer read App.config).
+		public static InSite Apart()
+		{
+			AppDomain domain = AppDomain.CreateDomain("InSite", null, AppDomain.CurrentDomain.SetupInformation);
+			return (InSite)domain.CreateInstanceAndUnwrap(typeof(InSite).Assembly.FullName, typeof(InSite).FullName);
+		}
+
+		public InSite Create(string siteFolder)
+		{
+			return (InSite)ApplicationHost.CreateApplicationHost(typeof(InSite), "/AutodeskDM/Services", siteFolder);
+		}
+
+		// A site's signed sign-in at a server through the generated client, as Replicator signs in:
+		// the ticket, or the error code of the refusal.
+		public string SignInSite(string url, string site, byte[] data, byte[] signature, Guid vaultGuid)
+		{
+			SiteServiceWse service = new SiteServiceWse();
+			service.Url = url;
+			try
+			{
+				service.SignInSite(site, data, signature, vaultGuid);
+				return service.SecurityHeaderValue.Ticket;
+			}
+			catch (SoapException e)
+			{
+				return "refused " + SoapExceptionParser.GetErrorCode(e);
+			}
+		}
+
+		// ConfigService: reads the execution timeout (web.config's httpRuntime), sets another, reads it back.
+		public string[] SetExecutionTimeout(string user, string password, string seconds)
+		{
+			ConfigService config = new ConfigService();
+			using (SystemPrincipal.Assign(OperationsServer.SignIn(user, password)))
+			{
+				string before = config.GetConnectionParameter().ExecutionTimeout;
+				config.SetConnectionParameter(new ConnectionParameter(seconds));
+				return new[] { before, config.GetConnectionParameter().ExecutionTimeout };
+			}
+		}
+
+		// KnowledgeMasterService as the site's administrator (with the database administrator's
+		// login): this machine's membership, then the site taken out of the master, then the site
+		// added again as a joining site adds itself. The membership before and after, and the
+		// refusal's code and arguments.
+		public string[] LeaveAndJoin(string user, string password, string dbUser, string dbPassword)
+		{
+			KnowledgeMasterService master = new KnowledgeMasterService();
+			using (SystemPrincipal principal = SystemPrincipal.Assign(OperationsServer.SignIn(user, password)))
+			{
+				principal.AllowDatabaseAdmin(new DatabaseAuth(dbUser, dbPassword));
+				string before = master.GetSiteMembership().ToString();
+				master.RemoveSite(Sites.GetSiteName());
+				string after = master.GetSiteMembership().ToString();
+				try
+				{
+					master.AddSite();
+					return new[] { before, after, "added" };
+				}
+				catch (EncodableException e)
+				{
+					return new[] { before, after, e.Code.ToString(), string.Join(",", e.Params), master.GetAllSites().Count.ToString() };
+				}
+			}
 		}
 	}
 

@@ -106,5 +106,49 @@ namespace Connectivity.Core.Operations.Tests
 			Assert.IsType<DateTime>(last);
 			Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".ReplicationSchedule WHERE VaultGuid = '" + kv.VaultGuid + "'")));
 		}
+
+		// Two servers on 127.0.0.1: this one and a second copy of the site on its own port with a system
+		// database of its own, made as a fresh server makes it. A site is named by its machine's name
+		// (Sites.GetSiteName), so each master holds this machine as its one site, at its own server's
+		// port (connectivity.web/server). Multi-Site has no key: a replicating site's signed sign-in at
+		// the second server is refused there, and a site that is not in a master can't join it.
+		[Fact]
+		public void A_second_server_is_its_own_single_site_and_a_site_joining_a_master_is_refused()
+		{
+			string master = m_server.Prefix + "b_kvm";
+			string folder = Path.Combine(Path.GetDirectoryName(m_server.SiteFolder), "b", "site");
+			string machine = Environment.MachineName;
+			int port;
+			using (BackEnd.Tests.SiteServer second = m_server.StartSite(folder, master, 25, out port))
+			{
+				string url = "http://127.0.0.1:" + port + "/AutodeskDM/Services/";
+				using (HttpWebResponse created = BackEnd.Tests.SiteServer.Soap(url + "KnowledgeVaultService.asmx", VaultNs + "CreateKnowledgeVaultMaster", VaultNs, "CreateKnowledgeVaultMaster", "<dbUser>root</dbUser><dbPassword></dbPassword>", "", 300000))
+					Assert.True(created.StatusCode == HttpStatusCode.OK, second.Output);
+				Assert.Equal(machine + ":" + new Uri(m_server.BaseUrl).Port, m_server.Scalar("SELECT GROUP_CONCAT(CONCAT(Server, ':', Port)) FROM " + m_server.SystemDatabase + ".Site"));
+				Assert.Equal(machine + ":" + port, m_server.Scalar("SELECT GROUP_CONCAT(CONCAT(Server, ':', Port)) FROM " + master + ".Site"));
+
+				// Replicator's sign-in (the generated client, signed with this site's key, published in this
+				// master) at the second server: the site's row in that master holds no key (the second
+				// server publishes its own when it replicates), which doesn't even read as a key: refused
+				// (a plain fault, code 0), no ticket.
+				string vault = m_server.Vault("rp");
+				KnowledgeVault kv;
+				CryptoExchange siteKey;
+				using (SystemPrincipal.Assign(SignIn("Administrator", "")))
+				{
+					KnowledgeVaultService vaults = new KnowledgeVaultService();
+					kv = vaults.GetKnowledgeVaultByName(vault);
+					using (new Transaction(TransactionReqs.RequiresNone, DatabaseReqs.RequiresSystem))
+						siteKey = Sites.CreateSiteCryptographer();
+				}
+				byte[] data = Guid.NewGuid().ToByteArray();
+				Assert.Equal("refused 0", InSite.Apart().SignInSite(url + "SiteService.asmx", machine, data, siteKey.Sign(data), kv.VaultGuid));
+
+				// In the second server's application: the site taken out of its master is a nonmember,
+				// and adding it again as a joining site does is refused without the Multi-Site key.
+				Assert.Equal(new[] { "Member", "Nonmember", "FeatureNotAvailable", "Multi-Site", "0" },
+					InSite.Open(folder).LeaveAndJoin("Administrator", "", "root", ""));
+			}
+		}
 	}
 }
