@@ -7,6 +7,8 @@ using Connectivity.Explorer;
 using Connectivity.Explorer.Component;
 using Connectivity.Explorer.Document;
 using Connectivity.Explorer.Framework;
+using Connectivity.Services.Document;
+using Connectivity.Proxies.Document.DocumentServiceProxy;
 using DevExpress.XtraTreeList;
 using Xunit;
 
@@ -311,6 +313,46 @@ public partial class JobsTests
 				Assert.Equal(Latest("$/Components/" + name).FileVersion.FileSize.ToString(), properties["FileSize"]);
 			}
 			Assert.Empty(dialogs.Texts);
+		});
+	}
+
+	[Fact]
+	public void ViewInWindowOfAComponentWithADwfNeedsTheDwfViewer()
+	{
+		if (!m_vault.Service.FolderServices.FolderPathExists("$/Viewed"))
+		{
+			// A part with its DWF attachment (a child named like it plus .dwf), in an assembly's BOM.
+			Connectivity.Services.Document.Folder viewed = m_vault.NewFolder("Viewed");
+			Connectivity.Services.Document.File dwf = m_vault.Service.FolderServices.AddFile(viewed, m_vault.Write("Washer.ipt.dwf", "dwf"), "added", null, null, null, null, null,
+				FileClassification.DesignVisualization, false);
+			Connectivity.Services.Document.File washer = m_vault.AddFile(viewed, "Washer.ipt", "washer", new[] { dwf.FileVersion.Id });
+			BOMData bom = new BOMData();
+			bom.GetBom().CompArray = new[] { Comp(1, "Hub", ComponentTypeEnum.Assembly, -1), Comp(2, "Washer", ComponentTypeEnum.Part, washer.FileVersion.Id) };
+			bom.AddInstance(1, 2, 1);
+			bom.AddStructuredScheme(1);
+			m_vault.AddFile(viewed, "Hub.iam", "hub", new[] { washer.FileVersion.Id }, bom);
+		}
+		InFolder("Viewed", (form, files, dialogs) =>
+		{
+			MultiViewControl views = (MultiViewControl)form.ViewControl;
+			views.CaptionBar.SelectedView = "Products";
+			try
+			{
+				TreeList tree = Find<TreeList>((Control)views.GetActiveControl());
+				TreeNode washer = tree.Nodes[0].Nodes.Cast<TreeNode>().Single(n => n.Text.StartsWith("Washer"));
+				string viewerFolder = ViewUtils.GetViewerTempDir(((ProductComponent)washer.Tag).DefinitionFileVersion);
+				if (Directory.Exists(viewerFolder))
+					Directory.Delete(viewerFolder, true);
+				tree.SelectedNode = washer;
+				Command(form, "View in Window").PerformClick();
+				// Its DWF would show in a window, but no DWF viewer is installed: nothing is downloaded.
+				Assert.Equal(new[] { "Error: No DWF viewer is installed.   OK" }, dialogs.Texts);
+				Assert.False(Directory.Exists(viewerFolder));
+			}
+			finally
+			{
+				views.CaptionBar.SelectedView = "Files";
+			}
 		});
 	}
 }
