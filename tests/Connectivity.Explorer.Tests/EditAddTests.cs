@@ -270,7 +270,7 @@ public partial class JobsTests
 					if (dialog is CheckinFilesSettingsForm)
 					{
 						settingsShown = true;
-						Tick(dialog, "Create Dwf Attachment", false);
+						Tick(dialog, "Create DWF attachment", false);
 						return Press(dialog, "Ok");
 					}
 					return false;
