@@ -134,7 +134,12 @@ namespace Connectivity.Explorer.Framework
 			if (code.Length == 0)
 				return ex.Message;
 			SoapException soap = (SoapException)ex;
-			string detail = soap.Detail == null ? string.Empty : soap.Detail.InnerText.Trim();
+			// The detail holds the code, a message id (ticks) and the fault's parameters: the parameters are shown.
+			ArrayList values = new ArrayList();
+			if (soap.Detail != null)
+				foreach (System.Xml.XmlNode param in soap.Detail.SelectNodes(".//*[local-name()='param']"))
+					values.Add(param.InnerText.Trim());
+			string detail = string.Join(", ", (string[])values.ToArray(typeof(string)));
 			return detail.Length == 0 ? "Error " + code : "Error " + code + ": " + detail;
 		}
 	}
