@@ -56,6 +56,13 @@ namespace ComponentService
 					bom.Roots.Add(root);
 					bom.ExpandTowards(root, id);
 				}
+				else if ((options & CompBOMViewOptions.cvoLUnderOccurrences) != 0)
+				{
+					// Under occurrences: the components that use it, each as a child of the one it
+					// uses, up to their roots (the client reads these children as the parents).
+					bom.Roots.Add(id);
+					bom.ExpandUsers(id, new HashSet<long>());
+				}
 				else
 				{
 					bom.Roots.Add(id);
@@ -451,7 +458,35 @@ namespace ComponentService
 				return found;
 			}
 
-			void AddInstance(long parent, long child, Doc.BOMInst inst)
+			/// <summary>
+			/// Picks the components whose instances use the component, in its own file and in the
+			/// files that depend on its file, then theirs, each as a child of the one it uses.
+			/// </summary>
+			public void ExpandUsers(long id, HashSet<long> done)
+			{
+				if (Get(id) == null || !done.Add(id))
+					return;
+				List<long> fileIds = new List<long>();
+				fileIds.Add(id / IdBase);
+				Doc.FileAssoc[] users = Service.GetFileAssociationsById(id / IdBase, Doc.AssociationRelationEnum.Parents, false, false);
+				if (users != null)
+					foreach (Doc.FileAssoc each in users)
+						if (!fileIds.Contains(each.ParFile.Id))
+							fileIds.Add(each.ParFile.Id);
+				foreach (long fileId in fileIds)
+				{
+					Doc.BOM bom = BomOf(fileId);
+					if (bom != null && bom.InstArray != null)
+						foreach (Doc.BOMInst inst in bom.InstArray)
+							if (Resolve(fileId * IdBase + inst.CldId) == id && Get(fileId * IdBase + inst.ParId) != null)
+							{
+								AddInstance(id, fileId * IdBase + inst.ParId, inst).CompInstId = fileId * IdBase + inst.Id;
+								ExpandUsers(fileId * IdBase + inst.ParId, done);
+							}
+				}
+			}
+
+			CompInst AddInstance(long parent, long child, Doc.BOMInst inst)
 			{
 				CompInst instance = new CompInst();
 				instance.CompInstId = parent / IdBase * IdBase + inst.Id;
@@ -460,6 +495,7 @@ namespace ComponentService
 				instance.CldCompId = child;
 				instance.Usage = inst.Quant;
 				m_instances.Add(instance);
+				return instance;
 			}
 
 			public IEnumerable<Comp> Below(long id)

@@ -204,10 +204,11 @@ public partial class JobsTests : IClassFixture<Vault>
 						Assert.Equal(4, tabs.TabPages.Count);
 						// General: the part's properties.
 						Assert.True(Find<DevExpress.XtraGrid.GridControl>(tabs.TabPages[0]).Rows.Count > 0);
-						// Where used: the part's tree.
+						// Where used: the part, and under it the assembly that uses it.
 						tabs.SelectedIndex = 2;
 						TreeList whereUsed = Find<TreeList>(tabs.TabPages[2]);
 						Assert.StartsWith("Pin", whereUsed.Nodes[0].Text);
+						Assert.StartsWith("Frame", Assert.Single(whereUsed.Nodes[0].Nodes.Cast<TreeNode>()).Text);
 						// BOM of the assembly: its part; the part's own BOM holds no children.
 						view.Activate(frame);
 						tabs.SelectedIndex = 1;
