@@ -484,8 +484,13 @@ namespace Connectivity.Explorer.Framework
 		private void OnNodeDoubleClick(object sender, TreeNodeMouseClickEventArgs e)
 		{
 			IExplorerObject row = e.Node.Tag as IExplorerObject;
-			if (HotCellHandler == null || row == null)
+			if (row == null)
 				return;
+			if (HotCellHandler == null)
+			{
+				ShowObjectView(row);
+				return;
+			}
 			TreeListNode node = (TreeListNode)e.Node;
 			foreach (TreeListColumn column in m_treeList.Columns)
 			{
@@ -497,6 +502,13 @@ namespace Connectivity.Explorer.Framework
 					return;
 				}
 			}
+			ShowObjectView(row);
+		}
+
+		private static void ShowObjectView(IExplorerObject row)
+		{
+			if (ExplorerApp.Application != null && ExplorerApp.Application.ExplorerForm != null)
+				ExplorerApp.Application.ExplorerForm.ShowObjectView(row);
 		}
 
 		private void OnMouseUp(object sender, MouseEventArgs e)

@@ -286,6 +286,11 @@ namespace Connectivity.Explorer.Framework
 			Controls.Add(m_menu);
 			MainMenuStrip = m_menu;
 			m_navigation.SelectionSet.Changed += OnNavigationChanged;
+			m_navigation.Tree.NodeMouseClick += delegate(object sender, TreeNodeMouseClickEventArgs e)
+			{
+				if (e.Button == MouseButtons.Left && m_view != ViewOf(m_navigation.SelectionSet.GetSingleSelection()))
+					OnNavigationChanged(sender, e);
+			};
 		}
 
 		public NavigationControl NavigationControl
@@ -372,8 +377,28 @@ namespace Connectivity.Explorer.Framework
 		private void OnNavigationChanged(object sender, EventArgs e)
 		{
 			IExplorerObject obj = m_navigation.SelectionSet.GetSingleSelection();
+			ShowView(ViewOf(obj), obj);
+		}
+
+		private static IExplorerControl ViewOf(IExplorerObject obj)
+		{
 			IExplorerObjectType type = obj == null ? null : ExplorerApp.Application.ExplorerTypeManager[obj.GetType()];
-			IExplorerControl view = type == null || type.ViewProvider == null ? null : type.ViewProvider.Control;
+			return type == null || type.ViewProvider == null ? null : type.ViewProvider.Control;
+		}
+
+		/// <summary>
+		/// Shows an object's own view (its type's view provider) in place of the navigation's, as a
+		/// double-click on it in a view asks; a click on the navigation's selection goes back.
+		/// </summary>
+		public void ShowObjectView(IExplorerObject obj)
+		{
+			IExplorerControl view = ViewOf(obj);
+			if (view != null)
+				ShowView(view, obj);
+		}
+
+		private void ShowView(IExplorerControl view, IExplorerObject obj)
+		{
 			if (m_view != null)
 				m_view.Deactivate();
 			if (view != m_view)

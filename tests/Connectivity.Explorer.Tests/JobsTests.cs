@@ -192,14 +192,12 @@ public partial class JobsTests : IClassFixture<Vault>
 					ProductComponent pin = (ProductComponent)pinNode.Tag;
 					ProductComponent frame = (ProductComponent)tree.Nodes[0].Tag;
 
-					// The component's view, as the main window shows a component object: its tabs.
-					IExplorerControl view = ExplorerApp.Application.ExplorerTypeManager[typeof(ProductComponent)].ViewProvider.Control;
-					using (Form host = new Form())
+					// A double-click on the part opens the component's view in the main window: its tabs.
+					typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+						.Invoke(tree, new object[] { new TreeNodeMouseClickEventArgs(pinNode, MouseButtons.Left, 2, 0, 0) });
+					IExplorerControl view = form.ViewControl;
+					Assert.Same(ExplorerApp.Application.ExplorerTypeManager[typeof(ProductComponent)].ViewProvider.Control, view);
 					{
-						view.Control.Dock = DockStyle.Fill;
-						host.Controls.Add(view.Control);
-						host.Show();
-						view.Activate(pin);
 						TabControl tabs = Find<TabControl>(view.Control);
 						Assert.Equal(4, tabs.TabPages.Count);
 						// General: the part's properties.
@@ -214,8 +212,11 @@ public partial class JobsTests : IClassFixture<Vault>
 						tabs.SelectedIndex = 1;
 						TreeList bom = Find<TreeList>(tabs.TabPages[1]);
 						Assert.Contains(bom.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>()), n => n.Text.StartsWith("Pin"));
-						host.Controls.Remove(view.Control);
 					}
+					// A click on the navigation's folder goes back to its views.
+					typeof(TreeView).GetMethod("OnNodeMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+						.Invoke(form.NavigationControl.Tree, new object[] { new TreeNodeMouseClickEventArgs(form.NavigationControl.Tree.SelectedNode, MouseButtons.Left, 1, 0, 0) });
+					Assert.Same(views, form.ViewControl);
 				}
 				finally
 				{
