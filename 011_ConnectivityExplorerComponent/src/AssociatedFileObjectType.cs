@@ -65,7 +65,7 @@ namespace Connectivity.Explorer.Component
 		/// node. This assumes every node is a File with an entry in results, and that Component has
 		/// been set. Otherwise file, hash or m_component is null and this throws.
 		/// </summary>
-		public void GetExplorerObjectProperties(System.Collections.IEnumerable explorerObjects, System.Collections.IEnumerable properties, System.Collections.Hashtable results)		  
+		public override void GetExplorerObjectProperties(System.Collections.IEnumerable explorerObjects, System.Collections.IEnumerable properties, System.Collections.Hashtable results)		  
 		{
 			// leave all the dirty work to the base class
 			base.GetExplorerObjectProperties(explorerObjects, properties, results);

@@ -189,6 +189,7 @@ namespace Connectivity.Explorer.Framework
 		{
 			int x = m_label.Left + m_label.PreferredWidth + 8;
 			m_image2.Location = new Point(x, 4);
+			m_image2.Visible = m_image2.Image != null;
 			if (m_image2.Image != null)
 				x += 20;
 			m_label2.Location = new Point(x, 5);

@@ -192,7 +192,7 @@ namespace Connectivity.Explorer.Document
 			Hashtable keysById = new Hashtable();
 			foreach (PropertyDefinition def in properties)
 			{
-				if (def.Source == PropertyDefinition.PropertyDefinitionSource.Server && def.Id > 0)
+				if (def.Source == PropertyDefinition.PropertyDefinitionSource.Server)
 				{
 					defIds.Add(def.Id);
 					keysById[def.Id] = def.Key;

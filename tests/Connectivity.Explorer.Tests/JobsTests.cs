@@ -202,6 +202,10 @@ public partial class JobsTests : IClassFixture<Vault>
 						Assert.Equal(4, tabs.TabPages.Count);
 						// General: the part's properties.
 						Assert.True(Find<DevExpress.XtraGrid.GridControl>(tabs.TabPages[0]).Rows.Count > 0);
+						// Its associated file: the server's values of the version (client file name) and its association type.
+						System.Data.DataRowView file = ((System.Data.DataView)((DevExpress.XtraGrid.GridControl)tabs.TabPages[0].Controls.Find("m_assocFilesGridControl", true).Single()).DataSource)[0];
+						Assert.Equal("Pin.ipt", file["0!84f067ca-dcfb-4864-b2bd-7a5671bf553a!nvarchar"]);
+						Assert.Equal("Link", file["AssociationType!16C9137B-C309-48e6-8A65-9B0D60628232!image"]);
 						// Where used: the part, and under it the assembly that uses it.
 						tabs.SelectedIndex = 2;
 						TreeList whereUsed = Find<TreeList>(tabs.TabPages[2]);
