@@ -435,6 +435,49 @@ namespace ComponentService
 					if (allLevels)
 						Expand(child.Key, true, done);
 				}
+				// Each definition's children come as a group under the component, keyed by the
+				// definition (ParEquivCompId); a definition without children as a group of none.
+				foreach (long definition in Definitions(id))
+				{
+					CompInst group = null;
+					foreach (KeyValuePair<long, Doc.BOMInst> child in Children(definition))
+					{
+						if (Get(child.Key) == null)
+							continue;
+						group = AddInstance(definition, child.Key, child.Value);
+						group.ParCompId = id;
+						if (allLevels)
+							Expand(child.Key, true, done);
+					}
+					if (group == null)
+					{
+						group = new CompInst();
+						group.CompInstId = -1;
+						group.ParCompId = id;
+						group.ParEquivCompId = definition;
+						group.CldCompId = -1;
+						m_instances.Add(group);
+					}
+				}
+			}
+
+			/// <summary>
+			/// A virtual component has no file of its own: the files whose BOM root carries its
+			/// unique id (part number) define it, each one of its definitions.
+			/// </summary>
+			List<long> Definitions(long id)
+			{
+				List<long> definitions = new List<long>();
+				Doc.BOMComp comp = BomComp(id);
+				if (comp == null || comp.CompTyp != Doc.ComponentTypeEnum.Virtual || String.IsNullOrEmpty(comp.UniqueId))
+					return definitions;
+				foreach (long fileId in LatestFileIds())
+				{
+					long root = fileId == id / IdBase ? -1 : RootOf(fileId);
+					if (root >= 0 && BomComp(root).CompTyp != Doc.ComponentTypeEnum.Virtual && BomComp(root).UniqueId == comp.UniqueId && Get(root) != null)
+						definitions.Add(root);
+				}
+				return definitions;
 			}
 
 			/// <summary>
@@ -501,7 +544,7 @@ namespace ComponentService
 			public IEnumerable<Comp> Below(long id)
 			{
 				foreach (CompInst inst in m_instances)
-					if (inst.ParCompId == id)
+					if (inst.ParCompId == id && inst.CldCompId != -1)
 					{
 						yield return Get(inst.CldCompId);
 						foreach (Comp deeper in Below(inst.CldCompId))
@@ -511,7 +554,7 @@ namespace ComponentService
 
 			/// <summary>
 			/// The component's own properties: its name and type, the creation of the file version
-			/// that holds it, and one definition each (the stand-in keeps no other).
+			/// that holds it, and whether it has more than one definition.
 			/// </summary>
 			public List<PropInst> SystemProperties(long id)
 			{
@@ -520,7 +563,7 @@ namespace ComponentService
 				if (comp == null)
 					return result;
 				Doc.File file = Service.GetFileById(comp.FileId);
-				object[] values = { file.CreateDate, file.CreateUserName, comp.Name, comp.Typ.ToString(), false };
+				object[] values = { file.CreateDate, file.CreateUserName, comp.Name, comp.Typ.ToString(), Definitions(id).Count > 1 };
 				for (int i = 0; i < s_system.Length; i++)
 				{
 					PropInst inst = new PropInst();
