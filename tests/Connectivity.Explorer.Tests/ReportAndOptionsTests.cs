@@ -106,6 +106,8 @@ public partial class JobsTests
 				}
 				ListBox templates = Controls(wizard.CurrentPage).OfType<ListBox>().Single();
 				listed = templates.Items.Cast<object>().Select(i => i.ToString()).ToArray();
+				// No label or box of the page lies over the list (its items would be hidden under them).
+				Assert.DoesNotContain(templates.Parent.Controls.Cast<Control>(), c => c != templates && c.Bounds.IntersectsWith(templates.Bounds));
 				templates.SelectedIndex = 0;
 				wizard.GoNext();
 				DataGridView values = Controls(wizard.CurrentPage).OfType<DataGridView>().Single();
@@ -117,6 +119,7 @@ public partial class JobsTests
 				wizard.GoNext();
 				ListBox columns = Controls(wizard.CurrentPage).OfType<ListBox>().Single();
 				sortColumns = columns.Items.Cast<string>().ToArray();
+				Assert.DoesNotContain(columns.Parent.Controls.Cast<Control>(), c => c != columns && c.Bounds.IntersectsWith(columns.Bounds));
 				Controls(wizard.CurrentPage).OfType<RadioButton>().Single(b => b.Name == "m_sortOn").Checked = true;
 				columns.SelectedItem = "Name";
 				Controls(wizard.CurrentPage).OfType<RadioButton>().Single(b => b.Name == "m_descending").Checked = true;
