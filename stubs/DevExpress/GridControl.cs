@@ -3,6 +3,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using DevExpress.Data;
@@ -158,7 +159,9 @@ namespace DevExpress.XtraGrid
 				{
 					GridColumn column = new GridColumn();
 					column.FieldName = property.Name;
-					column.Caption = property.DisplayName;
+					// A table's column shows its Caption (a DataView's descriptors give only the name).
+					DataView table = items as DataView;
+					column.Caption = table != null ? table.Table.Columns[property.Name].Caption : property.DisplayName;
 					column.Name = "col" + property.Name;
 					column.VisibleIndex = generated.Count;
 					generated.Add(column);
