@@ -397,7 +397,8 @@ namespace Connectivity.Explorer.Framework
 			m_remove.Text = "Remove";
 			m_remove.SetBounds(402, 88, 60, 23);
 			m_criteria.SetBounds(4, 88, 392, 100);
-			m_criteria.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Bottom;
+			// The list grows downwards only: the Add/Remove buttons stand to its right.
+			m_criteria.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Bottom;
 			m_add.Click += delegate { AddCurrent(); };
 			m_remove.Click += delegate { RemoveSelected(); };
 			Controls.AddRange(new Control[] { m_caption, m_prompt, m_searchFor, m_property, m_operator, m_value, m_add, m_remove, m_criteria });
