@@ -108,12 +108,11 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 				try
 				{
 					//Get all the running inventor use list
-					ManagementObjectSearcher processSearcher = new ManagementObjectSearcher("root\\CIMV2","SELECT * FROM Win32_Process WHERE ExecutablePath like '%inventor.exe'");
 					bool openInventor = false;
-					if(processSearcher != null)
 					{
 						try
 						{
+							ManagementObjectSearcher processSearcher = new ManagementObjectSearcher("root\\CIMV2","SELECT * FROM Win32_Process WHERE ExecutablePath like '%inventor.exe'");
                                                         
 							foreach(ManagementObject moPro in processSearcher.Get())
 							{
