@@ -73,6 +73,7 @@ public class InventorEditTests
 		finally
 		{
 			Environment.SetEnvironmentVariable("INVENTORHOST_LOG", null);
+			Registry.CurrentUser.DeleteSubKeyTree(@"Software\Autodesk\Inventor\Current Version", false);
 		}
 	}
 

@@ -118,10 +118,12 @@ public partial class JobsTests
 	public void EditAndViewComponentsThroughTheirFileTypesHandlers()
 	{
 		string components = CurrentWorkingFolder.Instance.Retrieve("$/Components");
+		// No 3D CAD host has run here (a run of the host stand-in records itself as the last one).
+		Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(@"Software\Autodesk\Inventor\Current Version", false);
 		InProducts((form, tree, boxes) =>
 		{
 			// Edit the assembly: the 3D CAD host's handler (014) takes .iam; it downloads the
-			// assembly's part beside it, then looks for its host, which no registry names here:
+			// assembly's part beside it, then looks for the host last run, which no registry names:
 			// the command shows that error and nothing is checked out.
 			System.IO.File.Delete(Path.Combine(components, "Pin.ipt"));
 			tree.SelectedNode = tree.Nodes[0];
