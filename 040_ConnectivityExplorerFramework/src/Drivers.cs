@@ -486,27 +486,21 @@ namespace Connectivity.Explorer.Framework
 			IExplorerObject row = e.Node.Tag as IExplorerObject;
 			if (row == null)
 				return;
-			if (HotCellHandler == null)
+			if (HotCellHandler != null)
 			{
-				ShowObjectView(row);
-				return;
-			}
-			TreeListNode node = (TreeListNode)e.Node;
-			foreach (TreeListColumn column in m_treeList.Columns)
-			{
-				PropertyDefinition def = m_provider == null ? null : m_provider.Definitions[column.FieldName];
-				object value = node.GetValue(column);
-				if (def != null && HotCellHandler.IsHotCell(row, def, value))
+				TreeListNode node = (TreeListNode)e.Node;
+				foreach (TreeListColumn column in m_treeList.Columns)
 				{
-					HotCellHandler.OnHotCellClicked(row, def, value);
-					return;
+					PropertyDefinition def = m_provider == null ? null : m_provider.Definitions[column.FieldName];
+					object value = node.GetValue(column);
+					if (def != null && HotCellHandler.IsHotCell(row, def, value))
+					{
+						HotCellHandler.OnHotCellClicked(row, def, value);
+						return;
+					}
 				}
 			}
-			ShowObjectView(row);
-		}
-
-		private static void ShowObjectView(IExplorerObject row)
-		{
+			// No hot cell: the object's own view.
 			if (ExplorerApp.Application != null && ExplorerApp.Application.ExplorerForm != null)
 				ExplorerApp.Application.ExplorerForm.ShowObjectView(row);
 		}

@@ -319,11 +319,6 @@ namespace Connectivity.Explorer.Framework
 		/// <summary>The app plug-ins' administration pages (controls; their Text names the tab).</summary>
 		public readonly ArrayList AdministrationTabs = new ArrayList();
 
-		public ToolStripMenuItem AdministrationMenu
-		{
-			get { return m_administration; }
-		}
-
 		/// <summary>The administration dialog: one tab per page of the plug-ins.</summary>
 		public void ShowAdministration()
 		{

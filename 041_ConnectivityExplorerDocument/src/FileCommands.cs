@@ -75,6 +75,18 @@ namespace Connectivity.Explorer.Document
 			return versions;
 		}
 
+		/// <summary>Whether the selection holds a file that is (checkedOut) or isn't checked out.</summary>
+		public static bool AnySelected(ExplorerSelectionSet selection, bool checkedOut)
+		{
+			foreach (object obj in selection.Objects)
+			{
+				File file = obj as File;
+				if (file != null && file.CheckedOut == checkedOut)
+					return true;
+			}
+			return false;
+		}
+
 		/// <summary>The folder of the navigation's selection, or null.</summary>
 		public static Folder NavigationFolder(ExplorerCommandContext context)
 		{
@@ -155,13 +167,7 @@ namespace Connectivity.Explorer.Document
 		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
 		{
 			commandState.Visible = true;
-			commandState.Enabled = false;
-			foreach (object obj in context.CurrentSelectionSet.Objects)
-			{
-				File file = obj as File;
-				if (file != null && !file.CheckedOut)
-					commandState.Enabled = true;
-			}
+			commandState.Enabled = FileGetDependencies.AnySelected(context.CurrentSelectionSet, false);
 		}
 
 		public override void OnExecute(ExplorerCommandContext context)
@@ -181,13 +187,7 @@ namespace Connectivity.Explorer.Document
 		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
 		{
 			commandState.Visible = true;
-			commandState.Enabled = false;
-			foreach (object obj in context.CurrentSelectionSet.Objects)
-			{
-				File file = obj as File;
-				if (file != null && file.CheckedOut)
-					commandState.Enabled = true;
-			}
+			commandState.Enabled = FileGetDependencies.AnySelected(context.CurrentSelectionSet, true);
 		}
 
 		public override void OnExecute(ExplorerCommandContext context)

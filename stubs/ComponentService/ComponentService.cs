@@ -474,7 +474,8 @@ namespace ComponentService
 				foreach (long fileId in LatestFileIds())
 				{
 					long root = fileId == id / IdBase ? -1 : RootOf(fileId);
-					if (root >= 0 && BomComp(root).CompTyp != Doc.ComponentTypeEnum.Virtual && BomComp(root).UniqueId == comp.UniqueId && Get(root) != null)
+					Doc.BOMComp rootComp = root >= 0 ? BomComp(root) : null;
+					if (rootComp != null && rootComp.CompTyp != Doc.ComponentTypeEnum.Virtual && rootComp.UniqueId == comp.UniqueId && Get(root) != null)
 						definitions.Add(root);
 				}
 				return definitions;

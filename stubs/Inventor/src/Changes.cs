@@ -159,10 +159,5 @@ namespace Inventor
         {
             m_id = processor.Id;
         }
-
-        public ChangeProcessor Processor
-        {
-            get { return ChangeProcessor.FromId(m_id); }
-        }
     }
 }
