@@ -24,7 +24,7 @@ using Connectivity.Proxies.Utils;
 namespace Connectivity.Core.Operations.Tests
 {
 	// A server of the tests' own: a copy of the site whose web.config names the system database of
-	// App.config (opstest_<suffix>_kvm, set in this process too), a temporary file store, no document product (nor its resource handler), and outgoing mail to a
+	// App.config (opstest_<suffix>_kvm, set in this process too), a temporary file store, the site's products and resource handler, and outgoing mail to a
 	// loopback SMTP listener of the tests (Mails); served by the web host on a free port. The master
 	// is made through KnowledgeVaultService.CreateKnowledgeVaultMaster. The tests call the services
 	// in-process too (the same system database). Its databases are dropped at the end.
@@ -56,7 +56,7 @@ namespace Connectivity.Core.Operations.Tests
 			Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
 			// In this process too (App.config names a placeholder).
 			Connectivity.Core.Util.DatabaseConfiguration.Instance().SystemDatabase.Name = SystemDatabase;
-			// The resource handlers (none: App.config's empty section) are read once, here.
+			// The resource handlers (App.config's, the site's) are read once, here.
 			Connectivity.Core.Util.ResourceConfig.Instance();
 			m_smtp = new TcpListener(IPAddress.Loopback, 0);
 			m_smtp.Start();
@@ -82,8 +82,6 @@ namespace Connectivity.Core.Operations.Tests
 			string config = File.ReadAllText(Path.Combine(folder, "web.config"));
 			config = Regex.Replace(config, "<systemDatabase value=\"[^\"]*\"", "<systemDatabase value=\"" + systemDatabase + "\"");
 			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
-			config = Regex.Replace(config, "<product .*?</product>", string.Empty, RegexOptions.Singleline);
-			config = Regex.Replace(config, "<resourceinfo [^>]*/>", string.Empty);
 			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(Path.GetDirectoryName(folder), "filestore") + "\"");
 			config = Regex.Replace(config, "<smtpserver name=\"127.0.0.1\" port=\"\\d+\"", "<smtpserver name=\"127.0.0.1\" port=\"" + smtpPort + "\"");
 			// The site's port (connectivity.web/server, kept on the site's row): where other sites reach it.

@@ -13,8 +13,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 {
 	// A new install of its own: a copy of the site whose web.config names a fresh system database
 	// (admintest_*), its own system and site logins and a temporary file store on the private MariaDB
-	// (BACKEND_DB_PORT, default 3330), without the document product (010 has its own tests), served by
-	// the web host on a free port. The master is made as a new install makes it:
+	// (BACKEND_DB_PORT, default 3330), with the site's products, served by the web host on a free port. The master is made as a new install makes it:
 	// KnowledgeVaultService.CreateKnowledgeVaultMaster with the database administrator's login.
 	// Databases and logins whose names hold the suffix are dropped at the end.
 	public sealed class AdminServer : IDisposable
@@ -54,7 +53,6 @@ namespace Connectivity.Web.Services.Admin.Tests
 			config = Regex.Replace(config, "<systemSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<systemSecurity user=\"" + SystemUser + "\" password=\"pw-" + Suffix + "\"");
 			config = Regex.Replace(config, "<siteSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<siteSecurity user=\"" + SiteUser + "\" password=\"pw-" + Suffix + "\"");
 			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
-			config = Regex.Replace(config, "<product .*?</product>", string.Empty, RegexOptions.Singleline);
 			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
 			config = config.Replace("\"../../", "\"" + root + "/");
 			File.WriteAllText(Path.Combine(SiteFolder, "web.config"), config);

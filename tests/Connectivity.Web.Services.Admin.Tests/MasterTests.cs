@@ -59,11 +59,14 @@ namespace Connectivity.Web.Services.Admin.Tests
 			Assert.Contains("<UserId>", m_server.SignIn("Administrator", ""));
 		}
 
+		// The master records every product of the site's web.config, as its compatibility check counts them.
 		[Fact]
 		public void Compatibility_with_the_master_is_equal_to_the_system()
 		{
 			XmlDocument answer = m_server.Call("KnowledgeVaultService.asmx", VaultNs, "GetSiteCompatibilityWithKnowledgeMaster", "");
 			Assert.Equal("EqualToSystem", Attribute(answer, "GetSiteCompatibilityWithKnowledgeMasterResult", "Status"));
+			answer = m_server.Call("InformationService.asmx", InformationNs, "GetSystemProducts", "");
+			Assert.Equal(new[] { "Connectivity.Content", "Connectivity.Document" }, Attributes(answer, "Product", "ProductName").ToArray());
 		}
 
 		[Fact]

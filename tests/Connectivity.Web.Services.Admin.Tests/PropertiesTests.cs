@@ -44,7 +44,7 @@ namespace Connectivity.Web.Services.Admin.Tests
 			using (SystemPrincipal.Assign(token))
 			using (Transaction transaction = new Transaction(TransactionReqs.Requires, DatabaseReqs.RequiresVault))
 			{
-				long title = PropertyDefinitions.AddCustomPropertyDef(new CustomPropertyDefinition(0, (long)EntityClass.FileIteration, "Title", "nvarchar", true, null, null));
+				long title = PropertyDefinitions.AddCustomPropertyDef(new CustomPropertyDefinition(0, (long)EntityClass.FileIteration, "Release Note", "nvarchar", true, null, null));
 				Properties.AddProperty(entities[0], title, "First", "nvarchar");
 				Properties.AddProperty(entities[1], title, "Second", "nvarchar");
 

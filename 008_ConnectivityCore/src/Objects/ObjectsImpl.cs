@@ -975,6 +975,7 @@ namespace Connectivity.Core.DataAccess
 
             /// <summary>
             /// Lets every installed product seed its own master data, and then records the
+            /// products (all of them, as the master's compatibility check counts them) and the
             /// installed facilities.
             /// </summary>
             private void InitializeAllProducts()
@@ -985,6 +986,7 @@ namespace Connectivity.Core.DataAccess
                     serviceInstall.InitializeMasterData();
                 }
 
+                productFactory.SetInstalledProducts();
                 FacilitiesUtilities.SetInstalledFacilites();
             }
 
