@@ -34,12 +34,15 @@ namespace Connectivity.Core.Operations.Tests
 			string suffix = Guid.NewGuid().ToString("N").Substring(0, 6);
 			long ann = Convert.ToInt64(m_server.Scalar("INSERT INTO " + m_server.SystemDatabase + ".UserGroup (Name, FirstName, LastName, Email, CreateDate) " +
 				"VALUES ('ann" + suffix + "', 'Ann', 'Able', 'ann" + suffix + "@localhost', UTC_TIMESTAMP()); SELECT LAST_INSERT_ID()"));
+			// Bob signals the events: the mail names him.
+			long bob = Convert.ToInt64(m_server.Scalar("INSERT INTO " + m_server.SystemDatabase + ".UserGroup (Name, FirstName, LastName, CreateDate) " +
+				"VALUES ('bob" + suffix + "', 'Bob', 'Baker', UTC_TIMESTAMP()); SELECT LAST_INSERT_ID()"));
 			EventService events = new EventService();
 			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
 			{
 				events.CreateSubscription(EntityCategory, 1, 501, 0, ann);
-				events.SignalEvent(EntityCategory, 1, 501, 0, 2, "Bracket " + suffix, "File", null);
-				events.SignalEvent(EntityCategory, 1, 501, 0, 2, "Bracket " + suffix, "File", null);
+				events.SignalEvent(EntityCategory, 1, 501, 0, bob, "Bracket " + suffix, "File", null);
+				events.SignalEvent(EntityCategory, 1, 501, 0, bob, "Bracket " + suffix, "File", null);
 				// Nobody subscribed to entity 502: its event stays for a later run.
 				events.SignalEvent(EntityCategory, 1, 502, 0, 2, "Plate " + suffix, "File", null);
 			}
@@ -53,6 +56,7 @@ namespace Connectivity.Core.Operations.Tests
 			Assert.Contains("Subject: Vault event notification", mail);
 			Assert.Contains("Ann Able", mail);
 			Assert.Equal(2, mail.Split(new[] { "Object: Bracket " + suffix }, StringSplitOptions.None).Length - 1);
+			Assert.Equal(2, mail.Split(new[] { "User: Bob Baker" }, StringSplitOptions.None).Length - 1);
 			Assert.Contains("EntityDataCommandRequest.aspx?", mail);
 			Assert.DoesNotContain("Plate", mail);
 

@@ -737,9 +737,10 @@ BEGIN
   CREATE TEMPORARY TABLE tmp_sig (SignaledEventId BIGINT NOT NULL PRIMARY KEY);
   INSERT INTO tmp_sig SELECT SignaledEventId FROM SignaledEvent WHERE EventCategoryId = p_EventCategoryId AND Marked = 0;
   SELECT se.SignaledEventId, se.EventCategoryId, se.EventId, se.EntityId, se.DatabaseId, se.SignalDate, se.EntityName, se.EntityType,
-         se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), NULL, NULL, IFNULL(v.Name, '')
+         se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), su.FirstName, su.LastName, IFNULL(v.Name, '')
     FROM tmp_sig t JOIN SignaledEvent se ON se.SignaledEventId = t.SignaledEventId
     LEFT JOIN Event e ON e.EventId = se.EventId AND e.EventCategoryId = se.EventCategoryId
+    LEFT JOIN UserGroup su ON su.UserGroupId = se.UserId
     LEFT JOIN KnowledgeVault v ON v.VaultId = se.DatabaseId
    ORDER BY se.SignaledEventId;
   UPDATE SignaledEvent se JOIN tmp_sig t ON t.SignaledEventId = se.SignaledEventId SET se.Marked = 1;
@@ -763,9 +764,10 @@ BEGIN
     LEFT JOIN UserGroup u ON u.UserGroupId = s.UserId
     LEFT JOIN KnowledgeVault v ON v.VaultId = s.DatabaseId;
   SELECT se.SignaledEventId, se.EventCategoryId, se.EventId, se.EntityId, se.DatabaseId, se.SignalDate, se.EntityName, se.EntityType,
-         se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), NULL, NULL, IFNULL(v.Name, '')
+         se.NameValuePairs, se.Ticket, IFNULL(e.Name, ''), su.FirstName, su.LastName, IFNULL(v.Name, '')
     FROM tmp_sig t JOIN SignaledEvent se ON se.SignaledEventId = t.SignaledEventId
     LEFT JOIN Event e ON e.EventId = se.EventId AND e.EventCategoryId = se.EventCategoryId
+    LEFT JOIN UserGroup su ON su.UserGroupId = se.UserId
     LEFT JOIN KnowledgeVault v ON v.VaultId = se.DatabaseId
    ORDER BY se.SignaledEventId;
   UPDATE SignaledEvent se JOIN tmp_sig t ON t.SignaledEventId = se.SignaledEventId SET se.Marked = 1;
