@@ -4,6 +4,8 @@ using System.IO;
 using System.Xml;
 using Xunit;
 
+using Connectivity.Core.Database;
+using Connectivity.Core.DataAccess;
 using Connectivity.Core.Exceptions;
 using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
@@ -78,8 +80,11 @@ namespace Connectivity.Core.Operations.Tests
 			definitions.Save(stream);
 
 			WorkflowService workflows = new WorkflowService();
+			User guest;
 			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
 			{
+				using (new Transaction(TransactionReqs.RequiresNone, DatabaseReqs.RequiresSystem))
+					guest = Users.GetUserBySystemName("Guest");
 				stream.Position = 0;
 				Assert.True(workflows.RegisterWorkflowDefinitions(stream));
 				// A name is registered once.
@@ -104,9 +109,15 @@ namespace Connectivity.Core.Operations.Tests
 				workflowCase = workflows.ExecuteWorkflowCaseActivity(workflowCase, member, submit);
 				Assert.Equal(submit.NextStateId, workflowCase.CurrentStateId);
 				WorkflowActivity approve = workflows.GetWorkflowCaseActivity(workflowCase, "Approve");
+				// WorkflowErrCodes.ActionDenied: an activity none of the member's roles may run (the Guest
+				// is an Author only), an activity of another state.
+				WorkflowCaseRoutingMember author = workflows.GetWorkflowCaseRoutingMember(workflowCase, guest);
+				Assert.Equal(WorkflowErrCodes.ActionDenied, Assert.Throws<WorkflowException>(() => workflows.ExecuteWorkflowCaseActivity(workflowCase, author, approve)).Code);
 				workflows.ExecuteWorkflowCaseActivity(workflowCase, member, approve);
 				Assert.Equal(approve.NextStateId, workflows.GetWorkflowCaseByEntity(9001).CurrentStateId);
 				Assert.NotEqual(submit.NextStateId, approve.NextStateId);
+				Assert.Equal(WorkflowErrCodes.ActionDenied, Assert.Throws<WorkflowException>(() => workflows.ExecuteWorkflowCaseActivity(workflowCase, member, submit)).Code);
+				Assert.Equal(approve.NextStateId, workflows.GetWorkflowCaseByEntity(9001).CurrentStateId);
 			}
 		}
 	}

@@ -189,7 +189,8 @@ namespace Connectivity.Core.Services
         }
 
         /// <summary>
-        /// All three arguments are required before the activity is executed on the case.
+        /// All three arguments are required before the activity is executed on the case, and the
+        /// member must be allowed to run it in the case's current state.
         /// </summary>
         [Connectivity.Core.DataAccess.ServiceAPI(TransactionReqs.RequiresNew, DatabaseReqs.RequiresVault)]
         public WorkflowCase ExecuteWorkflowCaseActivity(WorkflowCase workflowCase, WorkflowCaseRoutingMember routingMember, WorkflowActivity workflowActivity)
@@ -198,6 +199,17 @@ namespace Connectivity.Core.Services
             if (workflowCase == null || routingMember == null || workflowActivity == null)
             {
                 throw new CoreException(CoreErrCodes.IllegalNullParam);
+            }
+
+            // Only an activity of the case's current state that one of the member's roles may run is executed.
+            bool allowed = false;
+            foreach (WorkflowActivity activity in WorkflowCases.GetWorkflowCaseRoutingMemberActivities(workflowCase, routingMember))
+            {
+                allowed |= activity.Id == workflowActivity.Id;
+            }
+            if (!allowed)
+            {
+                throw new WorkflowException(WorkflowErrCodes.ActionDenied);
             }
 
             // Execute workflow case
