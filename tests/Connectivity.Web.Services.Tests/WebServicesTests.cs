@@ -1,5 +1,8 @@
+using System;
+using System.IO;
 using System.Net;
 using System.Xml;
+using BackEnd.Tests;
 using Xunit;
 
 namespace Connectivity.Web.Services.Tests
@@ -57,6 +60,30 @@ namespace Connectivity.Web.Services.Tests
 			Assert.Equal("File", doc.SelectSingleNode("//*[local-name()='Operation']/@ObjectType").Value);
 			Assert.Equal("12,13", Text(doc, "ObjectID"));
 			Assert.Equal("Open", Text(doc, "Command"));
+		}
+
+		// A site whose Application_Start throws (a facility whose key isn't the code's: refused) answers
+		// each page with ASP.NET's error page, 500, instead of hanging.
+		[Fact]
+		public void A_site_whose_application_fails_to_start_answers_every_page_with_500()
+		{
+			string site = Path.Combine(Path.GetTempPath(), "webtest_" + Guid.NewGuid().ToString("N").Substring(0, 6));
+			SiteServer.Copy(Path.Combine(SiteServer.Root(), "022_ConnectivityWebServices", "site"), site);
+			string config = Path.Combine(site, "web.config");
+			File.WriteAllText(config, File.ReadAllText(config).Replace("<facilities>", "<facilities><facility name=\"Nothing\" displayname=\"Nothing\" key=\"wrong\" />"));
+			int port = SiteServer.FreePort();
+			using (SiteServer server = new SiteServer(typeof(WebHost.Program).Assembly.Location, site, port))
+			{
+				Assert.True(server.Ready(), server.Output);
+				foreach (string page in new[] { "InformationService.asmx", "EntityDataCommandRequest.aspx" })
+				{
+					HttpWebRequest request = (HttpWebRequest)WebRequest.Create("http://127.0.0.1:" + port + "/AutodeskDM/Services/" + page);
+					request.Timeout = 60000;
+					WebException refused = Assert.Throws<WebException>(() => request.GetResponse());
+					Assert.Equal(HttpStatusCode.InternalServerError, ((HttpWebResponse)refused.Response).StatusCode);
+				}
+			}
+			Directory.Delete(site, true);
 		}
 	}
 }

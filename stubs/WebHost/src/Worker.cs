@@ -162,6 +162,13 @@ namespace WebHost
 
 		public override void FlushResponse(bool finalFlush) { }
 
+		// A request ASP.NET can't run (Application_Start threw) ends here, with its error page,
+		// and not in EndOfRequest.
+		public override void CloseConnection()
+		{
+			m_done.Set();
+		}
+
 		public override void EndOfRequest()
 		{
 			m_done.Set();
