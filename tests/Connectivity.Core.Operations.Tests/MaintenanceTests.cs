@@ -152,7 +152,7 @@ namespace Connectivity.Core.Operations.Tests
 					m_server.Scalar("UPDATE `" + vault + "`.KnowledgeOption SET OptionValue = '6.0.6' WHERE OptionName = 'Database Version'");
 
 					// What MariaDB can't run (README): the database server's drives (xp_fixeddrives),
-					// attaching a database file (DBCC CHECKPRIMARYFILE).
+					// attaching a vault's files (sp_configure/xp_cmdshell, before DBCC CHECKPRIMARYFILE).
 					Assert.Equal(CoreErrCodes.DatabaseError, Assert.Throws<CoreException>(() => master.GetDBServerFixedDrives()).Code);
 					Assert.Equal(CoreErrCodes.DatabaseError, Assert.Throws<CoreException>(() => vaults.AttachKnowledgeVault(m_server.Prefix + "at", "/tmp/opstest_at.mdf", "/tmp/opstest_at.ldf", null)).Code);
 				}
