@@ -71,6 +71,37 @@ namespace Connectivity.Core.Operations.Tests
 			}
 		}
 
+		// Files the document service adds have no entity type: a default constraint (all types) is
+		// tested against them, when it is added and in a batch of their tip iterations.
+		[Fact]
+		public void A_default_constraint_is_tested_against_the_files_the_document_service_added()
+		{
+			const string DocNs = "http://AutodeskDM/Services/Document/01/02/2007/";
+			string vault = m_server.Vault("fc");
+			string header = m_server.Header(DocNs, "Administrator", "", vault);
+			string root = Attributes(m_server.Call("DocumentService.asmx", DocNs, "GetFolderRoot", "", header), "GetFolderRootResult", "Id")[0];
+			Func<string, int, System.Xml.XmlDocument> add = (name, size) => m_server.Call("DocumentService.asmx", DocNs, "AddFile", "<folderId>" + root + "</folderId><fileName>" + name +
+				"</fileName><comment /><lastWrite>2024-05-01T10:00:00Z</lastWrite><dependFileIds /><dependSources /><attachFileIds /><attachSources /><fileClassification>None</fileClassification>" +
+				"<hidden>false</hidden><fileContents>" + Convert.ToBase64String(new byte[size]) + "</fileContents>", header);
+			add("small.ipt", 5);
+			System.Xml.XmlDocument large = add("large.ipt", 20);
+			long master = long.Parse(Attributes(large, "AddFileResult", "MasterId")[0]), iteration = long.Parse(Attributes(large, "AddFileResult", "Id")[0]);
+			// The file's size, as indexing stored it (a derived definition).
+			long size = Convert.ToInt64(m_server.Scalar("SELECT PropertyDefId FROM `" + vault + "`.PropertyDef WHERE SourceId = 2 AND SystemName = 'FileSize'"));
+			Func<string> violations = () => Convert.ToString(m_server.Scalar("SELECT GROUP_CONCAT(MasterId) FROM `" + vault + "`.PropConstraintViolation"));
+
+			PropertyService properties = new PropertyService(EntityClass.FileIteration);
+			using (SystemPrincipal.Assign(SignIn("Administrator", "", vault)))
+			{
+				PropertyConstraint largest = properties.AddPropertyConstraint(size, -1, PropertyConstraintType.MaximumValue, "10");
+				Assert.Equal(master.ToString(), violations());
+				Iteration tip = new Iteration(iteration, DateTime.UtcNow, 2, "Administrator", true, master, 1, "", null, true);
+				Assert.Equal(largest.Id, Assert.IsType<PropertyConstraintFailure>(Assert.Single(properties.TestConstraints(new List<Iteration> { tip }))).PropertyConstraintId);
+				properties.DeletePropertyConstraint(largest.Id);
+				Assert.Equal("", violations());
+			}
+		}
+
 		[Fact]
 		public void The_incremental_backup_setting_stays_off_behind_its_facility_check()
 		{

@@ -459,7 +459,7 @@ BEGIN
     JOIN Iteration i ON i.IterationId = m.TipIterationId
     JOIN Entity ie ON ie.EntityId = i.IterationId
     LEFT JOIN v_User u ON u.UserGroupID = ie.CreateUserId
-   WHERE e.EntityTypeId = p_EntityTypeId;
+   WHERE IFNULL(e.EntityTypeId, -1) = p_EntityTypeId;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetEntityTypeIdsWherePropertyConstraintIsEffective(IN p_PropConstraintId BIGINT)
@@ -470,7 +470,8 @@ BEGIN
                       OR (c.EntityTypeId IS NULL AND t.EntityClassId = d.EntityClassId
                           AND NOT EXISTS (SELECT 1 FROM PropConstraint o WHERE o.EntityTypeId = t.EntityTypeId
                                             AND o.PropertyDefId = c.PropertyDefId AND o.PropConstraintDefId = c.PropConstraintDefId))
-   WHERE c.PropConstraintId = p_PropConstraintId;
+   WHERE c.PropConstraintId = p_PropConstraintId
+  UNION SELECT -1 FROM PropConstraint WHERE PropConstraintId = p_PropConstraintId AND EntityTypeId IS NULL;
 END$$
 
 CREATE OR REPLACE PROCEDURE AddRelationshipType(IN p_Id BIGINT, IN p_Name VARCHAR(255))

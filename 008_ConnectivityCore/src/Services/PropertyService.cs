@@ -161,21 +161,19 @@ namespace Connectivity.Core.Services
 			ArrayList typedIterationList;
 			foreach (Iteration iteration in iterations)
 			{
-				// Iterations are grouped by type id. A null type id is still grouped, but it never
-				// enters typeids, so untyped iterations are never tested.
-				typedIterationList = hashTypes[iteration.TypeId] as ArrayList;
+				// Iterations are grouped by type id; an untyped one (a file's) under the default
+				// type id, whose effective constraints are the default ones.
+				long iterationTypeId = iteration.TypeId ?? EntityType.DefaultId;
+				typedIterationList = hashTypes[iterationTypeId] as ArrayList;
 				if (typedIterationList == null)
 				{
 					typedIterationList = new ArrayList();
 				}
 				typedIterationList.Add(iteration);
-				hashTypes[iteration.TypeId] = typedIterationList;					// update for current typeid
-				if (iteration.TypeId != null)
+				hashTypes[iterationTypeId] = typedIterationList;					// update for current typeid
+				if (!typeids.Contains(iterationTypeId))
 				{
-					if (!typeids.Contains(iteration.TypeId.Value))
-					{
-						typeids.Add(iteration.TypeId.Value);
-					}
+					typeids.Add(iterationTypeId);
 				}
 				// The same master can appear more than once; duplicates are only passed on to the
 				// delete call.
@@ -241,7 +239,7 @@ namespace Connectivity.Core.Services
 
 						foreach (Iteration iteration in typedIterationList)
 						{
-							effectiveConstraints = lookupTypedConstraints[iteration.TypeId] as ArrayList;
+							effectiveConstraints = lookupTypedConstraints[typeid] as ArrayList;
 							// Properties are keyed by entity id, which is matched against the
 							// iteration id here.
 							ArrayList iterationProperties = hashEntityIds[iteration.IterationId] as ArrayList;
