@@ -1266,6 +1266,7 @@ namespace Autodesk.AutoCAD.Underlay
                 m_bAlreadyCalledGetFile = false;
                 ListBox.DataSource = m_sheets;
                 ListBox.DisplayMember = "Name";
+                ListBox.SelectedIndex = 0;
             }
         }
 

@@ -92,6 +92,16 @@ namespace AcUnderlay.Tests
 		}
 
 		[Fact]
+		public void AttachDialogsOkWithTheirDefaultsPlaceTheFirstItemAtItsUnitsScale()
+		{
+			// The sheet list is left as the dialog shows it; the scale is the dialog's, not asked.
+			const string Ok = "checkBoxSpecifyInsertionPt=true;checkBoxSpecifyScale=false;btn_ok\n";
+			string output = Run("DWFATTACH\n" + Plan + "\n" + Ok + "4,4\nDGNATTACH\n" + Site + "\n" + Ok + "1,2\nLIST\n");
+			Assert.Contains("item=Ground floor at=(4,4,0) scale=1 ", Line(output, "13"));
+			Assert.Contains("item=Default at=(1,2,0) scale=1000 ", Line(output, "16"));
+		}
+
+		[Fact]
 		public void DgnAttachDialogCancelledAddsNothing()
 		{
 			string output = Run("DGNATTACH\n" + Site + "\nbtn_cancel\nLIST\n");
