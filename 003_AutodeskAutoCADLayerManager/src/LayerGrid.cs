@@ -162,6 +162,16 @@ namespace Autodesk.AutoCAD.LayerManager
             new TextPropertyPainter(false)));
       }
 
+      // Mono's grid moves to the first row of an empty list that a reset fills again before it
+      // rebuilds its rows, fails there and takes no current cell after; bound anew, it has them.
+      ((IBindingList)dataSource).ListChanged += delegate(object sender, ListChangedEventArgs e)
+      {
+        if (e.ListChangedType == ListChangedType.Reset && ListManager != null && ListManager.Position < 0 && ListManager.Count > 0)
+        {
+          DataSource = null;
+          DataSource = dataSource;
+        }
+      };
       // Columns must exist before the base binding runs, and the sort handlers are hooked after,
       // so selection is saved before every later sort.
       InitializeColumns(dataSource);
@@ -472,7 +482,7 @@ namespace Autodesk.AutoCAD.LayerManager
     /// </summary>
     public void RestoreSelection()
     {
-      if (!preview_ && CurrentRowIndex >= 0)
+      if (!preview_ && ListManager.Position >= 0)
       {
         if (selectedItems_ != null || currentItem_ != null)
         {
@@ -852,7 +862,7 @@ namespace Autodesk.AutoCAD.LayerManager
     protected override void OnEnter(EventArgs e)
     {
       base.OnEnter(e);
-      if (CurrentRowIndex >= 0)
+      if (ListManager.Position >= 0)
         Invalidate(GetCurrentCellBounds());
     }
 

@@ -372,13 +372,6 @@ namespace Autodesk.AutoCAD.LayerManager
 					// replaced during a reset; the data indices are correct, so the
 					// exception is safe to swallow.
 				}
-				catch (IndexOutOfRangeException)
-				{
-					// Mono's grid reports the same as an IndexOutOfRangeException, thrown before
-					// it has rebuilt its rows; the position is in range now, so a second reset
-					// gets through to the rebuild.
-					onListChanged_(this, new ListChangedEventArgs(ListChangedType.Reset, -1, -1));
-				}
 			}
 			InvalidateFilters(null);
 		}

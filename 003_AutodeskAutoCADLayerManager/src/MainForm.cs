@@ -2153,7 +2153,7 @@ namespace Autodesk.AutoCAD.LayerManager
 
 		private void EnableIfListNotEmpty(UpdateUIEventArgs e)
 		{
-			if (gridLayers_.CurrentRowIndex < 0)
+			if (gridLayers_.ListManager.Position < 0)
 			{
 				e.Enabled = false;
 			}
@@ -2305,7 +2305,7 @@ namespace Autodesk.AutoCAD.LayerManager
 		private void ID_MENUITEM_LISTCTX_CHANGEDESCRIPTION_Update(object sender, UpdateUIEventArgs e)
 		{
 			e.Enabled = false;
-			if (gridLayers_.CurrentRowIndex < 0)
+			if (gridLayers_.ListManager.Position < 0)
 			{
 				return;
 			}

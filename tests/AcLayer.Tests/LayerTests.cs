@@ -214,6 +214,44 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void AnEmptyListShowsEmptyAndTheManagerGoesOn()
+		{
+			string[] inverted = null, searched = null, back = null;
+			bool makeCurrent = true;
+			// Inverted "All"; a click in the search box (its prompt is cleared, an empty quick
+			// filter, then "*"); a quick filter that matches nothing; then all layers again, one of
+			// them deleted.
+			string output = Run("LAYERS\n",
+				On("MainForm", f => ((CheckBox)Get(f, "checkBoxInvert_")).Checked = true),
+				On("MainForm", f =>
+				{
+					inverted = Rows(Grid(f));
+					makeCurrent = ((MenuItem)Get(f, "ID_MENUITEM_LISTCTX_MAKECURRENT")).Enabled;
+					((CheckBox)Get(f, "checkBoxInvert_")).Checked = false;
+					f.ActiveControl = (TextBox)Get(f, "editQuickFilter_");
+				}),
+				On("MainForm", f => ((TextBox)Get(f, "editQuickFilter_")).Text = "Zz*"),
+				On("MainForm", f =>
+				{
+					searched = Rows(Grid(f));
+					((TextBox)Get(f, "editQuickFilter_")).Text = "*";
+				}),
+				On("MainForm", f =>
+				{
+					DataGrid grid = Grid(f);
+					back = Rows(grid);
+					Select(grid, "Doors");
+					Click(f, "ID_MENUITEM_LISTCTX_DELETELAYER_Click");
+					Press(f, "btnOK_");
+				}));
+			Assert.Empty(inverted);
+			Assert.False(makeCurrent);
+			Assert.Empty(searched);
+			Assert.Equal(new[] { "0", "Defpoints", "Doors", "Walls", "Windows" }, back);
+			Assert.DoesNotContain(" Doors ", output);
+		}
+
+		[Fact]
 		public void HeaderClicksSortTheListAndTheOrderIsKeptForTheNextRun()
 		{
 			string[] byName = null, byOn = null, reopened = null;
