@@ -148,13 +148,13 @@ namespace Autodesk.AutoCAD.AcDxPublishUi
 			{
 				((IDxSet)template.ExtractSettings.Drawings).Add(openDrawings[filepath.ToLower()]);
 			}
-            else if(!File.Exists(filepath.ToLower()) && Application.DocumentManager.MdiActiveDocument.Name.ToLower() == filepath.ToLower())
+            else if(!File.Exists(filepath) && Application.DocumentManager.MdiActiveDocument.Name.ToLower() == filepath.ToLower())
             {
 				template.ExtractSettings.Drawings.Add(Application.DocumentManager.MdiActiveDocument.Database);
             }
 			else 
 			{
-				template.ExtractSettings.Drawings.Add(filepath.ToLower());
+				template.ExtractSettings.Drawings.Add(filepath);
 			}
 		}
 

@@ -36,12 +36,13 @@ namespace AcDxPublishUi.Tests
 		public void PublishServiceEditsATemplateAndGetsItsPathAndDrawings()
 		{
 			string old = Path.Combine(Dir, "old.blk"), saved = Path.Combine(Dir, "saved.blk");
-			File.WriteAllText(old, "DXE-TEMPLATE\n/tmp/a.dwg\n/tmp/b.dwg\n");
+			// Paths are kept as given (a case-sensitive file system tells them apart).
+			File.WriteAllText(old, "DXE-TEMPLATE\n/tmp/DWG Set/Tower-A.dwg\n/tmp/DWG Set/Tower-B.dwg\n");
 			string output = Run("BLKTEMPLATE\n" + old + "\nlistDrawings=#0;btnRemove;textBlkFile=" + saved + ";Save\n");
 			Assert.Contains("Block template dialog: OK " + saved, output);
-			Assert.Contains("drawing: /tmp/b.dwg", output);
-			Assert.DoesNotContain("drawing: /tmp/a.dwg", output);
-			Assert.Equal("DXE-TEMPLATE\n/tmp/b.dwg\n", File.ReadAllText(saved));
+			Assert.Contains("drawing: /tmp/DWG Set/Tower-B.dwg", output);
+			Assert.DoesNotContain("Tower-A", output);
+			Assert.Equal("DXE-TEMPLATE\n/tmp/DWG Set/Tower-B.dwg\n", File.ReadAllText(saved));
 		}
 
 		[Fact]
