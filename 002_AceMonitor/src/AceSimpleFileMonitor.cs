@@ -74,8 +74,8 @@ namespace AceMonitor
             // The read-only state is recorded now, so a later Changed event can tell whether the
             // attribute flipped. A file that is missing is recorded as not read-only, so if it is
             // later created read-only, the first Changed event reports ReadOnly_on.
-            if (File.Exists(fileNameAndPathLower))
-                newFile.ReadOnlyAttrib = ((Int32)File.GetAttributes(fileNameAndPathLower) & 1) == 1;
+            if (File.Exists(fileNameAndPath))
+                newFile.ReadOnlyAttrib = ((Int32)File.GetAttributes(fileNameAndPath) & 1) == 1;
             else
                 newFile.ReadOnlyAttrib = false;
             _fileList.Add(newFile);
@@ -97,8 +97,8 @@ namespace AceMonitor
             {
                 PathExtensionWatcher newWatcher = new PathExtensionWatcher();
                 // For example, ext ".mp3" becomes the filter "*.mp3".
-                String extFilter = String.Format("*{0}", ext);
-                newWatcher.watcher = new FileSystemWatcher(path, extFilter);
+                String extFilter = String.Format("*{0}", Path.GetExtension(fileNameAndPath));
+                newWatcher.watcher = new FileSystemWatcher(Path.GetDirectoryName(fileNameAndPath), extFilter);
 
                 //==========
                 // this is the part to get the Read-Only watcher            

@@ -18,10 +18,11 @@ namespace AceMonitor.Tests
         [Fact]
         public void ReportsChangeOfWatchedFileAndStopsAfterRemove()
         {
-            string dir = Path.Combine(Path.GetTempPath(), "acemonitor" + Guid.NewGuid().ToString("N"));
+            // A folder and names with capitals: watched as given, reported in lower case.
+            string dir = Path.Combine(Path.GetTempPath(), "AceMonitor " + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
-            string file = Path.Combine(dir, "watched.txt");
-            string other = Path.Combine(dir, "other.txt");
+            string file = Path.Combine(dir, "Watched.TXT");
+            string other = Path.Combine(dir, "Other.TXT");
             File.WriteAllText(file, "a");
             File.WriteAllText(other, "a");
             var events = new List<string>();
