@@ -346,8 +346,9 @@ namespace Connectivity.InventorAddin.EdmAddin
 		private void checkConnectionLinkLabel_LinkClicked(object sender, System.Windows.Forms.LinkLabelLinkClickedEventArgs e)
 		{
 			checkConnectionLinkLabel.Font = new System.Drawing.Font(checkConnectionLinkLabel.Font, checkConnectionLinkLabel.Font.Style | System.Drawing.FontStyle.Bold);
-			checkConnectionLinkLabel.LinkArea = new System.Windows.Forms.LinkArea(0,0);
+			// Focus leaves the link before it goes (Mono's link label still looks up its focused link).
 			okButton.Focus();
+			checkConnectionLinkLabel.LinkArea = new System.Windows.Forms.LinkArea(0,0);
 			checkConnectionLinkLabel.Text = checkingConnectionLabel.Text;
 			okButton.Enabled = false;
 			checkConnectionTimer.Start();			

@@ -5,8 +5,8 @@ using ClientLibraries.Tests;
 using Xunit;
 
 // 017 and the example second add-in in the host program (InventorHost.exe) as a user runs it with
-// piped commands, against a server of its own with a vault: Log In (a wrong password first), Status,
-// Log Out; a recorded log in replayed.
+// piped commands, against a server of its own with a vault: Log In (a wrong password first), Status
+// and its Check connection, Log Out; a recorded log in replayed.
 public class HostSignInTests
 {
     private static string RunHost(string input)
@@ -44,7 +44,7 @@ public class HostSignInTests
         {
             string vault = server.CreateVault("v");
             string login = "m_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=";
-            string output = RunHost("press Log In\n" + login + "wrong;OK\nOK\n" + login + ";OK\npress Status\nOK\npress Log Out\nClose\nquit\n");
+            string output = RunHost("press Log In\n" + login + "wrong;OK\nOK\n" + login + ";OK\npress Status\ncheckConnectionLinkLabel\nOK\npress Log Out\nClose\nquit\n");
 
             // The refusal (the server's fault code), nothing signed in, then the dialog again.
             int refused = output.IndexOf("  301");
@@ -56,6 +56,7 @@ public class HostSignInTests
             Assert.Contains("serverNameLabel = " + server.Host, status);
             Assert.Contains("vaultNameLabel = " + vault, status);
             Assert.Contains("userLogonNameLabel = Administrator", status);
+            Assert.Contains("checkConnectionLinkLabel = Connected", status);
             int signedOut = output.IndexOf("client add-in: signed out");
             Assert.True(signedOut > output.IndexOf("dialog: Status"), output);
             Assert.Contains("You are signed out of vault \"" + vault + "\" on server \"" + server.Host + "\" as \"Administrator\".", output.Substring(signedOut));

@@ -9,7 +9,7 @@ namespace InventorHost
     /// <summary>
     /// While a modal dialog is up, prints its title and fields and applies the next line of input:
     /// `;`-separated items, `control=value` (text for a text box, true/false for a check box) or the
-    /// name or caption of a button to click (`OK`/`Cancel` close the dialog with that result).
+    /// name or caption of a button or link label to click (`OK`/`Cancel` close the dialog with that result).
     /// </summary>
     internal class DialogAnswers
     {
@@ -86,9 +86,17 @@ namespace InventorHost
                     found[0].Text = value;
                 return;
             }
-            Button button = FindButton(dialog, item);
-            if (button != null)
-                button.PerformClick();
+            Control target = FindClickable(dialog, item);
+            LinkLabel link = target as LinkLabel;
+            if (link != null)
+            {
+                // A click on a link label: it takes the focus and raises LinkClicked for its first link.
+                link.Focus();
+                typeof(LinkLabel).GetMethod("OnLinkClicked", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(link, new object[] { new LinkLabelLinkClickedEventArgs(link.Links[0]) });
+            }
+            else if (target != null)
+                ((Button)target).PerformClick();
             else if (string.Equals(item, "OK", StringComparison.OrdinalIgnoreCase))
                 dialog.DialogResult = DialogResult.OK;
             else if (string.Equals(item, "Cancel", StringComparison.OrdinalIgnoreCase))
@@ -97,16 +105,17 @@ namespace InventorHost
                 m_out.WriteLine("no button " + item);
         }
 
-        private static Button FindButton(Control parent, string name)
+        // A visible button, or a link label that has a link, of that name or caption.
+        private static Control FindClickable(Control parent, string name)
         {
             foreach (Control c in parent.Controls)
             {
-                Button b = c as Button;
-                if (b != null && b.Visible && (b.Name == name || b.Text.Replace("&", "") == name))
-                    return b;
-                b = FindButton(c, name);
-                if (b != null)
-                    return b;
+                bool clickable = c is Button || (c is LinkLabel && ((LinkLabel)c).Links.Count > 0);
+                if (clickable && c.Visible && (c.Name == name || c.Text.Replace("&", "") == name))
+                    return c;
+                Control found = FindClickable(c, name);
+                if (found != null)
+                    return found;
             }
             return null;
         }
