@@ -9,7 +9,8 @@ using Xunit;
 // and its Check connection, Log Out; a recorded log in replayed.
 public class HostSignInTests
 {
-    private static string RunHost(string input)
+    // Writes input; with between, waits until the host has signed in, runs it, then writes then.
+    private static string RunHost(string input, Action between = null, string then = null)
     {
         string bin = AppDomain.CurrentDomain.BaseDirectory;
         string config = Path.Combine(Path.GetTempPath(), "edmhost-" + Guid.NewGuid().ToString("N"));
@@ -24,8 +25,17 @@ public class HostSignInTests
             using (Process host = Process.Start(start))
             {
                 host.StandardInput.Write(input);
+                string output = "";
+                if (between != null)
+                {
+                    string line;
+                    while ((line = host.StandardOutput.ReadLine()) != null && !line.Contains("client add-in: signed in"))
+                        output += line + "\n";
+                    between();
+                    host.StandardInput.Write(then);
+                }
                 host.StandardInput.Close();
-                string output = host.StandardOutput.ReadToEnd();
+                output += host.StandardOutput.ReadToEnd();
                 Assert.True(host.WaitForExit(60000), output);
                 return output;
             }
@@ -60,6 +70,21 @@ public class HostSignInTests
             int signedOut = output.IndexOf("client add-in: signed out");
             Assert.True(signedOut > output.IndexOf("dialog: Status"), output);
             Assert.Contains("You are signed out of vault \"" + vault + "\" on server \"" + server.Host + "\" as \"Administrator\".", output.Substring(signedOut));
+        }
+    }
+
+    [Fact]
+    public void CheckConnectionWithTheServerGoneShowsNotConnected()
+    {
+        using (ClientServer server = new ClientServer())
+        {
+            string vault = server.CreateVault("c");
+            string output = RunHost("press Log In\nm_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=;OK\n",
+                server.Dispose, "press Status\ncheckConnectionLinkLabel\nOK\nquit\n");
+
+            string status = output.Substring(output.IndexOf("dialog: Status"));
+            Assert.Contains("checkConnectionLinkLabel = Not connected", status);
+            Assert.Contains("contactYourSysAdminLabel", status);
         }
     }
 

@@ -11,6 +11,7 @@ namespace Connectivity.Common.Vault
 	public partial class VaultConnection
 	{
 		private SecurityContext m_securityContext;
+		private Exception m_signInFailure;
 
 		/// <summary>
 		/// The signed-in session (user id, ticket, server); null while signed out.
@@ -21,12 +22,22 @@ namespace Connectivity.Common.Vault
 		}
 
 		/// <summary>
+		/// Why the last SignIn answered false when the server or the way to it refused (null otherwise).
+		/// </summary>
+		public Exception SignInFailure
+		{
+			get { return m_signInFailure; }
+		}
+
+		/// <summary>
 		/// Signs in to the vault on server ("host" or "host:port"). An anonymous sign-in, allowed
 		/// only with AllowAnonymousLogin, sends no user name or password. On success the login
-		/// preferences take the values used (the password encrypted).
+		/// preferences take the values used (the password encrypted). A server that can't be reached
+		/// or refuses answers false, its fault kept in SignInFailure.
 		/// </summary>
 		public bool SignIn(string userName, string password, string vaultName, string server, bool anonymous)
 		{
+			m_signInFailure = null;
 			if (anonymous && !m_allowAnonymousLogin)
 				return false;
 			if (m_signedIn)
@@ -36,7 +47,15 @@ namespace Connectivity.Common.Vault
 
 			SecurityService service = new SecurityService();
 			service.Url = SecurityUtilities.AdjustWebMethodUrlHostName(service.Url, server);
-			service.SignIn(anonymous ? String.Empty : userName, anonymous ? String.Empty : password, vaultName);
+			try
+			{
+				service.SignIn(anonymous ? String.Empty : userName, anonymous ? String.Empty : password, vaultName);
+			}
+			catch (Exception ex)
+			{
+				m_signInFailure = ex;
+				return false;
+			}
 			SecurityHeader header = service.SecurityHeaderValue;
 			m_securityContext = new SecurityContext(header.UserId, header.Ticket, server);
 			m_signedIn = true;

@@ -51,6 +51,8 @@ namespace Connectivity.Common.Vault
 			}
 			if (signedIn)
 				m_loginPreferences.Save();
+			else if (showUIOnFailure && m_connection.SignInFailure != null)
+				CommonMessageBox.Show(m_connection.SignInFailure);
 			else if (showUIOnFailure)
 				CommonMessageBox.Show("The sign-in was refused.", null, ButtonType.OK, MessageBoxIcon.Error);
 			return signedIn;
