@@ -108,7 +108,11 @@ class Program
 		service.FileServices.RollbackFileNamingDescriptions(names);
 		service.FileServices.DeleteFileNamingScheme(scheme.Id);
 
-		// Purge: keep the latest version of the part (versions younger than a second are kept).
+		// Purge: a third version of the part, then keep the latest; version 1 stays, the assembly uses it
+		// (versions younger than a second are kept).
+		part.CheckoutLatestFileVersion(work, Environment.MachineName, partPath, "third", local, null);
+		System.IO.File.WriteAllText(partPath, "bracket, third version");
+		part.CheckinFileVersionWithDependencies("third", false, partPath, null, null, false);
 		System.Threading.Thread.Sleep(1000);
 		foreach (Purge.Restriction each in service.PurgeServices.GetFilePurgeRestrictionsByMasterIds(new long[] { part.MasterId }, 1, 0, null))
 			Console.WriteLine("Purge restriction on version " + each.FileVersionNumber + ": code " + each.Code);

@@ -30,6 +30,7 @@ namespace Connectivity.Web.Services.Document.Tests
 		public string DbPort { get; private set; }
 		public string VaultName { get; private set; }
 		public string Header { get; private set; }
+		public string FileStore { get; private set; }
 
 		public DocumentServer()
 		{
@@ -48,7 +49,8 @@ namespace Connectivity.Web.Services.Document.Tests
 			config = Regex.Replace(config, "<siteSecurity user=\"[^\"]*\" password=\"[^\"]*\"", "<siteSecurity user=\"docsite_" + Suffix + "\" password=\"pw-" + Suffix + "\"");
 			config = Regex.Replace(config, "<server value=\"127.0.0.1,\\d+\"", "<server value=\"127.0.0.1," + DbPort + "\"");
 			config = Regex.Replace(config, "<product name=\"Connectivity.Content\".*?</product>", string.Empty, RegexOptions.Singleline);
-			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + Path.Combine(m_dir, "filestore") + "\"");
+			FileStore = Path.Combine(m_dir, "filestore");
+			config = Regex.Replace(config, "<systemFileStore value=\"[^\"]*\"", "<systemFileStore value=\"" + FileStore + "\"");
 			config = Regex.Replace(config, "<systemScripts value=\"[^\"]*\"", "<systemScripts value=\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Scripts") + "\"");
 			config = config.Replace("\"../../", "\"" + root + "/");
 			if (Environment.GetEnvironmentVariable("DOCTEST_TRACE") != null)

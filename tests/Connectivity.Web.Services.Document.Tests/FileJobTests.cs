@@ -1,3 +1,7 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Text;
 using System.Xml;
 using Connectivity.Core.Exceptions;
 using Xunit;
@@ -74,6 +78,30 @@ namespace Connectivity.Web.Services.Document.Tests
 			m_server.Doc("DeleteFileVersionsByMasterIds", "<fileMasterIds><long>" + partMaster + "</long></fileMasterIds><keepCount>1</keepCount><minAge>0</minAge><comment></comment>");
 			XmlDocument versions = m_server.Doc("GetFilesByMasterId", "<fileMasterId>" + partMaster + "</fileMasterId>");
 			Assert.Equal(new[] { "1", "3" }, Attributes(versions, "File", "VerNum").ToArray());
+		}
+
+		[Fact]
+		public void Purge_removes_the_older_versions_contents_and_keeps_the_latest()
+		{
+			string folder = m_server.NewFolder("Purged");
+			string one = Id(m_server.AddFile(folder, "one.txt", "one v1"), "AddFile", "MasterId");
+			string oneLatest = Id(m_server.NewVersion(folder, one, "one v2"), "CheckinFile");
+			string two = Id(m_server.AddFile(folder, "two.txt", "two v1"), "AddFile", "MasterId");
+			m_server.NewVersion(folder, two, "two v2");
+			string twoLatest = Id(m_server.NewVersion(folder, two, "two v3"), "CheckinFile");
+
+			// one status per purged version, code 1 (purged) and the version purged
+			XmlDocument purged = m_server.Doc("DeleteFileVersionsByMasterIds", "<fileMasterIds><long>" + one + "</long><long>" + two + "</long></fileMasterIds><keepCount>1</keepCount><minAge>0</minAge><comment></comment>");
+			Assert.Equal(new[] { "1", "1", "1" }, Attributes(purged, "FileDelStatus", "Code").ToArray());
+			Assert.Equal(new[] { "one.txt1", "two.txt1", "two.txt2" }, purged.SelectNodes("//*[local-name()='FileDelStatus']/*[local-name()='File']").Cast<XmlElement>()
+				.Select(f => f.GetAttribute("Name") + f.GetAttribute("VerNum")).OrderBy(v => v).ToArray());
+			Assert.Equal("one v2", Encoding.UTF8.GetString(Convert.FromBase64String(Text(m_server.Doc("DownloadFile", "<fileId>" + oneLatest + "</fileId><allowSync>false</allowSync>"), "fileContents"))));
+			Assert.Equal("two v3", Encoding.UTF8.GetString(Convert.FromBase64String(Text(m_server.Doc("DownloadFile", "<fileId>" + twoLatest + "</fileId><allowSync>false</allowSync>"), "fileContents"))));
+			string[] stored = Directory.GetFiles(m_server.FileStore, "*", SearchOption.AllDirectories).Select(f => System.IO.File.ReadAllText(f)).ToArray();
+			Assert.Contains("one v2", stored);
+			Assert.DoesNotContain("one v1", stored);
+			Assert.DoesNotContain("two v1", stored);
+			Assert.DoesNotContain("two v2", stored);
 		}
 
 		[Fact]

@@ -904,10 +904,11 @@ BEGIN
   CALL GetFilePurgeRestrictionsByIterationIds(p_Xml);
 END$$
 
--- rows (versions purged of the master, latest version row) per master touched
+-- rows (1 purged, the purged version's row) per version purged
 CREATE OR REPLACE PROCEDURE Doc_Purge(IN p_IncludeUnpurgeable TINYINT(1), IN p_Unconditional TINYINT(1), IN p_SiteName VARCHAR(255))
 BEGIN
   DECLARE v_id BIGINT;
+  DECLARE v_purged INT DEFAULT 1;
   DECLARE v_done INT DEFAULT 0;
   DECLARE cur CURSOR FOR SELECT IterationId FROM tmp_DocPurge;
   DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_done = 1;
@@ -915,9 +916,8 @@ BEGIN
   IF NOT p_Unconditional THEN
     DELETE p FROM tmp_DocPurge p JOIN tmp_DocPurgeRestr r ON r.ChildId = p.IterationId;
   END IF;
-  DROP TEMPORARY TABLE IF EXISTS tmp_DocPurgeCount;
-  CREATE TEMPORARY TABLE tmp_DocPurgeCount (MasterId BIGINT NOT NULL PRIMARY KEY, Cnt INT NOT NULL);
-  INSERT INTO tmp_DocPurgeCount SELECT MasterId, COUNT(*) FROM tmp_DocPurge GROUP BY MasterId;
+  SELECT v_purged, f.*, s.Server AS OnSite FROM tmp_DocPurge p JOIN v_DocFile f ON f.FileIterationId = p.IterationId
+    LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName;
   OPEN cur;
   l: LOOP
     FETCH cur INTO v_id;
@@ -925,8 +925,6 @@ BEGIN
     CALL Doc_DeleteIteration(v_id);
   END LOOP;
   CLOSE cur;
-  SELECT c.Cnt, f.*, s.Server AS OnSite FROM tmp_DocPurgeCount c JOIN v_DocLatestFile f ON f.FileMasterId = c.MasterId
-    LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName;
 END$$
 
 CREATE OR REPLACE PROCEDURE PurgeFilesByMasterIds(IN p_Xml LONGTEXT, IN p_KeepCount INT, IN p_MinAge INT, IN p_IncludeUnpurgeable TINYINT(1),
