@@ -53,5 +53,23 @@ namespace Connectivity.Web.Services.Document.Tests
 			string rootId = Attribute(m_server.Doc("GetFolderRoot", ""), "GetFolderRootResult", "Id");
 			Assert.DoesNotContain(b, Attributes(m_server.Doc("GetFoldersByParentId", "<parentFolderId>" + rootId + "</parentFolderId><recurse>false</recurse>"), "Folder", "Id"));
 		}
+
+		[Fact]
+		public void Folder_moves_and_renames_that_meet_a_file_list_it_as_a_restriction()
+		{
+			string parent = m_server.NewFolder("Parent"), to = m_server.NewFolder("To");
+			string held = Attribute(m_server.Doc("AddFolder", "<name>Held</name><parentId>" + parent + "</parentId><isLibrary>false</isLibrary>"), "AddFolderResult", "Id");
+			string master = Attribute(m_server.AddFile(held, "out.txt", "out"), "AddFileResult", "MasterId");
+			m_server.Doc("CheckoutFile", "<folderId>" + held + "</folderId><fileMasterId>" + master + "</fileMasterId><machine>pc</machine><localPath>/w</localPath><comment>c</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+			m_server.AddFile(parent, "taken.txt", "taken");
+			m_server.AddFile(to, "Held", "a file named as the folder");
+
+			string move = "<folderId>" + held + "</folderId><newParentFolderId>" + to + "</newParentFolderId>";
+			XmlDocument restrictions = m_server.Doc("GetFolderMoveRestrictions", move);
+			Assert.Contains("MoveFolderDescendentCheckedOut", restrictions.OuterXml);
+			Assert.Contains("MoveFolderFolderFileNameCollision", restrictions.OuterXml);
+			Assert.Equal(Code(DocServiceErrCodes.RESTRICTED_ROLLBACK), m_server.DocFault("MoveFolder", move));
+			Assert.Contains("MoveFolderFolderFileNameCollision", m_server.Doc("GetFolderRenameRestrictions", "<folderId>" + held + "</folderId><newFolderName>taken.txt</newFolderName>").OuterXml);
+		}
 	}
 }

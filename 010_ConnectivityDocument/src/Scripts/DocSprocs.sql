@@ -284,9 +284,9 @@ BEGIN
   END IF;
 END$$
 
--- restriction rows (code, offending id, name): 6 root, 7 bad folder, 8 the name is taken,
--- 9 a file below is checked out, 15 destination below the folder, 16 destination is the folder,
--- 17 a file of that name is in the destination
+-- restriction rows (code, offending folder id, name): 6 root, 7 bad folder, 8 the name is taken,
+-- 9 a file below is checked out (its folder), 15 destination below the folder, 16 destination is the folder,
+-- 17 a file of that name is in the destination (the destination)
 CREATE OR REPLACE PROCEDURE Doc_FolderMoveRestrictions(IN p_FolderId BIGINT, IN p_NewParentId BIGINT, IN p_Name VARCHAR(255))
 BEGIN
   DECLARE v_name VARCHAR(255);
@@ -304,10 +304,10 @@ BEGIN
     INSERT INTO tmp_DocRestr SELECT 15, p_NewParentId, v_name FROM tmp_DocFolders WHERE FolderId = p_NewParentId AND FolderId <> p_FolderId;
     INSERT INTO tmp_DocRestr SELECT 8, FolderId, FolderName FROM Folder
       WHERE ParentFolderId = p_NewParentId AND FolderName = v_name AND FolderId <> p_FolderId;
-    INSERT INTO tmp_DocRestr SELECT 17, f.FileMasterId, f.FileName FROM v_DocFolderFile l JOIN v_DocLatestFile f ON f.FileMasterId = l.FileMasterId
+    INSERT INTO tmp_DocRestr SELECT 17, l.FolderId, f.FileName FROM v_DocFolderFile l JOIN v_DocLatestFile f ON f.FileMasterId = l.FileMasterId
       WHERE l.FolderId = p_NewParentId AND f.FileName = v_name;
     IF p_Name IS NULL THEN
-      INSERT INTO tmp_DocRestr SELECT 9, f.FileMasterId, f.FileName FROM tmp_DocFolders t JOIN v_DocFolderFile l ON l.FolderId = t.FolderId
+      INSERT INTO tmp_DocRestr SELECT 9, l.FolderId, f.FileName FROM tmp_DocFolders t JOIN v_DocFolderFile l ON l.FolderId = t.FolderId
         JOIN v_DocLatestFile f ON f.FileMasterId = l.FileMasterId WHERE f.CheckedOut = 1;
     END IF;
   END IF;
