@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Linq;
 using System.Xml;
 using Connectivity.Core.Exceptions;
@@ -29,7 +30,13 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal("false", m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode("//*[local-name()='PropDef'][@Id='" + titleId + "']/@IsAct").Value);
 			m_server.Doc("UnvoidPropertyDefinitions", "<propertyDefinitions><long>" + titleId + "</long></propertyDefinitions>");
 			XmlDocument group = m_server.Doc("AddPropertyGroup", "<displayName>Titles</displayName><documentColumnName>Titles</documentColumnName><state>1</state><propertyDefIds><long>" + titleId + "</long></propertyDefIds>");
-			Assert.Contains(Attribute(group, "AddPropertyGroupResult", "Id"), Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropGrp", "Id").Concat(Attributes(m_server.Doc("GetAllPropertyGroups", ""), "PropertyGroup", "Id")));
+			// the group lists its definition; the ungrouped ones (group -1) are the others
+			XmlDocument groups = m_server.Doc("GetAllPropertyGroups", "");
+			string groupDefs = "//*[local-name()='PropGrp'][@Id='{0}']//*[local-name()='PropDef']/@Id";
+			Assert.Equal(new[] { titleId }, groups.SelectNodes(string.Format(groupDefs, Attribute(group, "AddPropertyGroupResult", "Id"))).Cast<XmlNode>().Select(n => n.Value).ToArray());
+			List<string> ungrouped = groups.SelectNodes(string.Format(groupDefs, "-1")).Cast<XmlNode>().Select(n => n.Value).ToList();
+			Assert.DoesNotContain(titleId, ungrouped);
+			Assert.Contains("-30", ungrouped);
 
 			// an operator the search does not know is refused before any query (searches: SearchTests)
 			Assert.Equal(Code(DocServiceErrCodes.UnrecognizedSearchOperator), m_server.DocFault("FindFilesBySearchConditions", "<folderIds /><recurseFolders>false</recurseFolders>" +

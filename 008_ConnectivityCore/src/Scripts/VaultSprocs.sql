@@ -241,8 +241,8 @@ CREATE OR REPLACE PROCEDURE GetPropertyDefByGroup(IN p_GroupId BIGINT, IN p_Enti
 BEGIN
   CALL kv_NewPropertyDefSet();
   INSERT IGNORE INTO tmp_pd (PropertyDefId)
-    SELECT d.PropertyDefId FROM PropertyDef d JOIN PropertyGroupLink l ON l.PropertyDefID = d.PropertyDefId
-     WHERE (p_GroupId IS NULL OR l.PropertyGroupID = p_GroupId)
+    SELECT d.PropertyDefId FROM PropertyDef d LEFT JOIN PropertyGroupLink l ON l.PropertyDefID = d.PropertyDefId
+     WHERE (p_GroupId IS NULL AND l.PropertyDefID IS NULL OR l.PropertyGroupID = p_GroupId)
        AND (p_EntityClassId IS NULL OR d.EntityClassId = p_EntityClassId);
   CALL kv_EmitPropertyDefs(p_CalculateUsage);
 END$$
