@@ -60,6 +60,22 @@ namespace Connectivity.Web.Services.Document.Tests
 		}
 
 		[Fact]
+		public void A_component_answers_the_properties_its_BOM_stored()
+		{
+			string folder = m_server.NewFolder("Bolts");
+			string bom = "<bom><CompArray><Comp Id=\"1\" UniqueId=\"{6F1D9C2A-0B7E-4C55-9A31-2E8D7B6C5A40}\" XRefTyp=\"Internal\" XRefId=\"-1\" Name=\"u-bolt\" CompTyp=\"Part\" BaseUOM=\"ea\" BaseQty=\"1\" BOMStruct=\"Normal\" /></CompArray>" +
+				"<PropArray><Prop Id=\"7\" PropSetId=\"{32853F0F-3444-11D1-9E93-0060B03C1CA6}\" PropId=\"Part Number\" Name=\"Part Number\" DispName=\"Part No.\" Typ=\"Text\" /></PropArray>" +
+				"<CompAttrArray><CompAttr Id=\"1\" CompId=\"1\" PropId=\"7\" Val=\"BLT-M8\" /></CompAttrArray></bom>";
+			string fileId = Attribute(m_server.Doc("AddFile", AddFileBody(folder, "u-bolt.ipt", "bolt").Replace("<fileClassification>", bom + "<fileClassification>")), "AddFileResult", "Id");
+			// the unique id asked in another spelling
+			XmlDocument info = m_server.Doc("GetComponentProperties", "<fileId>" + fileId + "</fileId><uniqueId>6f1d9c2a0b7e4c559a312e8d7b6c5a40</uniqueId>");
+			Assert.Equal("BLT-M8", Attribute(info, "Attr", "Val"));
+			Assert.Equal("Part Number", Attribute(info, "Prop", "Name"));
+			Assert.Equal("Part No.", Attribute(info, "Prop", "DispName"));
+			Assert.Equal(Attribute(info, "Prop", "Id"), Attribute(info, "Attr", "PropId"));
+		}
+
+		[Fact]
 		public void Adding_a_file_indexes_its_properties_through_the_filter()
 		{
 			string folder = m_server.NewFolder("Indexed");

@@ -836,11 +836,36 @@ BEGIN
    WHERE a.FromId = p_FileIterationId AND a.IsDependency = 1 AND cfi.BomXml IS NOT NULL;
 END$$
 
--- component properties of a BOM are kept in its document: no rows
+-- from the BOM document of version p_FileId, for its component of unique id p_UniqueId (hyphens, braces and case
+-- aside): RS0 the properties it has values of (property id, set, id in the set, name, display name, type),
+-- RS1 the values (attribute id, component id, property id, value)
 CREATE OR REPLACE PROCEDURE GetUpdatedComponentProperties(IN p_FileId BIGINT, IN p_UniqueId VARCHAR(255))
 BEGIN
-  SELECT CAST(NULL AS SIGNED) AS PropertyDefId, NULL AS Value, '' AS A, '' AS B, '' AS C, '' AS D FROM DUAL WHERE 1 = 0;
-  SELECT '' AS A, '' AS B, CAST(NULL AS SIGNED) AS C, '' AS D FROM DUAL WHERE 1 = 0;
+  DECLARE v_bom LONGTEXT;
+  DECLARE v_comp BIGINT;
+  DECLARE v_n INT;
+  DECLARE v_i INT DEFAULT 1;
+  DECLARE v_p VARCHAR(200);
+  SET v_bom = (SELECT BomXml FROM FileIteration WHERE FileIterationId = p_FileId);
+  DROP TEMPORARY TABLE IF EXISTS tmp_DocBomProp;
+  CREATE TEMPORARY TABLE tmp_DocBomProp (Id BIGINT NULL, PropSetId VARCHAR(255) NULL, PropId VARCHAR(255) NULL, Name VARCHAR(255) NULL,
+    DisplayName VARCHAR(255) NULL, Type VARCHAR(16) NULL);
+  SET v_n = CAST(ExtractValue(COALESCE(v_bom, ''), 'count(//Property)') AS SIGNED);
+  WHILE v_i <= v_n DO
+    SET v_p = CONCAT('//Property[', v_i, ']');
+    INSERT INTO tmp_DocBomProp VALUES (CAST(ExtractValue(v_bom, CONCAT(v_p, '/@PropertyId')) AS SIGNED), ExtractValue(v_bom, CONCAT(v_p, '/@PropSetId')),
+      ExtractValue(v_bom, CONCAT(v_p, '/@PropId')), ExtractValue(v_bom, CONCAT(v_p, '/@Name')), ExtractValue(v_bom, CONCAT(v_p, '/@DisplayName')),
+      COALESCE(NULLIF(ExtractValue(v_bom, CONCAT(v_p, '/@Type')), ''), 'text'));
+    SET v_i = v_i + 1;
+  END WHILE;
+  CALL Doc_XmlRows(v_bom, 'Component', 'CompId', NULL, NULL, 'UniqueId');
+  SET v_comp = (SELECT Id1 FROM tmp_DocXml WHERE REPLACE(REPLACE(REPLACE(LOWER(Txt), '-', ''), '{', ''), '}', '')
+                                                = REPLACE(REPLACE(REPLACE(LOWER(p_UniqueId), '-', ''), '{', ''), '}', '') LIMIT 1);
+  CALL Doc_XmlRows(v_bom, 'ComponentAttribute', 'ComponentAttributeId', 'CompId', 'PropertyId', 'Value');
+  DELETE FROM tmp_DocXml WHERE NOT (Id2 <=> v_comp);
+  SELECT p.Id, p.PropSetId, p.PropId, p.Name, p.DisplayName, CONCAT(UPPER(LEFT(p.Type, 1)), LOWER(SUBSTRING(p.Type, 2))) AS Type
+    FROM tmp_DocBomProp p WHERE p.Id IN (SELECT Id3 FROM tmp_DocXml);
+  SELECT Id1, Id2, Id3, Txt FROM tmp_DocXml;
 END$$
 
 -- ---------------------------------------------------------------- purge
