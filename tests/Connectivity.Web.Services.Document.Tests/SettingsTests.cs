@@ -43,6 +43,31 @@ namespace Connectivity.Web.Services.Document.Tests
 		}
 
 		[Fact]
+		public void Unique_file_names_when_required_refuse_a_name_used_in_another_folder()
+		{
+			string u1 = m_server.NewFolder("U1"), u2 = m_server.NewFolder("U2");
+			string name = "unique" + m_server.Suffix + ".txt";
+			m_server.AddFile(u1, name, "first");
+			string other = Attribute(m_server.AddFile(u2, "other" + name, "other"), "AddFileResult", "MasterId");
+			m_server.Doc("SetUniqueFileNameRequired", "<required>true</required>");
+			try
+			{
+				string violated = Code(DocServiceErrCodes.UniqueFileNameRequiredViolated);
+				Assert.Equal(violated, m_server.DocFault("AddFile", AddFileBody(u2, name, "second")));
+				Assert.Contains("$/", m_server.Doc("GetFileRenameRestrictionsByMasterId", "<fileMasterId>" + other + "</fileMasterId><newFileName>" + name + "</newFileName>").OuterXml);
+				m_server.Doc("CheckoutFile", "<folderId>" + u2 + "</folderId><fileMasterId>" + other + "</fileMasterId><machine>pc</machine><localPath>/w/f</localPath><comment>edit</comment><downloadFile>false</downloadFile><allowSync>false</allowSync>");
+				Assert.Equal(violated, m_server.DocFault("CheckinFile", m_server.CheckinBody(other, "renamed", "other").Replace("<newFileName></newFileName>", "<newFileName>" + name + "</newFileName>")));
+				// a check-in that keeps its name is taken
+				m_server.Doc("CheckinFile", m_server.CheckinBody(other, "kept", "other v2"));
+			}
+			finally
+			{
+				m_server.Doc("SetUniqueFileNameRequired", "<required>false</required>");
+			}
+			m_server.AddFile(u2, name, "second");
+		}
+
+		[Fact]
 		public void File_naming_schemes_are_added_made_default_reserve_numbers_and_are_deleted()
 		{
 			XmlDocument added = m_server.Doc("AddFileNamingScheme", "<scheme Name=\"Drawings\" Descr=\"drawing numbers\" Prefix=\"DWG-\" Suffix=\"\" StartNum=\"7\" FieldLen=\"4\" IsDflt=\"false\" />");

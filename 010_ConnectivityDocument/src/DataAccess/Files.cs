@@ -691,6 +691,8 @@ namespace Connectivity.Document.DataAccess
               throw new DocumentException(DocServiceErrCodes.ERR_FILE_MASTER_LOCKED);
             case DocEnum.ERR_DUPE:
               throw new DocumentException(DocServiceErrCodes.ERR_FILE_ALREADY_EXIST, new string[] { newFileName });
+            case DocEnum.ERR_UNIQUE_NAME:
+              throw new DocumentException(DocServiceErrCodes.UniqueFileNameRequiredViolated, new string[] { newFileName });
             default:
               throw new DocumentException(DocServiceErrCodes.ERR_COULD_NOT_CHECKIN);
             case DocEnum.DEF_SUCCESS:

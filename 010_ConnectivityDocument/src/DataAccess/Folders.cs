@@ -400,6 +400,8 @@ namespace Connectivity.Document.DataAccess
           throw new DocumentException(DocServiceErrCodes.DOCFLDR_FILE_ADD_FAILED_CHECKEDOUT_IN_OTHER, new string[] {name});
         case 5:
           throw new DocumentException(DocServiceErrCodes.DOCSERVICE_ROOT_FOLDER_NAME_CONFLICT, new string[] {name});
+        case 6:
+          throw new DocumentException(DocServiceErrCodes.UniqueFileNameRequiredViolated, new string[] {name});
         default:
           throw new DocumentException(DocServiceErrCodes.DOCFLDR_FILE_ADD_FAILED);
         case 0:

@@ -146,6 +146,12 @@ BEGIN
   END IF;
 END$$
 
+-- 1 when the vault option "Unique File Name Required" is on and the latest version of another file master than
+-- p_MasterId is named p_Name
+CREATE OR REPLACE FUNCTION Doc_NameTaken(p_Name VARCHAR(255), p_MasterId BIGINT) RETURNS TINYINT(1) READS SQL DATA
+  RETURN LOWER(COALESCE((SELECT OptionValue FROM KnowledgeOption WHERE OptionName = 'Unique File Name Required'), 'false')) = 'true'
+    AND EXISTS (SELECT 1 FROM v_DocLatestFile WHERE FileName = p_Name AND NOT (FileMasterId <=> p_MasterId))$$
+
 -- ---------------------------------------------------------------- folders
 
 CREATE OR REPLACE PROCEDURE GetFolderRoot()
@@ -356,7 +362,7 @@ END$$
 -- ---------------------------------------------------------------- files in folders
 
 -- RS0 status: 0 added (RS1 the file), 1 folder missing, 2 a file of that name is in the folder,
--- 3 a folder of that name is there
+-- 3 a folder of that name is there, 6 unique file names are required and another file has the name
 CREATE OR REPLACE PROCEDURE AddFile(IN p_FolderId BIGINT, IN p_Active INT, IN p_Comment TEXT, IN p_CreateUserId BIGINT, IN p_LocalSpec VARCHAR(2000),
   IN p_Name VARCHAR(255), IN p_ModDate DATETIME, IN p_Checksum INT, IN p_FileSize BIGINT, IN p_BomXml LONGTEXT, IN p_FileClass BIGINT,
   IN p_Hidden TINYINT(1), IN p_SiteName VARCHAR(255))
@@ -370,6 +376,7 @@ BEGIN
   ELSEIF EXISTS (SELECT 1 FROM v_DocFolderFile l JOIN v_DocLatestFile f ON f.FileMasterId = l.FileMasterId
                   WHERE l.FolderId = p_FolderId AND f.FileName = p_Name) THEN SET v_ret = 2;
   ELSEIF EXISTS (SELECT 1 FROM Folder WHERE ParentFolderId = p_FolderId AND FolderName = p_Name) THEN SET v_ret = 3;
+  ELSEIF Doc_NameTaken(p_Name, NULL) THEN SET v_ret = 6;
   END IF;
   SELECT v_ret;
   IF v_ret = 0 THEN
@@ -484,14 +491,14 @@ BEGIN
   SELECT v_ret;
 END$$
 
--- rows (code, id, name): 1 a file of the new name is in one of the file's folders
+-- rows (code, id, name): 1 a file of the new name is in one of the file's folders, or in any folder when unique
+-- file names are required
 CREATE OR REPLACE PROCEDURE GetFileRenameRestrictions(IN p_FileMasterId BIGINT, IN p_NewFileName VARCHAR(255))
 BEGIN
   SELECT CAST(1 AS INT) AS Code, o.FileMasterId, fo.FullName
-    FROM v_DocFolderFile l JOIN Folder fo ON fo.FolderId = l.FolderId
-    JOIN v_DocFolderFile ol ON ol.FolderId = l.FolderId AND ol.FileMasterId <> l.FileMasterId
-    JOIN v_DocLatestFile o ON o.FileMasterId = ol.FileMasterId
-   WHERE l.FileMasterId = p_FileMasterId AND o.FileName = p_NewFileName;
+    FROM v_DocLatestFile o JOIN v_DocFolderFile ol ON ol.FileMasterId = o.FileMasterId JOIN Folder fo ON fo.FolderId = ol.FolderId
+   WHERE o.FileName = p_NewFileName AND o.FileMasterId <> p_FileMasterId
+     AND (Doc_NameTaken(p_NewFileName, p_FileMasterId) OR ol.FolderId IN (SELECT FolderId FROM v_DocFolderFile WHERE FileMasterId = p_FileMasterId));
 END$$
 
 -- ---------------------------------------------------------------- file lookups
@@ -644,7 +651,8 @@ BEGIN
 END$$
 
 -- RS0 status: 0 checked in (RS1 the version), 1 no such working version, 2 locked,
--- 3 another file of the new name is in one of its folders
+-- 3 another file of the new name is in one of its folders, 4 renamed where unique file names are required and
+-- another file has the new name
 CREATE OR REPLACE PROCEDURE CheckinFile(IN p_FileMasterId BIGINT, IN p_FileIterationId BIGINT, IN p_CheckinDate DATETIME, IN p_Comment TEXT,
   IN p_Checksum INT, IN p_FileSize BIGINT, IN p_NewFileName VARCHAR(255), IN p_FileClassification BIGINT, IN p_Hidden TINYINT(1),
   IN p_BomXml LONGTEXT, IN p_SiteName VARCHAR(255))
@@ -656,6 +664,8 @@ BEGIN
   ELSEIF EXISTS (SELECT 1 FROM v_DocFolderFile l JOIN v_DocFolderFile ol ON ol.FolderId = l.FolderId AND ol.FileMasterId <> l.FileMasterId
                    JOIN v_DocLatestFile o ON o.FileMasterId = ol.FileMasterId
                   WHERE l.FileMasterId = p_FileMasterId AND o.FileName = p_NewFileName) THEN SET v_ret = 3;
+  ELSEIF p_NewFileName <> (SELECT FileName FROM FileIteration WHERE FileIterationId = p_FileIterationId)
+         AND Doc_NameTaken(p_NewFileName, p_FileMasterId) THEN SET v_ret = 4;
   END IF;
   SELECT v_ret;
   IF v_ret = 0 THEN

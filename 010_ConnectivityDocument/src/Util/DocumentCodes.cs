@@ -9,6 +9,7 @@ namespace Connectivity.Document.Util
 		public const int ERR_NOTFOUND = 1;
 		public const int ERR_LOCKED = 2;
 		public const int ERR_DUPE = 3;
+		public const int ERR_UNIQUE_NAME = 4;
 	}
 
 	/// <summary>
