@@ -80,10 +80,12 @@ namespace Connectivity.Web.Services.Document.Tests
 		{
 			string folder = m_server.NewFolder("Indexed");
 			string fileId = Attribute(m_server.AddFile(folder, "sized.txt", "twelve bytes"), "AddFileResult", "Id");
-			// the filter's storage set: property 12 is the size; indexing made a file definition for it
-			XmlNode size = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
-				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12'][@Src='Derived']");
-			Assert.NotNull(size);
+			// the filter's storage set: property 12 is the size; indexing filled the definition the install made (one
+			// per set and id), the one the lookup by set, id and type finds
+			XmlNode size = Assert.Single(m_server.Doc("GetAllPropertyDefinitions", "").SelectNodes(
+				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12']").Cast<XmlNode>());
+			Assert.Equal(size.Attributes["Id"].Value, Attribute(m_server.Doc("FindPropertyDefinitionsByPropertySetIdsPropIdsAndDataTypes",
+				"<propertySetIds><string>b725f130-47ef-101a-a5f1-02608c9eebac</string></propertySetIds><propIds><string>12</string></propIds><types><string>bigint</string></types>"), "PropDef", "Id"));
 			string modified = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
 				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='14'][@Src='Derived']/@Id").Value;
 			// read back in the definitions' types: the size a long, the write time a date, the name (intrinsic -30) text,

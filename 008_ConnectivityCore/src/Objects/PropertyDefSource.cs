@@ -21,7 +21,7 @@ namespace Connectivity.Core.Objects
         Custom = 3,
 
         Group = 4,
-        Original = System,
+        Original = Derived,
         FileData = Derived,
         DisplayData = Derived,
         UserDefined = Custom,
