@@ -312,7 +312,7 @@ public partial class JobsTests
 				DevExpress.XtraGrid.GridControl grid = Find<DevExpress.XtraGrid.GridControl>((FileGeneralTabControl)files.FileView.Tabs.TabPages[0].Controls[0]);
 				Dictionary<string, string> properties = Enumerable.Range(0, grid.Rows.Count).ToDictionary(r => Convert.ToString(grid.Rows[r].Cells[0].Value), r => Convert.ToString(grid.Rows[r].Cells[1].Value));
 				Assert.Equal(name, properties["Client File Name"]);
-				Assert.Equal(Latest("$/Components/" + name).FileVersion.FileSize.ToString(), properties["FileSize"]);
+				Assert.Equal(Latest("$/Components/" + name).FileVersion.FileSize.ToString(), properties["File Size"]);
 			}
 			Assert.Empty(dialogs.Texts);
 		});
