@@ -110,6 +110,9 @@ namespace Connectivity.Explorer.Document
 			m_menu.Add("Check Out", new FileCheckOutCommand());
 			m_menu.Add("Check In...", new FileCheckInCommand());
 			m_menu.Add("Copy...", new FileCopyCommand());
+			m_menu.Add("Rename...", new FileRenameCommand());
+			m_menu.Add("Move...", new FileMoveCommand());
+			m_menu.Add("Replace...", new FileReplaceCommand());
 		}
 
 		public override ISearchProvider SearchProvider { get { return null; } }

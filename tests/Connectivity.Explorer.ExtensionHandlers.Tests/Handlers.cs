@@ -6,6 +6,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.DatabaseServices;
 using Connectivity.Explorer;
+using Connectivity.Explorer.Document;
 using Connectivity.Explorer.Framework;
 using Xunit;
 
@@ -42,6 +43,27 @@ public static class Handlers
 	{
 		Start();
 		return ExplorerApp.Instance.ExtHandlerManager.GetCommandHandler(command, fileName, "");
+	}
+
+	/// <summary>
+	/// Opens the main window on a folder of the vault's root and runs job with its files view and
+	/// the Actions menu's command of a caption (the menu as the selection leaves it).
+	/// </summary>
+	public static void InMainWindow(string folder, Action<FolderViewControl, Func<string, ToolStripMenuItem>> job)
+	{
+		ExplorerForm form = Start().CreateMainWindow();
+		form.Show();
+		try
+		{
+			form.NavigationControl.Tree.SelectedNode = form.NavigationControl.Tree.Nodes[0].Nodes.Cast<TreeNode>().Single(n => n.Text == folder);
+			job((FolderViewControl)((MultiViewControl)form.ViewControl).GetActiveControl(),
+				caption => form.ActionsMenu.DropDownItems.OfType<ToolStripMenuItem>().Single(i => i.Text == caption));
+		}
+		finally
+		{
+			form.Close();
+			form.Dispose();
+		}
 	}
 
 	public static string NewFolder()

@@ -238,76 +238,21 @@ public class InventorServerJobTests
 	}
 
 	[Fact]
-	public void Move_an_assembly_with_its_drawing_and_repair_the_drawings_reference()
-	{
-		var messages = Handlers.RunAnsweringMessages(() =>
-		{
-			string local = Designs("Move");
-			string dir = Path.Combine(local, "Move");
-			FileVersion frame = Latest("$/Move/Frame.iam");
-			IMoveExtensionHandler handler = (IMoveExtensionHandler)Handlers.For("document.move", frame.Name)[0];
-			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.MoveExtensionHandler>(handler);
-
-			// The assembly and the drawing that shows it, as the move command gathers them, and the project file.
-			ArrayList children, parents;
-			ArrayList nodes = RenameExtHandler.GetDependentOperationNodes(frame, false, null, out children, out parents);
-			new GetFileVersionDependentsHelper().GetVirtualPaths(nodes);
-			string restriction;
-			nodes.AddRange(handler.GatherAdditionalDependencies(nodes, "$/Move/Sub", out restriction));
-			Assert.Equal("", restriction);
-			Download(nodes);
-			Assert.Equal(new[] { "Frame.iam", "Frame.idw", "Designs.ipj" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
-			Assert.True(handler.CanUpdateReferences(Node(nodes, "Frame.idw")));
-			string target = Path.Combine(dir, "Sub");
-			foreach (string name in new[] { "Frame.iam", "Frame.idw" })
-			{
-				Node(nodes, name).OperationType = PluginOperationNode.FileOperationType.MoveNew;
-				Node(nodes, name).NewFilePath = target;
-			}
-
-			ArrayList results;
-			Assert.False(handler.GatherReferences(nodes, new Progress(), out results));
-			Assert.Empty(results);
-			Directory.CreateDirectory(target);
-			foreach (string name in new[] { "Frame.iam", "Frame.idw" })
-				File.Move(Node(nodes, name).LocalPath, Node(nodes, name).FullyQualifiedNewFile);
-			Assert.False(handler.UpdateReferences(nodes, new Progress(), out results));
-			Assert.Empty(results.Cast<PluginStatus>().Where(r => !r.Success));
-			Assert.Equal(new[] { Path.Combine(target, "Frame.iam") }, References(Path.Combine(target, "Frame.idw")));
-			Assert.Equal(new[] { Path.Combine(dir, "Pin.ipt"), Path.Combine(dir, "Plate.ipt") }, References(Path.Combine(target, "Frame.iam")));
-
-			// Models no project file governs: the move is refused.
-			Designs("LooseMove", false);
-			ArrayList loose = RenameExtHandler.GetDependentOperationNodes(Latest("$/LooseMove/Frame.iam"), false, null, out children, out parents);
-			new GetFileVersionDependentsHelper().GetVirtualPaths(loose);
-			Assert.Empty(handler.GatherAdditionalDependencies(loose, "$/LooseMove/Sub", out restriction));
-			Assert.Equal("No project file was found for the file.", restriction);
-		});
-		Assert.Empty(messages);
-	}
-
-	[Fact]
 	public void The_files_Copy_command_copies_an_assembly_through_its_handler_and_adds_the_copy_to_the_folder()
 	{
 		Func<string, string> choose = FileCopyCommand.ChooseName;
 		var messages = Handlers.RunAnsweringMessages(() =>
 		{
 			string local = Designs("CopyMenu");
-			Connectivity.Explorer.Framework.ExplorerForm form = Handlers.Start().CreateMainWindow();
-			form.Show();
-			try
+			Handlers.InMainWindow("CopyMenu", (files, command) =>
 			{
-				form.NavigationControl.Tree.SelectedNode = form.NavigationControl.Tree.Nodes[0].Nodes.Cast<System.Windows.Forms.TreeNode>().Single(n => n.Text == "CopyMenu");
-				FolderViewControl files = (FolderViewControl)((Connectivity.Explorer.Framework.MultiViewControl)form.ViewControl).GetActiveControl();
-				Func<System.Windows.Forms.ToolStripMenuItem> copy = () => form.ActionsMenu.DropDownItems.OfType<System.Windows.Forms.ToolStripMenuItem>().Single(i => i.Text == "Copy...");
-
 				// The project file: its handler turns the command off.
 				Assert.True(files.SelectFile("Designs.ipj"));
-				Assert.False(copy().Enabled);
+				Assert.False(command("Copy...").Enabled);
 				Assert.True(files.SelectFile("Frame.iam"));
-				Assert.True(copy().Enabled);
+				Assert.True(command("Copy...").Enabled);
 				FileCopyCommand.ChooseName = name => "Frame2.iam";
-				copy().PerformClick();
+				command("Copy...").PerformClick();
 
 				// The copy beside the assembly, referencing its parts, is in the folder with those references.
 				string dir = Path.Combine(local, "CopyMenu");
@@ -315,15 +260,62 @@ public class InventorServerJobTests
 				FileVersion added = Latest("$/CopyMenu/Frame2.iam");
 				Assert.Equal(new[] { "Pin.ipt", "Plate.ipt" }, added.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().Select(d => d.Child.Name).OrderBy(n => n).ToArray());
 				Assert.True(files.SelectFile("Frame2.iam"));
-			}
-			finally
-			{
-				form.Close();
-				form.Dispose();
-			}
+			});
 		});
 		FileCopyCommand.ChooseName = choose;
 		Assert.Empty(messages);
+	}
+
+	[Fact]
+	public void The_files_Move_command_moves_an_assembly_and_checks_in_its_drawing_repaired()
+	{
+		Func<string, string> choose = FileMoveCommand.ChooseFolder;
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string local = Designs("MoveMenu");
+			m_vault.Service.FolderServices.AddFolder(m_vault.Service.FolderServices.GetFolderByPath("$/MoveMenu"), "Sub", false);
+			FileMoveCommand.ChooseFolder = folder => folder + "/Sub";
+			Handlers.InMainWindow("MoveMenu", (files, command) =>
+			{
+				Assert.True(files.SelectFile("Frame.iam"));
+				command("Move...").PerformClick();
+			});
+			// The assembly is in Sub; its drawing's new version references it there.
+			Assert.NotNull(m_vault.Service.FileServices.FindFilebyPath("$/MoveMenu/Sub/Frame.iam"));
+			Assert.Null(m_vault.Service.FileServices.FindFilebyPath("$/MoveMenu/Frame.iam"));
+			Connectivity.Services.Document.File drawing = m_vault.Service.FileServices.FindFilebyPath("$/MoveMenu/Frame.idw");
+			Assert.False(drawing.CheckedOut);
+			Assert.Equal(2, drawing.FileVersion.VersionNumber);
+			Assert.Equal(new[] { "Frame.iam" }, ChildNames(drawing.FileVersion));
+			Assert.Equal(new[] { Path.Combine(local, "MoveMenu", "Sub", "Frame.iam") }, References(ServerCopy(drawing.FileVersion)));
+
+			// Models no project file governs: the move is refused and nothing moves.
+			Designs("LooseMoveMenu", false);
+			m_vault.Service.FolderServices.AddFolder(m_vault.Service.FolderServices.GetFolderByPath("$/LooseMoveMenu"), "Sub", false);
+			Handlers.InMainWindow("LooseMoveMenu", (files, command) =>
+			{
+				Assert.True(files.SelectFile("Frame.iam"));
+				command("Move...").PerformClick();
+			});
+			Assert.NotNull(m_vault.Service.FileServices.FindFilebyPath("$/LooseMoveMenu/Frame.iam"));
+			Assert.False(m_vault.Service.FileServices.FindFilebyPath("$/LooseMoveMenu/Frame.idw").CheckedOut);
+		});
+		FileMoveCommand.ChooseFolder = choose;
+		Assert.Equal(new[] { "No project file was found for the file." }, messages);
+	}
+
+	/// <summary>The names of the files a version references, as the server holds them.</summary>
+	private static string[] ChildNames(FileVersion version)
+	{
+		return version.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().Select(d => d.Child.Name).OrderBy(n => n).ToArray();
+	}
+
+	/// <summary>The server's copy of a version, downloaded to a new folder.</summary>
+	private static string ServerCopy(FileVersion version)
+	{
+		string dir = Handlers.NewFolder();
+		version.DownloadFileVersion(dir, null);
+		return Path.Combine(dir, version.Name);
 	}
 
 	[Fact]

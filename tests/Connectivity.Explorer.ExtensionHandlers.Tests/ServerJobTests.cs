@@ -31,15 +31,36 @@ public class ServerJobTests
 	{
 		m_vault = vault;
 		if (!vault.Service.FolderServices.FolderPathExists("$/Drawings"))
-		{
-			Connectivity.Services.Document.Folder folder = vault.NewFolder("Drawings");
-			Connectivity.Services.Document.File child = vault.AddFile(folder, "Child.dwg", DrawingText());
-			vault.AddFile(folder, "Parent.dwg", DrawingText("XREF\tChild\tChild.dwg"), new long[] { child.FileVersion.Id });
-			// A text file that also references the drawing: its reference can't be repaired.
-			Connectivity.Services.Document.File other = vault.AddFile(folder, "Other.dwg", DrawingText("HEADERVAR\tTITLE\tOther"));
-			vault.AddFile(folder, "Notes.txt", "see Other.dwg", new long[] { other.FileVersion.Id });
-			vault.AddFile(folder, "Broken.dwg", "not a drawing");
-		}
+			Drawings("Drawings");
+	}
+
+	/// <summary>
+	/// A folder of its own where Parent.dwg references Child.dwg, a text file references
+	/// Other.dwg (its reference can't be repaired), and Broken.dwg is no drawing.
+	/// </summary>
+	private void Drawings(string name)
+	{
+		Connectivity.Services.Document.Folder folder = m_vault.NewFolder(name);
+		Connectivity.Services.Document.File child = m_vault.AddFile(folder, "Child.dwg", DrawingText());
+		m_vault.AddFile(folder, "Parent.dwg", DrawingText("XREF\tChild\tChild.dwg"), new long[] { child.FileVersion.Id });
+		Connectivity.Services.Document.File other = m_vault.AddFile(folder, "Other.dwg", DrawingText("HEADERVAR\tTITLE\tOther"));
+		m_vault.AddFile(folder, "Notes.txt", "see Other.dwg", new long[] { other.FileVersion.Id });
+		m_vault.AddFile(folder, "Broken.dwg", "not a drawing");
+	}
+
+	private Connectivity.Services.Document.File Find(string path)
+	{
+		return m_vault.Service.FileServices.FindFilebyPath(path);
+	}
+
+	/// <summary>The lines of the server's copy of a file, and the names of the files it references there.</summary>
+	private static string[] ServerLines(Connectivity.Services.Document.File file, out string[] references)
+	{
+		references = file.FileVersion.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None)
+			.Cast<FileVersion.Dependency>().Select(d => d.Child.Name).OrderBy(n => n).ToArray();
+		string dir = Handlers.NewFolder();
+		file.FileVersion.DownloadFileVersion(dir, null);
+		return File.ReadAllLines(Path.Combine(dir, file.Name));
 	}
 
 	private static string DrawingText(params string[] records)
@@ -68,44 +89,6 @@ public class ServerJobTests
 				return version;
 		}
 		return null;
-	}
-
-	[Fact]
-	public void Rename_a_drawing_and_repair_the_reference_of_its_parent()
-	{
-		var messages = Handlers.RunAnsweringMessages(() =>
-		{
-			string local = SignIn();
-			FileVersion child = Latest("$/Drawings/Child.dwg");
-			IRenameExtensionHandler handler = (IRenameExtensionHandler)Handlers.For("document.rename", child.Name)[0];
-			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.RenameExtensionHandler>(handler);
-
-			// The file and the parent that references it, at their working-folder paths.
-			ArrayList nodes = handler.GetDependents(child, false);
-			Assert.Equal(new[] { "Child.dwg", "Parent.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).OrderBy(n => n).ToArray());
-			foreach (PluginOperationNode node in nodes)
-			{
-				Assert.Equal(Path.Combine(local, "Drawings", node.FileVersion.Name), node.LocalPath);
-				Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
-				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
-			}
-
-			handler.AcquireRename(child.File, "Beam.dwg", false, nodes);
-			ArrayList results;
-			Progress progress = new Progress();
-			handler.DoRename(progress, out results);
-			Assert.All(results.Cast<RenameResult>(), r => Assert.True(r.Success, r.Message));
-			Assert.True(File.Exists(Path.Combine(local, "Drawings", "Beam.dwg")));
-			// The renamed copy is made beside the old file, which the rename command then replaces in the vault.
-			Assert.True(File.Exists(Path.Combine(local, "Drawings", "Child.dwg")));
-			Assert.Contains("XREF\tChild\tBeam.dwg", File.ReadAllLines(Path.Combine(local, "Drawings", "Parent.dwg")));
-
-			// A drawing referenced by a file that is no drawing: the handler refuses the rename.
-			FileVersion other = Latest("$/Drawings/Other.dwg");
-			Exception ex = Assert.ThrowsAny<Exception>(() => handler.GetDependents(other, false));
-			Assert.Contains("Notes.txt", ex.Message);
-		});
-		Assert.Empty(messages);
 	}
 
 	private static ArrayList Download(ArrayList nodes)
@@ -157,37 +140,6 @@ public class ServerJobTests
 	}
 
 	[Fact]
-	public void Replace_a_drawings_reference_with_another_drawing()
-	{
-		var messages = Handlers.RunAnsweringMessages(() =>
-		{
-			string local = SignIn();
-			FileVersion child = Latest("$/Drawings/Child.dwg");
-			IReplaceExtensionHandler handler = (IReplaceExtensionHandler)Handlers.For("document.replace", child.Name)[0];
-			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.ReplaceExtensionHandler>(handler);
-
-			// The replaced file first, then the parents whose references change.
-			ArrayList nodes = Download(handler.GetDependents(child));
-			Assert.Equal(new[] { "Child.dwg", "Parent.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
-			string other = Path.Combine(local, "Drawings", "Other.dwg");
-			Latest("$/Drawings/Other.dwg").DownloadFileVersion(Path.GetDirectoryName(other), null);
-			Assert.Null(handler.GetReplaceFileRestriction(other));
-
-			PluginOperationNode replaced = (PluginOperationNode)nodes[0];
-			replaced.OperationType = PluginOperationNode.FileOperationType.UnchangedButReplacedDependent;
-			replaced.NewFileName = "Other.dwg";
-			ArrayList errors = handler.UpdateReferences(nodes, new Progress());
-			Assert.Empty(errors.Cast<PluginStatus>().Where(e => !e.Success));
-			Assert.Contains("XREF\tChild\tOther.dwg", File.ReadAllLines(Path.Combine(local, "Drawings", "Parent.dwg")));
-
-			// A drawing of the electrical variant can't be the replacement.
-			string electrical = Handlers.Drawing(Path.Combine(local, "Electrical.dwg"), "HEADERVAR\tFILETYPE\t2");
-			Assert.Equal("Electrical.dwg was made by another application of the CAD family and can't replace a plain drawing.", handler.GetReplaceFileRestriction(electrical));
-		});
-		Assert.Empty(messages);
-	}
-
-	[Fact]
 	public void Move_a_drawing_and_repair_the_reference_of_the_parent_left_behind()
 	{
 		var messages = Handlers.RunAnsweringMessages(() =>
@@ -221,6 +173,69 @@ public class ServerJobTests
 			Assert.Contains("XREF\tChild\tSub/Child.dwg", File.ReadAllLines(parent.LocalPath));
 		});
 		Assert.Empty(messages);
+	}
+
+	[Fact]
+	public void The_files_Rename_command_renames_a_drawing_and_checks_its_parent_in_repaired()
+	{
+		Func<string, string> choose = FileRenameCommand.ChooseName;
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			SignIn();
+			Drawings("RenameMenu");
+			FileRenameCommand.ChooseName = name => "Beam.dwg";
+			Handlers.InMainWindow("RenameMenu", (files, command) =>
+			{
+				// No handler renames a text file.
+				Assert.True(files.SelectFile("Notes.txt"));
+				Assert.False(command("Rename...").Enabled);
+				Assert.True(files.SelectFile("Child.dwg"));
+				command("Rename...").PerformClick();
+				// A drawing a text file references: the handler refuses it.
+				Assert.True(files.SelectFile("Other.dwg"));
+				command("Rename...").PerformClick();
+			});
+			Assert.Null(Find("$/RenameMenu/Child.dwg"));
+			Assert.False(Find("$/RenameMenu/Beam.dwg").CheckedOut);
+			Connectivity.Services.Document.File parent = Find("$/RenameMenu/Parent.dwg");
+			Assert.False(parent.CheckedOut);
+			string[] references;
+			Assert.Contains("XREF\tChild\tBeam.dwg", ServerLines(parent, out references));
+			Assert.Equal(new[] { "Beam.dwg" }, references);
+			Assert.False(Find("$/RenameMenu/Other.dwg").CheckedOut);
+		});
+		FileRenameCommand.ChooseName = choose;
+		Assert.Single(messages);
+		Assert.Contains("Notes.txt", messages[0]);
+	}
+
+	[Fact]
+	public void The_files_Replace_command_points_a_drawings_parent_at_another_drawing()
+	{
+		Func<string, string> choose = FileReplaceCommand.ChooseFile;
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			SignIn();
+			Drawings("ReplaceMenu");
+			m_vault.AddFile(m_vault.Service.FolderServices.GetFolderByPath("$/ReplaceMenu"), "Electrical.dwg", DrawingText("HEADERVAR\tFILETYPE\t2"));
+			Handlers.InMainWindow("ReplaceMenu", (files, command) =>
+			{
+				// A drawing of the electrical variant can't be the replacement.
+				Assert.True(files.SelectFile("Child.dwg"));
+				FileReplaceCommand.ChooseFile = path => "$/ReplaceMenu/Electrical.dwg";
+				command("Replace...").PerformClick();
+				FileReplaceCommand.ChooseFile = path => "$/ReplaceMenu/Other.dwg";
+				Assert.True(files.SelectFile("Child.dwg"));
+				command("Replace...").PerformClick();
+			});
+			Connectivity.Services.Document.File parent = Find("$/ReplaceMenu/Parent.dwg");
+			Assert.False(parent.CheckedOut);
+			string[] references;
+			Assert.Contains("XREF\tChild\tOther.dwg", ServerLines(parent, out references));
+			Assert.Equal(new[] { "Other.dwg" }, references);
+		});
+		FileReplaceCommand.ChooseFile = choose;
+		Assert.Equal(new[] { "Electrical.dwg was made by another application of the CAD family and can't replace a plain drawing." }, messages);
 	}
 
 	[Fact]
