@@ -113,6 +113,8 @@ namespace Connectivity.Explorer.Document
 			m_menu.Add("Rename...", new FileRenameCommand());
 			m_menu.Add("Move...", new FileMoveCommand());
 			m_menu.Add("Replace...", new FileReplaceCommand());
+			m_menu.Add("Batch Plot...", new FileBatchPlotCommand());
+			m_menu.Add("Update Properties", new FileUpdatePropertiesCommand());
 		}
 
 		public override ISearchProvider SearchProvider { get { return null; } }

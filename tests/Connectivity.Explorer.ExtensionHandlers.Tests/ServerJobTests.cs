@@ -239,6 +239,77 @@ public class ServerJobTests
 	}
 
 	[Fact]
+	public void The_files_Batch_Plot_command_plots_each_layout_of_a_drawing()
+	{
+		string plots = Handlers.NewFolder();
+		Environment.SetEnvironmentVariable("ACAD_PLOT_DIR", plots);
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			SignIn();
+			Drawings("PlotMenu");
+			Handlers.InMainWindow("PlotMenu", (files, command) =>
+			{
+				Assert.True(files.SelectFile("Notes.txt"));
+				Assert.False(command("Batch Plot...").Enabled);
+				Assert.True(files.SelectFile("Parent.dwg"));
+				command("Batch Plot...").PerformClick();
+				// A file that is no drawing: the handler's message.
+				Assert.True(files.SelectFile("Broken.dwg"));
+				command("Batch Plot...").PerformClick();
+			});
+		});
+		Assert.Equal(new[] { "Parent-Layout1.plt", "Parent-Model.plt" }, Directory.GetFiles(plots).Select(Path.GetFileName).OrderBy(n => n).ToArray());
+		Assert.Contains("drawing=" + Path.Combine(CurrentWorkingFolder.Instance.Retrieve("$/PlotMenu"), "Parent.dwg"), File.ReadAllLines(Path.Combine(plots, "Parent-Layout1.plt")));
+		Assert.Equal(new[] { "The file is not a valid drawing." }, messages);
+	}
+
+	[Fact]
+	public void The_files_Update_Properties_command_writes_a_property_groups_value_into_a_checked_out_drawing()
+	{
+		// The server's Create User Name maps to the drawings' summary Author.
+		ArrayList definitions = m_vault.Service.FileServices.GetAllPropertyDefinitions();
+		Connectivity.Services.Document.File.Property.Group group = new Connectivity.Services.Document.File.Property.Group("Drawn By", "DrawnBy", "nvarchar");
+		group.State = Connectivity.Services.Document.File.Property.Definition.StateEnum.InUse;
+		foreach (Connectivity.Services.Document.File.Property.Definition definition in definitions)
+		{
+			if (definition.DisplayName == "Create User Name" || definition.DisplayName == "Author")
+				group.AddChild(definition);
+		}
+		m_vault.Service.FileServices.AddPropertyGroups(new ArrayList { group });
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			SignIn();
+			Drawings("PropertiesMenu");
+			Handlers.InMainWindow("PropertiesMenu", (files, command) =>
+			{
+				// Off for a file not checked out, and for one no handler writes into.
+				Assert.True(files.SelectFile("Parent.dwg"));
+				Assert.False(command("Update Properties").Enabled);
+				foreach (string name in new[] { "Notes.txt", "Parent.dwg", "Broken.dwg" })
+				{
+					Assert.True(files.SelectFile(name));
+					command("Check Out").PerformClick();
+				}
+				Assert.True(files.SelectFile("Notes.txt"));
+				Assert.False(command("Update Properties").Enabled);
+				Assert.True(files.SelectFile("Parent.dwg"));
+				command("Update Properties").PerformClick();
+				// A file that is no drawing: the handler's reason.
+				Assert.True(files.SelectFile("Broken.dwg"));
+				command("Update Properties").PerformClick();
+			});
+			// The drawing's checked-in copy holds the value.
+			Connectivity.Services.Document.File parent = Find("$/PropertiesMenu/Parent.dwg");
+			parent.CheckinFileVersionWithDependencies("", false, Path.Combine(CurrentWorkingFolder.Instance.Retrieve("$/PropertiesMenu"), "Parent.dwg"),
+				parent.FileVersion.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().ToArray(), null, true);
+			string[] references;
+			Assert.Contains("SUMMARY\t4\tAdministrator", ServerLines(Find("$/PropertiesMenu/Parent.dwg"), out references));
+			Assert.Equal(new[] { "Child.dwg" }, references);
+		});
+		Assert.Equal(new[] { "Drawn By: written", "Drawn By: The drawing could not be opened." }, messages);
+	}
+
+	[Fact]
 	public void View_downloads_a_drawing_with_its_references_and_hands_it_to_the_viewer_launcher()
 	{
 		var messages = Handlers.RunAnsweringMessages(() =>
