@@ -88,9 +88,14 @@ namespace Connectivity.Explorer.Document
 			return data.m_formResult;
 		}
 
-		/// <summary>False (after telling the user) when a file to add is missing.</summary>
+		/// <summary>
+		/// False (after telling the user) when a file to add is missing; the files their file type's
+		/// validator refuses are left out (and its refusals shown).
+		/// </summary>
 		public bool PreChecksPassed()
 		{
+			ArrayList keep = new ArrayList();
+			ArrayList refusals = new ArrayList();
 			foreach (AddFilesForm.AddFilesVaultHierarchyItem item in m_filesToAdd)
 			{
 				if (!item.IsDirectory && !System.IO.File.Exists(item.LocalPath))
@@ -98,7 +103,16 @@ namespace Connectivity.Explorer.Document
 					CommonMessageBox.Show("The file " + item.LocalPath + " does not exist.", "Add Files");
 					return false;
 				}
+				string longMsg, shortMsg;
+				ICommandValidatorExtensionHandler validator = item.IsDirectory ? null : FileTypeHandlers.Get<ICommandValidatorExtensionHandler>("document.commandvalidator", item.Name);
+				if (validator == null || validator.ValidateAddFile(item.LocalPath, item.VirtualPath.Substring(0, item.VirtualPath.LastIndexOf('/')), out longMsg, out shortMsg))
+					keep.Add(item);
+				else
+					refusals.Add(item.Name + ": " + longMsg);
 			}
+			if (refusals.Count > 0)
+				CommonMessageBox.Show(string.Join("\n", (string[])refusals.ToArray(typeof(string))), "Add Files");
+			m_filesToAdd = keep;
 			return m_filesToAdd.Count > 0;
 		}
 

@@ -101,12 +101,16 @@ namespace Connectivity.Explorer.Document
 				ArrayList keep = new ArrayList();
 				foreach (EnhancedHierarchyItem item in SelectedFiles)
 				{
-					if (item.LocalPath != null && System.IO.File.Exists(item.LocalPath))
+					// A missing local copy, else the refusal of the file type's validator.
+					string longMsg = "noLocalCopy", shortMsg;
+					ICommandValidatorExtensionHandler validator = FileTypeHandlers.Get<ICommandValidatorExtensionHandler>("document.commandvalidator", item.Name);
+					if (item.LocalPath != null && System.IO.File.Exists(item.LocalPath)
+						&& (validator == null || validator.ValidateCheckinFile(item.LocalPath, item.VirtualPath.Substring(0, item.VirtualPath.LastIndexOf('/')), out longMsg, out shortMsg)))
 						keep.Add(item);
 					else
 					{
 						FileRestriction group = new FileRestriction(item.VirtualPath);
-						group.AddRestriction("noLocalCopy", item.LocalPath);
+						group.AddRestriction(longMsg, item.LocalPath);
 						groups.Add(group);
 					}
 				}

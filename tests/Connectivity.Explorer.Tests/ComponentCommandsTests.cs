@@ -86,7 +86,7 @@ public partial class JobsTests
 	}
 
 	[Fact]
-	public void CheckAComponentOutThenIn()
+	public void CheckAComponentOutThenInWhichItsFileTypeRefuses()
 	{
 		InProducts((form, tree, boxes) =>
 		{
@@ -97,16 +97,24 @@ public partial class JobsTests
 			Command(form, "Check Out").PerformClick();
 			Connectivity.Services.Document.File before = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam");
 			Assert.True(before.CheckedOut, "checked out");
-
-			tree.SelectedNode = tree.Nodes[0];
-			Assert.True(Command(form, "Check In...").Enabled, "check in enabled");
-			boxes.Answer = dialog => dialog is CheckInExtForm && Press(dialog, "OK");
-			Command(form, "Check In...").PerformClick();
-			Connectivity.Services.Document.File after = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam");
-			Assert.False(after.CheckedOut);
-			// A new version, and the dialog was the only one shown.
-			Assert.Equal(version + 1, after.FileVersion.VersionNumber);
-			Assert.Single(boxes.Texts);
+			try
+			{
+				// The assembly's validator (3D CAD host files are checked in from their application)
+				// refuses it after the dialog's OK: it stays checked out, no new version.
+				tree.SelectedNode = tree.Nodes[0];
+				Assert.True(Command(form, "Check In...").Enabled, "check in enabled");
+				boxes.Answer = dialog => dialog is CheckInExtForm && Press(dialog, "OK");
+				Command(form, "Check In...").PerformClick();
+				Connectivity.Services.Document.File after = m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam");
+				Assert.True(after.CheckedOut);
+				Assert.Equal(version + 1, after.FileVersion.VersionNumber);
+				Assert.Equal(2, boxes.Texts.Count);
+				Assert.Contains("must be checked in from that application", boxes.Texts[1]);
+			}
+			finally
+			{
+				m_vault.Service.FileServices.FindFilebyPath("$/Components/Frame.iam").UndoCheckout(null);
+			}
 		});
 	}
 

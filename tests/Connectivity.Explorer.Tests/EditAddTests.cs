@@ -209,20 +209,22 @@ public partial class JobsTests
 			Assert.False(ProductAddFilesDialogOptions.CreateDwfs);
 			Assert.True(ProductAddFilesDialogOptions.ExtractBom);
 
-			// Add again with a file the folder holds already: the BOM template named is not
-			// there (the add turns extraction off and says so), the server refuses the file it
-			// has and the other one is added.
-			AddFilesCommand.ChooseFiles = () => new[] { notes, bolts };
+			// Add again with a file the folder holds already and a drawing: the BOM template
+			// named is not there (the add turns extraction off and says so), the drawing's
+			// validator refuses it (drawings are added from their application), the server
+			// refuses the file it has and the other one is added.
+			AddFilesCommand.ChooseFiles = () => new[] { notes, bolts, m_vault.Write("Plan.dwg", "plan") };
 			dialogs.Answer = dialog => dialog is AddFilesExtForm && Press(dialog, "OK");
 			int shown = dialogs.Texts.Count;
 			Command(form, "Add Files...").PerformClick();
 			Assert.Equal(new[] { "Bolts.txt", "Notes.txt", "Plan.txt" }, Enumerable.Range(0, files.Grid.Rows.Count).Select(r => files.Grid.Rows[r].Cells[1].Value.ToString()).OrderBy(n => n).ToArray());
 			Assert.False(ProductAddFilesDialogOptions.ExtractBom);
 			string[] texts = dialogs.Texts.Skip(shown).ToArray();
-			Assert.Equal(3, texts.Length);
+			Assert.Equal(4, texts.Length);
 			Assert.StartsWith("Template Not Available", texts[0]);
 			Assert.StartsWith("Add Files: Settings", texts[1]);
-			Assert.StartsWith("Add Files: Notes.txt: ", texts[2]);
+			Assert.StartsWith("Add Files: Plan.dwg: Drawings must be added from the CAD application", texts[2]);
+			Assert.StartsWith("Add Files: Notes.txt: ", texts[3]);
 			Assert.Equal(1, Latest("$/Added/Notes.txt").FileVersion.VersionNumber);
 		});
 		AddFilesCommand.ChooseFiles = choose;
