@@ -348,7 +348,10 @@ namespace Connectivity.Explorer.Document
 			return GetFilteredImmediateParents(nodes, null, getLatest, File.Attributes.None);
 		}
 
-		/// <summary>The nodes of the files that reference the given nodes' files and pass filter.</summary>
+		/// <summary>
+		/// The nodes of the files that reference the given nodes' files and pass filter: the latest
+		/// checked-in version of each (an older version of a file references nothing now).
+		/// </summary>
 		public ArrayList GetFilteredImmediateParents(ArrayList nodes, FilterParentDelegate filter, bool getLatest, File.Attributes fileAttribs)
 		{
 			ArrayList result = new ArrayList();
@@ -356,7 +359,7 @@ namespace Connectivity.Explorer.Document
 			{
 				foreach (FileVersion.Dependency dependency in node.FileVersion.GetParentDependencies(false, getLatest, fileAttribs))
 				{
-					if (filter != null && !filter(dependency.Parent))
+					if (dependency.Parent.VersionNumber != dependency.Parent.File.MaxCheckedInVersionNumber || (filter != null && !filter(dependency.Parent)))
 						continue;
 					Link(dependency, result, false);
 				}

@@ -183,6 +183,12 @@ public class ServerJobTests
 		{
 			SignIn();
 			Drawings("RenameMenu");
+			// The parent's second version (renamed Main.dwg, a title added) still references the drawing.
+			Connectivity.Services.Document.File parentFile = Find("$/RenameMenu/Parent.dwg");
+			FileVersion.Dependency[] dependencies = parentFile.FileVersion.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().ToArray();
+			parentFile.CheckoutLatestFileVersion(parentFile.ParentFolders[0], "ANOTHER-PC", "/elsewhere/Parent.dwg", "", null, null);
+			m_vault.Service.FileServices.CheckinFileWithDependencies(parentFile, "titled", false,
+				m_vault.Write("Main.dwg", DrawingText("XREF\tChild\tChild.dwg", "HEADERVAR\tTITLE\tSecond")), dependencies, "Main.dwg", null, true);
 			FileRenameCommand.ChooseName = name => "Beam.dwg";
 			Handlers.InMainWindow("RenameMenu", (files, command) =>
 			{
@@ -197,10 +203,12 @@ public class ServerJobTests
 			});
 			Assert.Null(Find("$/RenameMenu/Child.dwg"));
 			Assert.False(Find("$/RenameMenu/Beam.dwg").CheckedOut);
-			Connectivity.Services.Document.File parent = Find("$/RenameMenu/Parent.dwg");
+			Connectivity.Services.Document.File parent = Find("$/RenameMenu/Main.dwg");
 			Assert.False(parent.CheckedOut);
 			string[] references;
-			Assert.Contains("XREF\tChild\tBeam.dwg", ServerLines(parent, out references));
+			string[] lines = ServerLines(parent, out references);
+			Assert.Contains("XREF\tChild\tBeam.dwg", lines);
+			Assert.Contains("HEADERVAR\tTITLE\tSecond", lines);
 			Assert.Equal(new[] { "Beam.dwg" }, references);
 			Assert.False(Find("$/RenameMenu/Other.dwg").CheckedOut);
 		});
