@@ -349,19 +349,24 @@ namespace Connectivity.Explorer.Document
 		}
 
 		/// <summary>
-		/// The nodes of the files that reference the given nodes' files and pass filter: the latest
-		/// checked-in version of each (an older version of a file references nothing now).
+		/// The nodes of the files that reference a version of the given nodes' files and pass
+		/// filter: the latest checked-in version of each (an older version of a file references
+		/// nothing now).
 		/// </summary>
 		public ArrayList GetFilteredImmediateParents(ArrayList nodes, FilterParentDelegate filter, bool getLatest, File.Attributes fileAttribs)
 		{
 			ArrayList result = new ArrayList();
 			foreach (PluginOperationNode node in new ArrayList(nodes))
 			{
-				foreach (FileVersion.Dependency dependency in node.FileVersion.GetParentDependencies(false, getLatest, fileAttribs))
+				FileVersion[] versions = (FileVersion[])Files.GetFileVersions(node.FileVersion.File).ToArray(typeof(FileVersion));
+				foreach (ArrayList dependencies in FileVersions.GetDependencyAssociations(versions, FileVersion.DependencyRelationEnum.Parents, false, getLatest, fileAttribs))
 				{
-					if (dependency.Parent.VersionNumber != dependency.Parent.File.MaxCheckedInVersionNumber || (filter != null && !filter(dependency.Parent)))
-						continue;
-					Link(dependency, result, false);
+					foreach (FileVersion.Dependency dependency in dependencies)
+					{
+						if (dependency.Parent.VersionNumber != dependency.Parent.File.MaxCheckedInVersionNumber || (filter != null && !filter(dependency.Parent)))
+							continue;
+						Link(dependency, result, false);
+					}
 				}
 			}
 			return result;

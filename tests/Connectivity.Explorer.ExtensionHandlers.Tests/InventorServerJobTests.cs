@@ -274,6 +274,12 @@ public class InventorServerJobTests
 		{
 			string local = Designs("MoveMenu");
 			m_vault.Service.FolderServices.AddFolder(m_vault.Service.FolderServices.GetFolderByPath("$/MoveMenu"), "Sub", false);
+			// The assembly's second version: its drawing references the first.
+			Connectivity.Services.Document.File frame = m_vault.Service.FileServices.FindFilebyPath("$/MoveMenu/Frame.iam");
+			FileVersion.Dependency[] parts = frame.FileVersion.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().ToArray();
+			frame.CheckoutLatestFileVersion(frame.ParentFolders[0], "ANOTHER-PC", "/elsewhere/Frame.iam", "", null, null);
+			frame.CheckinFileVersionWithDependencies("second", false, m_vault.Write("Frame.iam", Model(Path.Combine(local, "MoveMenu", "Pin.ipt"), Path.Combine(local, "MoveMenu", "Plate.ipt")) + "\n"), parts, null, true);
+			Assert.Equal(2, m_vault.Service.FileServices.FindFilebyPath("$/MoveMenu/Frame.iam").FileVersion.VersionNumber);
 			FileMoveCommand.ChooseFolder = folder => folder + "/Sub";
 			Handlers.InMainWindow("MoveMenu", (files, command) =>
 			{
