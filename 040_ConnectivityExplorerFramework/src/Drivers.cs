@@ -541,6 +541,46 @@ namespace Connectivity.Explorer.Framework
 			GridView view = m_grid.MainView as GridView;
 			if (view != null)
 				view.CustomDrawEmptyForeground += OnDrawEmpty;
+			m_defaultProviderSet.SetCommandPlugin(CommandProviderSet.ProviderType.PrintProvider, new GridPrintProvider(grid));
+		}
+
+		/// <summary>Prints the grid as it shows it (the column captions, then a line a row) through the print preview.</summary>
+		private class GridPrintProvider : IPrintProvider
+		{
+			private readonly GridControl m_grid;
+			private int m_row;
+
+			public GridPrintProvider(GridControl grid)
+			{
+				m_grid = grid;
+			}
+
+			public void PrintPreview()
+			{
+				using (System.Drawing.Printing.PrintDocument document = new System.Drawing.Printing.PrintDocument())
+				using (PrintPreviewDialog preview = new PrintPreviewDialog())
+				{
+					document.BeginPrint += delegate { m_row = -1; };
+					document.PrintPage += OnPrintPage;
+					preview.Document = document;
+					preview.ShowDialog(m_grid.FindForm());
+				}
+			}
+
+			private void OnPrintPage(object sender, System.Drawing.Printing.PrintPageEventArgs e)
+			{
+				float height = m_grid.Font.GetHeight(e.Graphics);
+				float width = e.MarginBounds.Width / (float)Math.Max(1, m_grid.Columns.Count);
+				for (float y = e.MarginBounds.Top; m_row < m_grid.Rows.Count && y + height <= e.MarginBounds.Bottom; y += height, m_row++)
+				{
+					for (int column = 0; column < m_grid.Columns.Count; column++)
+					{
+						string text = m_row < 0 ? m_grid.Columns[column].HeaderText : Convert.ToString(m_grid.Rows[m_row].Cells[column].Value);
+						e.Graphics.DrawString(text, m_grid.Font, Brushes.Black, new RectangleF(e.MarginBounds.Left + column * width, y, width, height));
+					}
+				}
+				e.HasMorePages = m_row < m_grid.Rows.Count;
+			}
 		}
 
 		public string ContextName { get; private set; }

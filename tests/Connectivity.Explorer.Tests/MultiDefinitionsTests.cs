@@ -74,4 +74,37 @@ public partial class JobsTests
 			}
 		});
 	}
+
+	[Fact]
+	public void PrintAComponentsDefinitions()
+	{
+		AddStandards();
+		InFolder("Standards", (form, files, dialogs) =>
+		{
+			MultiViewControl views = (MultiViewControl)form.ViewControl;
+			views.CaptionBar.SelectedView = "Products";
+			try
+			{
+				// Print in the Multiple Definitions dialog shows the list's print preview (here,
+				// without a printer, the platform says so in it).
+				TreeList tree = Find<TreeList>((Control)views.GetActiveControl());
+				tree.SelectedNode = tree.Nodes.Cast<TreeNode>().Single(n => n.Text.StartsWith("Rack")).Nodes[0];
+				PrintPreviewDialog preview = null;
+				dialogs.Answer = dialog =>
+				{
+					if (dialog is MultiDefinitionsForm)
+						Press(dialog, "Print");
+					preview = preview ?? dialog as PrintPreviewDialog;
+					return false;
+				};
+				Command(form, "Multiple Definitions...").PerformClick();
+				Assert.NotNull(preview.Document);
+				Assert.StartsWith("Multiple Definitions", dialogs.Texts[0]);
+			}
+			finally
+			{
+				views.CaptionBar.SelectedView = "Files";
+			}
+		});
+	}
 }
