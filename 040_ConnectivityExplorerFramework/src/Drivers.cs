@@ -668,6 +668,8 @@ namespace Connectivity.Explorer.Framework
 					column.Name = def.Key;
 					column.Caption = def.DisplayName;
 					column.VisibleIndex = columns.Count;
+					// The values are shown, not edited here.
+					column.OptionsColumn.AllowEdit = false;
 					columns.Add(column);
 				}
 				view.Columns.AddRange(columns.ToArray());

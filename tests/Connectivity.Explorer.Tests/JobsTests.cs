@@ -92,6 +92,9 @@ public partial class JobsTests : IClassFixture<Vault>
 					Assert.Equal(new[] { "Frame.iam", "Pin.ipt" }, Enumerable.Range(0, files.Grid.Rows.Count).Select(r => files.Grid.Rows[r].Cells[1].Value.ToString()).OrderBy(n => n).ToArray());
 					Assert.True(files.SelectFile("Pin.ipt"));
 					Assert.Equal("Pin.ipt", ((Connectivity.Services.Document.File)form.CurrentSelectionSet.GetSingleSelection()).Name);
+					// A name is shown, not typed into.
+					files.Grid.CurrentCell = files.Grid.Rows[0].Cells[1];
+					Assert.False(files.Grid.BeginEdit(false));
 
 					// The file's General tab lists its properties.
 					Assert.Equal("General", files.FileView.Tabs.TabPages[0].Text);
