@@ -556,14 +556,15 @@ namespace Connectivity.Explorer.Document
 			if (path != null && form != null)
 			{
 				Folder folder = Folders.GetFolderByPath(path);
-				SelectPath(form.NavigationControl, path, folder);
+				SelectPath(form, path, folder);
 			}
 			DialogResult = DialogResult.OK;
 			Close();
 		}
 
-		private static void SelectPath(NavigationControl navigation, string path, Folder folder)
+		private static void SelectPath(ExplorerForm form, string path, Folder folder)
 		{
+			NavigationControl navigation = form.NavigationControl;
 			TreeNode node = navigation.Tree.Nodes.Count > 0 ? navigation.Tree.Nodes[0] : null;
 			string[] parts = path.TrimStart('$').Trim('/').Split(new char[] { '/' }, StringSplitOptions.RemoveEmptyEntries);
 			foreach (string part in parts)
@@ -579,7 +580,11 @@ namespace Connectivity.Explorer.Document
 				}
 				node = next;
 			}
-			if (node != null)
+			// The folder selected already (an object's view shows in its place): no selection
+			// change brings its views back, so they are shown here.
+			if (node != null && node == navigation.Tree.SelectedNode)
+				form.ShowObjectView(node.Tag as IExplorerObject);
+			else if (node != null)
 				navigation.Tree.SelectedNode = node;
 		}
 	}

@@ -62,6 +62,19 @@ public partial class JobsTests
 			Assert.Equal(new[] { "$/Components" }, folders);
 			Assert.Equal("Components", form.NavigationControl.Tree.SelectedNode.Text);
 			Assert.Single(boxes.Texts);
+
+			// From the part's own view (a double-click on it), by its BOM's context menu: the
+			// folder, selected already, shows its views again.
+			typeof(TreeView).GetMethod("OnNodeMouseDoubleClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+				.Invoke(tree, new object[] { new TreeNodeMouseClickEventArgs(tree.Nodes[0].Nodes[0], MouseButtons.Left, 2, 0, 0) });
+			TabControl tabs = Find<TabControl>(form.ViewControl.Control);
+			tabs.SelectedIndex = 1;
+			TreeList bom = Find<TreeList>(tabs.TabPages[1]);
+			bom.SelectedNode = bom.Nodes[0];
+			form.BuildContextMenu(form.ViewControl.SelectionSet).Items.OfType<ToolStripMenuItem>().Single(i => i.Text == "Go To Folder...").PerformClick();
+			tabs.SelectedIndex = 0;
+			Assert.IsType<MultiViewControl>(form.ViewControl);
+			Assert.Equal(2, boxes.Texts.Count);
 		});
 	}
 
