@@ -42,6 +42,7 @@ namespace Connectivity.Explorer.Framework
 		private const string Dummy = "\u0001";
 		private readonly TreeView m_tree = new TreeView();
 		private readonly ExplorerSelectionContainer m_selectionSet = new ExplorerSelectionContainer();
+		private readonly ListView m_shortcuts = new ListView();
 		private IExplorerObject m_root;
 
 		public NavigationControl()
@@ -60,11 +61,63 @@ namespace Connectivity.Explorer.Framework
 				}
 			};
 			Controls.Add(m_tree);
+
+			// The user's shortcuts below the tree, each with its object type's image: a click
+			// shows the object's view.
+			m_shortcuts.Dock = DockStyle.Bottom;
+			m_shortcuts.Height = 120;
+			m_shortcuts.View = View.Details;
+			m_shortcuts.HeaderStyle = ColumnHeaderStyle.Nonclickable;
+			m_shortcuts.MultiSelect = false;
+			m_shortcuts.SmallImageList = m_tree.ImageList;
+			ColumnHeader caption = m_shortcuts.Columns.Add("Shortcuts");
+			m_shortcuts.Resize += delegate { caption.Width = m_shortcuts.ClientSize.Width; };
+			m_shortcuts.MouseClick += OnShortcutClick;
+			Controls.Add(m_shortcuts);
+			ExplorerApp.ShortcutMgr.ShortcutsChanged += OnShortcutsChanged;
+			OnShortcutsChanged(this, EventArgs.Empty);
 		}
 
 		public TreeView Tree
 		{
 			get { return m_tree; }
+		}
+
+		public ListView Shortcuts
+		{
+			get { return m_shortcuts; }
+		}
+
+		private void OnShortcutsChanged(object sender, EventArgs e)
+		{
+			m_shortcuts.Items.Clear();
+			foreach (Connectivity.Explorer.Framework.ShortcutMgr.Shortcut shortcut in ExplorerApp.ShortcutMgr.Shortcuts)
+				m_shortcuts.Items.Add(new ListViewItem(shortcut.Name, shortcut.ImageIndex) { Tag = shortcut });
+		}
+
+		private void OnShortcutClick(object sender, MouseEventArgs e)
+		{
+			ListViewItem item = m_shortcuts.GetItemAt(e.X, e.Y);
+			ExplorerForm form = FindForm() as ExplorerForm;
+			if (e.Button != MouseButtons.Left || item == null || form == null)
+				return;
+			try
+			{
+				IExplorerObject obj = ((Connectivity.Explorer.Framework.ShortcutMgr.Shortcut)item.Tag).Resolve();
+				if (obj != null)
+					form.ShowObjectView(obj);
+			}
+			catch (Exception ex)
+			{
+				Connectivity.Common.CommonMessageBox.Show(ex);
+			}
+		}
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing)
+				ExplorerApp.ShortcutMgr.ShortcutsChanged -= OnShortcutsChanged;
+			base.Dispose(disposing);
 		}
 
 		public ExplorerSelectionSet SelectionSet

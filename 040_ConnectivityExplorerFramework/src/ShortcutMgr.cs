@@ -6,10 +6,18 @@ namespace Connectivity.Explorer.Framework.ShortcutMgr
 	/// <summary>A shortcut to an object, kept in a folder of the shortcut list.</summary>
 	public class Shortcut
 	{
+		private readonly string m_uri;
+
 		public Shortcut(IExplorerTreenode parentFolder, object target)
 		{
 			ParentFolder = parentFolder;
 			Target = target;
+		}
+
+		/// <summary>A shortcut read back from its URI.</summary>
+		internal Shortcut(string uri, object target) : this((IExplorerTreenode)null, target)
+		{
+			m_uri = uri;
 		}
 
 		public IExplorerTreenode ParentFolder { get; private set; }
@@ -24,24 +32,51 @@ namespace Connectivity.Explorer.Framework.ShortcutMgr
 			}
 		}
 
-		/// <summary>The target's URI from its object type's resolver, or null.</summary>
-		public string Uri
+		private IObjectResolver Resolver
 		{
 			get
 			{
 				IExplorerObject obj = Target as IExplorerObject;
 				IExplorerObjectType type = obj == null ? null : ExplorerApp.Application.ExplorerTypeManager[obj.GetType()];
-				if (type == null || type.ObjectResolver == null)
-					return null;
+				return type == null ? null : type.ObjectResolver;
+			}
+		}
+
+		/// <summary>The target's URI (read back, or from its object type's resolver), or null.</summary>
+		public string Uri
+		{
+			get
+			{
+				if (m_uri != null || Resolver == null)
+					return m_uri;
 				try
 				{
-					return type.ObjectResolver.GetObjectURI(obj, ParentFolder as IExplorerObject);
+					return Resolver.GetObjectURI((IExplorerObject)Target, ParentFolder as IExplorerObject);
 				}
 				catch (ApplicationException)
 				{
 					return null;
 				}
 			}
+		}
+
+		/// <summary>The target's small image in the "stock16x16" list, from its object type's resolver; -1 without one.</summary>
+		public int ImageIndex
+		{
+			get
+			{
+				string uri = Uri;
+				if (uri == null)
+					return -1;
+				return Resolver.ResolveObjectImage(uri, Resolver.GetObjectImageMetaData((IExplorerObject)Target, ParentFolder as IExplorerObject), ImageType.Small);
+			}
+		}
+
+		/// <summary>The target as the server has it now, through its object type's resolver (null when it is gone).</summary>
+		public IExplorerObject Resolve()
+		{
+			string uri = Uri;
+			return uri == null ? null : ShortcutManager.Resolve(uri);
 		}
 	}
 
@@ -83,13 +118,13 @@ namespace Connectivity.Explorer.Framework.ShortcutMgr
 				{
 					IExplorerObject obj = Resolve(uri);
 					if (obj != null)
-						m_shortcuts.Add(new Shortcut(null, obj));
+						m_shortcuts.Add(new Shortcut(uri, obj));
 				}
 			}
 			OnChanged();
 		}
 
-		private static IExplorerObject Resolve(string uri)
+		internal static IExplorerObject Resolve(string uri)
 		{
 			foreach (IExplorerObjectType type in ExplorerApp.Application.ExplorerTypeManager.Types)
 			{

@@ -123,7 +123,7 @@ namespace Connectivity.Explorer
 			}
 		}
 
-		/// <summary>The main window over the vault's root folder; the plug-ins' LoadComplete runs once it exists.</summary>
+		/// <summary>The main window over the vault's root folder and the user's shortcuts; the plug-ins' LoadComplete runs once it exists.</summary>
 		public ExplorerForm CreateMainWindow()
 		{
 			Form = new ExplorerForm();
@@ -138,6 +138,7 @@ namespace Connectivity.Explorer
 			try
 			{
 				Form.NavigationControl.SetRoot(Folders.GetRootFolder() as IExplorerObject);
+				ExplorerApp.ShortcutMgr.Load();
 			}
 			catch (Exception ex)
 			{

@@ -132,7 +132,7 @@ public partial class JobsTests
 	}
 
 	[Fact]
-	public void AShortcutToAComponent()
+	public void AShortcutToAComponentIsListedThenOpensItsView()
 	{
 		InProducts((form, tree, boxes) =>
 		{
@@ -143,6 +143,23 @@ public partial class JobsTests
 			Connectivity.Explorer.Framework.ShortcutMgr.Shortcut shortcut = (Connectivity.Explorer.Framework.ShortcutMgr.Shortcut)ExplorerApp.ShortcutMgr.Shortcuts[count];
 			Assert.Equal("Frame", shortcut.Name);
 			Assert.StartsWith("componentpath:", shortcut.Uri);
+			// Listed in the navigation at once, with the image its object type's resolver gives.
+			ListViewItem item = form.NavigationControl.Shortcuts.Items[count];
+			Assert.Equal("Frame", item.Text);
+			Assert.Equal(Connectivity.Application.VaultBase.VaultImages.GetImageIndex(Connectivity.Application.VaultBase.VaultImages.ImageIds16.Dotnet), item.ImageIndex);
+			Assert.Empty(boxes.Texts);
+		});
+		// The next start (nothing kept in memory) reads the shortcuts back; a click shows the component's view.
+		ExplorerApp.ShortcutMgr.Reset(false);
+		InProducts((form, tree, boxes) =>
+		{
+			ListViewItem item = form.NavigationControl.Shortcuts.Items.Cast<ListViewItem>().Last();
+			Assert.Equal("Frame", item.Text);
+			typeof(Control).GetMethod("OnMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+				.Invoke(form.NavigationControl.Shortcuts, new object[] { new MouseEventArgs(MouseButtons.Left, 1, item.Bounds.X + 2, item.Bounds.Y + 2, 0) });
+			Assert.Same(ExplorerApp.Application.ExplorerTypeManager[typeof(ProductComponent)].ViewProvider.Control, form.ViewControl);
+			Control general = Find<TabControl>(form.ViewControl.Control).TabPages[0];
+			Assert.Equal("Frame.iam", ((System.Data.DataView)((DevExpress.XtraGrid.GridControl)general.Controls.Find("m_assocFilesGridControl", true).Single()).DataSource)[0]["0!84f067ca-dcfb-4864-b2bd-7a5671bf553a!nvarchar"]);
 			Assert.Empty(boxes.Texts);
 		});
 	}
