@@ -89,6 +89,16 @@ namespace Connectivity.Explorer.Document
 			string newName = ChooseName(fileVersion.Name);
 			if (string.IsNullOrEmpty(newName))
 				return;
+			// A name the folder holds is refused before the copy, which would overwrite that file's working copy.
+			Folder folder = Folders.GetFolderByPath(root.VirtualPath);
+			foreach (File file in folder.GetFiles(File.Attributes.Hidden))
+			{
+				if (string.Equals(file.Name, newName, StringComparison.OrdinalIgnoreCase))
+				{
+					CommonMessageBox.Show(folder.FullName + " holds " + file.Name + " already.", "Copy");
+					return;
+				}
+			}
 			root.NewFileName = newName;
 			ArrayList results;
 			ArrayList failures = new ArrayList();
@@ -109,7 +119,6 @@ namespace Connectivity.Explorer.Document
 			foreach (PluginVersionDependency dependency in root.ChildDependencies)
 				references.Add(dependency.OperationNode.FileVersion.Id);
 			long[] dependFileIds = references.Count == 0 ? null : (long[])references.ToArray(typeof(long));
-			Folder folder = Folders.GetFolderByPath(root.VirtualPath);
 			Folders.AddFile(folder, root.FullyQualifiedNewFile, "Copy of " + fileVersion.Name, dependFileIds,
 				dependFileIds == null ? null : new string[dependFileIds.Length], null, null, null, fileVersion.FileClass, false);
 			FileGetDependencies.Publish(context, null);

@@ -260,10 +260,18 @@ public class InventorServerJobTests
 				FileVersion added = Latest("$/CopyMenu/Frame2.iam");
 				Assert.Equal(new[] { "Pin.ipt", "Plate.ipt" }, added.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None).Cast<FileVersion.Dependency>().Select(d => d.Child.Name).OrderBy(n => n).ToArray());
 				Assert.True(files.SelectFile("Frame2.iam"));
+
+				// A name the folder holds: refused, and that file's working copy is left as it is.
+				File.SetAttributes(Path.Combine(dir, "Frame2.iam"), FileAttributes.Normal);
+				File.WriteAllText(Path.Combine(dir, "Frame2.iam"), "Frame2's own working copy");
+				Assert.True(files.SelectFile("Frame.iam"));
+				command("Copy...").PerformClick();
+				Assert.Equal("Frame2's own working copy", File.ReadAllText(Path.Combine(dir, "Frame2.iam")));
+				Assert.Equal(1, Latest("$/CopyMenu/Frame2.iam").VersionNumber);
 			});
 		});
 		FileCopyCommand.ChooseName = choose;
-		Assert.Empty(messages);
+		Assert.Equal(new[] { "$/CopyMenu holds Frame2.iam already." }, messages);
 	}
 
 	[Fact]
