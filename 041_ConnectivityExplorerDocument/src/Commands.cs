@@ -198,10 +198,10 @@ namespace Connectivity.Explorer.Document
 		{
 		}
 
-		/// <summary>New dependencies by file id (FileVersion.Dependency lists); kept with the check-in.</summary>
+		/// <summary>A new dependency by file id (a FileVersion.Dependency); added with the check-in.</summary>
 		public Hashtable NewRelationsTable { get; set; }
 
-		/// <summary>Dependencies to drop by file id.</summary>
+		/// <summary>A dependency to drop by file id (a FileVersion.Dependency).</summary>
 		public Hashtable RelationsToBreakTable { get; set; }
 
 		/// <summary>Checks in each item's local copy; returns the new versions.</summary>
@@ -215,11 +215,18 @@ namespace Connectivity.Explorer.Document
 					continue;
 				try
 				{
-					FileVersion.Dependency[] dependencies = null;
-					ArrayList added = NewRelationsTable == null ? null : NewRelationsTable[file.Id] as ArrayList;
+					// The new version keeps the file's dependencies, less the one to break, with the new one.
+					ArrayList dependencies = new ArrayList();
+					FileVersion.Dependency broken = RelationsToBreakTable == null ? null : RelationsToBreakTable[file.Id] as FileVersion.Dependency;
+					FileVersion.Dependency added = NewRelationsTable == null ? null : NewRelationsTable[file.Id] as FileVersion.Dependency;
+					foreach (FileVersion.Dependency dependency in FileVersions.GetDependencyAssociations(new FileVersion[] { item.FileVersion }, FileVersion.DependencyRelationEnum.Children, false, false, File.Attributes.Hidden)[0] ?? new ArrayList())
+					{
+						if (broken == null || dependency.Child.Id != broken.Child.Id)
+							dependencies.Add(dependency);
+					}
 					if (added != null)
-						dependencies = (FileVersion.Dependency[])added.ToArray(typeof(FileVersion.Dependency));
-					file.CheckinFileVersionWithDependencies(comment ?? string.Empty, keepCheckedOut, item.LocalPath, dependencies, item.FileVersion.BOMData, false);
+						dependencies.Add(added);
+					file.CheckinFileVersionWithDependencies(comment ?? string.Empty, keepCheckedOut, item.LocalPath, (FileVersion.Dependency[])dependencies.ToArray(typeof(FileVersion.Dependency)), item.FileVersion.BOMData, false);
 					item.FileVersion = file.FileVersion;
 					result.Add(file.FileVersion);
 					if (deleteLocal && !keepCheckedOut && System.IO.File.Exists(item.LocalPath))
