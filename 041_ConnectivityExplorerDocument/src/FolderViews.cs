@@ -183,7 +183,7 @@ namespace Connectivity.Explorer.Document
 				values[FolderViewGridState.StatusKey] = Status(file);
 				values[FolderViewGridState.NameKey] = file.Name;
 				values[FolderViewGridState.VersionKey] = file.MaxCheckedInVersionNumber;
-				values[FolderViewGridState.CheckedOutByKey] = file.CheckedOut ? file.CheckedOutMachine : string.Empty;
+				values[FolderViewGridState.CheckedOutByKey] = file.CheckedOut ? file.FileVersion.CreateUserName : string.Empty;
 				values[FolderViewGridState.CommentKey] = file.FileVersion.Comment;
 				values[FolderViewGridState.TypeKey] = System.IO.Path.GetExtension(file.Name).TrimStart('.').ToUpperInvariant();
 				versionIds.Add(file.FileVersion.Id);

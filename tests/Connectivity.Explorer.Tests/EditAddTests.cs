@@ -249,6 +249,9 @@ public partial class JobsTests
 				SelectFiles(files, "Cover.txt", "Index.txt", "Parts.txt");
 				Assert.False(Command(form, "Check In...").Enabled);
 				Command(form, "Check Out").PerformClick();
+				// The files view shows who has them checked out.
+				int checkedOutBy = files.Grid.Columns.Cast<DataGridViewColumn>().Single(c => c.HeaderText == "Checked Out By").Index;
+				Assert.All(files.Grid.Rows.Cast<DataGridViewRow>(), r => Assert.Equal("Administrator", r.Cells[checkedOutBy].Value));
 				foreach (string name in new[] { "Cover.txt", "Index.txt", "Parts.txt" })
 				{
 					Assert.True(Latest("$/Sheets/" + name).CheckedOut, name);
