@@ -219,6 +219,11 @@ public partial class JobsTests : IClassFixture<Vault>
 						tabs.SelectedIndex = 1;
 						TreeList bom = Find<TreeList>(tabs.TabPages[1]);
 						Assert.Contains(bom.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>()), n => n.Text.StartsWith("Pin"));
+						// View: the file's name under an empty heading.
+						tabs.SelectedIndex = 3;
+						Assert.Equal("", tabs.TabPages[3].Controls.Find("m_fileNamelabel", true).Single().Text);
+						Assert.Equal("Frame.iam", tabs.TabPages[3].Controls.Find("m_viewerFileNameLabel", true).Single().Text);
+						tabs.SelectedIndex = 0;
 					}
 					// A click on the navigation's folder goes back to its views.
 					typeof(TreeView).GetMethod("OnNodeMouseClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
