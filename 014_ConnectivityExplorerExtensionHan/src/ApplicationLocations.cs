@@ -126,8 +126,8 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
         }
 
         /// <summary>
-        /// Unlike the lookups above, this reads the current user's hive and has no catch, so a
-        /// missing key throws.
+        /// Unlike the lookups above, this reads the current user's hive; with no host run yet
+        /// (no key or no value) it gives an empty path.
         /// </summary>
         public static string GetLastRunInventorPath()
         {
@@ -135,7 +135,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
             string regKey = @"Software\Autodesk\Inventor\Current Version";
             RegistryKey currentUser = Registry.CurrentUser;
             RegistryKey current = currentUser.OpenSubKey(regKey);
-            return (string)current.GetValue("Executable");
+            return current == null ? string.Empty : (string)current.GetValue("Executable", string.Empty);
         }
     }
 }

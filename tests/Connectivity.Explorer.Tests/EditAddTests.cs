@@ -131,7 +131,7 @@ public partial class JobsTests
 			Command(form, "Edit").PerformClick();
 			Assert.True(System.IO.File.Exists(Path.Combine(components, "Pin.ipt")));
 			Assert.False(Latest("$/Components/Frame.iam").CheckedOut);
-			Assert.Single(boxes.Texts);
+			Assert.Contains("The 3D CAD application is not installed.", Assert.Single(boxes.Texts));
 
 			// View and View in Window of the assembly, then of its part (no DWF to show in a
 			// window): the handler downloads the file to its viewer folder and hands it to its
