@@ -237,8 +237,9 @@ public partial class JobsTests
 		if (!m_vault.Service.FolderServices.FolderPathExists("$/Sheets"))
 		{
 			Connectivity.Services.Document.Folder sheets = m_vault.NewFolder("Sheets");
-			foreach (string name in new[] { "Cover.txt", "Index.txt", "Parts.txt" })
-				m_vault.AddFile(sheets, name, name);
+			Connectivity.Services.Document.File cover = m_vault.AddFile(sheets, "Cover.txt", "Cover.txt");
+			m_vault.AddFile(sheets, "Index.txt", "Index.txt", new[] { cover.FileVersion.Id });
+			m_vault.AddFile(sheets, "Parts.txt", "Parts.txt");
 		}
 		string local = CurrentWorkingFolder.Instance.Retrieve("$/Sheets");
 		try
@@ -292,6 +293,9 @@ public partial class JobsTests
 					Assert.Equal(2, file.FileVersion.VersionNumber);
 					Assert.Equal("sheets revised", file.FileVersion.Comment);
 				}
+				// The new version keeps the file's reference.
+				Assert.Equal("Cover.txt", Assert.Single(Latest("$/Sheets/Index.txt").FileVersion.GetChildDependencies(false, false, Connectivity.Services.Document.File.Attributes.None)
+					.Cast<Connectivity.Services.Document.FileVersion.Dependency>()).Child.Name);
 				Assert.True(Latest("$/Sheets/Parts.txt").CheckedOut);
 				Assert.Contains(dialogs.Texts, t => t.StartsWith("Check In: ") && t.Contains("Parts.txt") && t.Contains("can't be checked in"));
 			});
