@@ -16,25 +16,14 @@ namespace Connectivity.Explorer.Document
 	/// missing), each page the handler lists printed as the handler sets it up. Off where the
 	/// file type has no print handler.
 	/// </summary>
-	public class FileBatchPlotCommand : ExplorerCommand
+	public class FileBatchPlotCommand : FileHandlerCommand<IPrintHandler>
 	{
-		private static IPrintHandler Handler(FileVersion fileVersion)
+		public FileBatchPlotCommand() : base("document.batchplot")
 		{
-			return fileVersion == null ? null : FileTypeHandlers.Get<IPrintHandler>("document.batchplot", fileVersion.Name);
 		}
 
-		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		protected override void Execute(ExplorerCommandContext context, FileVersion fileVersion, IPrintHandler handler)
 		{
-			commandState.Visible = true;
-			commandState.Enabled = Handler(FileOperation.Selected(context)) != null;
-		}
-
-		public override void OnExecute(ExplorerCommandContext context)
-		{
-			FileVersion fileVersion = FileOperation.Selected(context);
-			IPrintHandler handler = Handler(fileVersion);
-			if (handler == null)
-				return;
 			try
 			{
 				ArrayList nodes = new GetFileVersionDependentsHelper(fileVersion).GetChildDependents(true, false, File.Attributes.None);

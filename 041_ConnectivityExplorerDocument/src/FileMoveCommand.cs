@@ -14,28 +14,17 @@ namespace Connectivity.Explorer.Document
 	/// references of the files that use it repaired by the handler; those are checked in. Off
 	/// where the file type has no move handler.
 	/// </summary>
-	public class FileMoveCommand : ExplorerCommand
+	public class FileMoveCommand : FileHandlerCommand<IMoveExtensionHandler>
 	{
 		/// <summary>Asks for the vault folder to move to (replaced by tests); null cancels.</summary>
 		public static Func<string, string> ChooseFolder = folder => FileOperation.Prompt("Move to vault folder", folder);
 
-		private static IMoveExtensionHandler Handler(FileVersion fileVersion)
+		public FileMoveCommand() : base("document.move")
 		{
-			return fileVersion == null ? null : FileTypeHandlers.Get<IMoveExtensionHandler>("document.move", fileVersion.Name);
 		}
 
-		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		protected override void Execute(ExplorerCommandContext context, FileVersion fileVersion, IMoveExtensionHandler handler)
 		{
-			commandState.Visible = true;
-			commandState.Enabled = Handler(FileOperation.Selected(context)) != null;
-		}
-
-		public override void OnExecute(ExplorerCommandContext context)
-		{
-			FileVersion fileVersion = FileOperation.Selected(context);
-			IMoveExtensionHandler handler = Handler(fileVersion);
-			if (handler == null)
-				return;
 			Hashtable checkedOut = new Hashtable();
 			try
 			{

@@ -10,6 +10,44 @@ using File = Connectivity.Services.Document.File;
 namespace Connectivity.Explorer.Document
 {
 	/// <summary>
+	/// A file command that hands the one selected file to its file type's handler of the command's
+	/// key: on where the file type has one.
+	/// </summary>
+	public abstract class FileHandlerCommand<T> : ExplorerCommand where T : class
+	{
+		private readonly string m_key;
+
+		protected FileHandlerCommand(string key)
+		{
+			m_key = key;
+		}
+
+		protected virtual T Handler(FileVersion fileVersion)
+		{
+			return fileVersion == null ? null : FileTypeHandlers.Get<T>(m_key, fileVersion.Name);
+		}
+
+		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		{
+			// The selected file as the view holds it: the server is asked when the command runs.
+			ArrayList objects = context.CurrentSelectionSet == null ? new ArrayList() : context.CurrentSelectionSet.Objects;
+			File file = objects.Count == 1 ? objects[0] as File : null;
+			commandState.Visible = true;
+			commandState.Enabled = file != null && Handler(file.FileVersion) != null;
+		}
+
+		public override void OnExecute(ExplorerCommandContext context)
+		{
+			FileVersion fileVersion = FileOperation.Selected(context);
+			T handler = Handler(fileVersion);
+			if (handler != null)
+				Execute(context, fileVersion, handler);
+		}
+
+		protected abstract void Execute(ExplorerCommandContext context, FileVersion fileVersion, T handler);
+	}
+
+	/// <summary>
 	/// What the file commands that hand a file to its type's handler share (Rename..., Move...,
 	/// Replace..., Batch Plot..., Update Properties): the one selected file, the prompt for the one
 	/// value a command asks, the local copies of the handler's nodes, and the check-outs and

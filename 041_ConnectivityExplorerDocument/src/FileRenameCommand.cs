@@ -13,28 +13,17 @@ namespace Connectivity.Explorer.Document
 	/// beside the old one and repairs their references; the file is then checked in under its new
 	/// name, and its parents with their repaired copies. Off where the file type has no rename handler.
 	/// </summary>
-	public class FileRenameCommand : ExplorerCommand
+	public class FileRenameCommand : FileHandlerCommand<IRenameExtensionHandler>
 	{
 		/// <summary>Asks for the new name (replaced by tests); null cancels.</summary>
 		public static Func<string, string> ChooseName = name => FileOperation.Prompt("Rename " + name, name);
 
-		private static IRenameExtensionHandler Handler(FileVersion fileVersion)
+		public FileRenameCommand() : base("document.rename")
 		{
-			return fileVersion == null ? null : FileTypeHandlers.Get<IRenameExtensionHandler>("document.rename", fileVersion.Name);
 		}
 
-		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		protected override void Execute(ExplorerCommandContext context, FileVersion fileVersion, IRenameExtensionHandler handler)
 		{
-			commandState.Visible = true;
-			commandState.Enabled = Handler(FileOperation.Selected(context)) != null;
-		}
-
-		public override void OnExecute(ExplorerCommandContext context)
-		{
-			FileVersion fileVersion = FileOperation.Selected(context);
-			IRenameExtensionHandler handler = Handler(fileVersion);
-			if (handler == null)
-				return;
 			Hashtable checkedOut = new Hashtable();
 			try
 			{

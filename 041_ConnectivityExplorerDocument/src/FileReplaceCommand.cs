@@ -13,28 +13,17 @@ namespace Connectivity.Explorer.Document
 	/// validates the replacement, then repoints the parents' references; the parents are checked
 	/// in referencing the replacement. Off where the file type has no replace handler.
 	/// </summary>
-	public class FileReplaceCommand : ExplorerCommand
+	public class FileReplaceCommand : FileHandlerCommand<IReplaceExtensionHandler>
 	{
 		/// <summary>Asks for the vault path of the replacing file (replaced by tests); null cancels.</summary>
 		public static Func<string, string> ChooseFile = path => FileOperation.Prompt("Replace " + path + " with", path);
 
-		private static IReplaceExtensionHandler Handler(FileVersion fileVersion)
+		public FileReplaceCommand() : base("document.replace")
 		{
-			return fileVersion == null ? null : FileTypeHandlers.Get<IReplaceExtensionHandler>("document.replace", fileVersion.Name);
 		}
 
-		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		protected override void Execute(ExplorerCommandContext context, FileVersion fileVersion, IReplaceExtensionHandler handler)
 		{
-			commandState.Visible = true;
-			commandState.Enabled = Handler(FileOperation.Selected(context)) != null;
-		}
-
-		public override void OnExecute(ExplorerCommandContext context)
-		{
-			FileVersion fileVersion = FileOperation.Selected(context);
-			IReplaceExtensionHandler handler = Handler(fileVersion);
-			if (handler == null)
-				return;
 			Hashtable checkedOut = new Hashtable();
 			try
 			{

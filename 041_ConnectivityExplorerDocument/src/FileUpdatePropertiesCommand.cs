@@ -14,28 +14,22 @@ namespace Connectivity.Explorer.Document
 	/// written to the file properties the group maps; the handler's outcome of each is shown. Off
 	/// where the handler can't edit the file's properties.
 	/// </summary>
-	public class FileUpdatePropertiesCommand : ExplorerCommand
+	public class FileUpdatePropertiesCommand : FileHandlerCommand<IPropertyUpdateExtensionHandler>
 	{
-		private static IPropertyUpdateExtensionHandler Handler(FileVersion fileVersion)
+		public FileUpdatePropertiesCommand() : base("document.propertyupdate")
+		{
+		}
+
+		protected override IPropertyUpdateExtensionHandler Handler(FileVersion fileVersion)
 		{
 			if (fileVersion == null || !fileVersion.File.CheckedOut || !string.Equals(fileVersion.File.CheckedOutMachine, Environment.MachineName, StringComparison.OrdinalIgnoreCase))
 				return null;
-			IPropertyUpdateExtensionHandler handler = FileTypeHandlers.Get<IPropertyUpdateExtensionHandler>("document.propertyupdate", fileVersion.Name);
+			IPropertyUpdateExtensionHandler handler = base.Handler(fileVersion);
 			return handler != null && handler.CanEditProperties(fileVersion.Name) ? handler : null;
 		}
 
-		public override void OnUpdate(ExplorerCommandContext context, ref CommandState commandState)
+		protected override void Execute(ExplorerCommandContext context, FileVersion fileVersion, IPropertyUpdateExtensionHandler handler)
 		{
-			commandState.Visible = true;
-			commandState.Enabled = Handler(FileOperation.Selected(context)) != null;
-		}
-
-		public override void OnExecute(ExplorerCommandContext context)
-		{
-			FileVersion fileVersion = FileOperation.Selected(context);
-			IPropertyUpdateExtensionHandler handler = Handler(fileVersion);
-			if (handler == null)
-				return;
 			ArrayList records = new ArrayList();
 			ArrayList names = new ArrayList();
 			foreach (File.Property.Group group in DocumentServices.Service.FileServices.GetAllPropertyGroups())
