@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using System.IO;
-using System.Windows.Forms;
 using Connectivity.Common;
 using Connectivity.Explorer.Framework;
 using Connectivity.Services.Document;
@@ -18,28 +17,7 @@ namespace Connectivity.Explorer.Document
 	public class FileCopyCommand : ExplorerCommand
 	{
 		/// <summary>Asks for the copy's name (replaced by tests); null cancels.</summary>
-		public static Func<string, string> ChooseName = delegate(string name)
-		{
-			using (Form form = new Form())
-			{
-				TextBox box = new TextBox { Text = "Copy of " + name, Dock = DockStyle.Top };
-				Button ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
-				form.Text = "Copy " + name;
-				form.ClientSize = new System.Drawing.Size(320, 60);
-				form.Controls.Add(box);
-				form.Controls.Add(ok);
-				form.AcceptButton = ok;
-				return form.ShowDialog() == DialogResult.OK ? box.Text : null;
-			}
-		};
-
-		private class Progress : IProgressNotifier
-		{
-			public string LabelText { set { } }
-			public int NumFiles { set { } }
-			public void IncrementProgress() { }
-			public bool DialogCancelled { get { return false; } }
-		}
+		public static Func<string, string> ChooseName = name => FileOperation.Prompt("Copy " + name, "Copy of " + name);
 
 		private static FileVersion Selected(ExplorerCommandContext context, out ICopyExtensionHandler handler)
 		{
@@ -102,7 +80,7 @@ namespace Connectivity.Explorer.Document
 			root.NewFileName = newName;
 			ArrayList results;
 			ArrayList failures = new ArrayList();
-			handler.DoCopy(nodes, new Progress(), out results);
+			handler.DoCopy(nodes, new FileOperation.Progress(), out results);
 			failures.AddRange(results);
 			handler.PostCopy(out results);
 			failures.AddRange(results);
