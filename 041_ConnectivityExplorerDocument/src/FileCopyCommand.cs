@@ -48,15 +48,7 @@ namespace Connectivity.Explorer.Document
 				return;
 			handler.OnExecute();
 			ArrayList nodes = handler.GetDependents(fileVersion, FileVersion.DependencyRelationEnum.Children, false);
-			foreach (PluginOperationNode node in nodes)
-			{
-				// A project file's node names its folder.
-				if (node.LocalPath == null)
-					node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
-				Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
-				if (!System.IO.File.Exists(node.LocalPath))
-					node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), node.FileVersion.Name, VaultUtils.CommandMultiSiteSyncProvider);
-			}
+			FileOperation.Download(nodes);
 			PluginOperationNode root = (PluginOperationNode)nodes[0];
 			string restriction = handler.GetCopyRestrictions(root.LocalPath, root);
 			if (!string.IsNullOrEmpty(restriction))
