@@ -17,6 +17,9 @@ using Connectivity.Core.Objects;
 using Connectivity.Core.Security;
 using Connectivity.Core.Util;
 
+// Mono 6.8 crashes now and then (SIGSEGV) when these classes run side by side.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Connectivity.Core.Tests
 {
 	/// <summary>
