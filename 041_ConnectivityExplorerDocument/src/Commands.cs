@@ -219,7 +219,7 @@ namespace Connectivity.Explorer.Document
 					ArrayList dependencies = new ArrayList();
 					FileVersion.Dependency broken = RelationsToBreakTable == null ? null : RelationsToBreakTable[file.Id] as FileVersion.Dependency;
 					FileVersion.Dependency added = NewRelationsTable == null ? null : NewRelationsTable[file.Id] as FileVersion.Dependency;
-					foreach (FileVersion.Dependency dependency in FileVersions.GetDependencyAssociations(new FileVersion[] { item.FileVersion }, FileVersion.DependencyRelationEnum.Children, false, false, File.Attributes.Hidden)[0] ?? new ArrayList())
+					foreach (FileVersion.Dependency dependency in item.FileVersion.GetChildDependencies(false, false, File.Attributes.Hidden))
 					{
 						if (broken == null || dependency.Child.Id != broken.Child.Id)
 							dependencies.Add(dependency);

@@ -21,12 +21,8 @@ namespace Connectivity.Explorer.Document
 
 		private static FileVersion Selected(ExplorerCommandContext context, out ICopyExtensionHandler handler)
 		{
-			handler = null;
-			ArrayList versions = FileGetDependencies.SelectedFileVersions(context.CurrentSelectionSet);
-			if (versions.Count != 1)
-				return null;
-			FileVersion fileVersion = (FileVersion)versions[0];
-			handler = FileTypeHandlers.Get<ICopyExtensionHandler>("document.copy", fileVersion.Name);
+			FileVersion fileVersion = FileOperation.Selected(context);
+			handler = fileVersion == null ? null : FileTypeHandlers.Get<ICopyExtensionHandler>("document.copy", fileVersion.Name);
 			return fileVersion;
 		}
 

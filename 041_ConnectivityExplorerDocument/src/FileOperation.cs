@@ -99,10 +99,16 @@ namespace Connectivity.Explorer.Document
 			{
 				if (node.LocalPath == null)
 					node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
-				Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
-				if (!System.IO.File.Exists(node.LocalPath))
-					node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), node.FileVersion.Name, VaultUtils.CommandMultiSiteSyncProvider);
+				Download(node.FileVersion, node.LocalPath);
 			}
+		}
+
+		/// <summary>Gets the version's file to localPath where it is missing.</summary>
+		internal static void Download(FileVersion fileVersion, string localPath)
+		{
+			Directory.CreateDirectory(Path.GetDirectoryName(localPath));
+			if (!System.IO.File.Exists(localPath))
+				fileVersion.DownloadFileVersion(Path.GetDirectoryName(localPath), fileVersion.Name, VaultUtils.CommandMultiSiteSyncProvider);
 		}
 
 		/// <summary>

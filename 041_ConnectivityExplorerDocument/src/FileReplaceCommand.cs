@@ -43,9 +43,7 @@ namespace Connectivity.Explorer.Document
 					throw new Exception(restriction);
 				FileOperation.Download(nodes);
 				string local = FileOperation.LocalPath(folder, replacement.Name);
-				Directory.CreateDirectory(Path.GetDirectoryName(local));
-				if (!System.IO.File.Exists(local))
-					replacement.FileVersion.DownloadFileVersion(Path.GetDirectoryName(local), replacement.Name, VaultUtils.CommandMultiSiteSyncProvider);
+				FileOperation.Download(replacement.FileVersion, local);
 				restriction = handler.GetReplaceFileRestriction(local);
 				if (!string.IsNullOrEmpty(restriction))
 					throw new Exception(restriction);
