@@ -943,7 +943,6 @@ END$$
 CREATE OR REPLACE PROCEDURE Doc_Purge(IN p_IncludeUnpurgeable TINYINT(1), IN p_Unconditional TINYINT(1), IN p_SiteName VARCHAR(255))
 BEGIN
   DECLARE v_id BIGINT;
-  DECLARE v_purged INT DEFAULT 1;
   DECLARE v_done INT DEFAULT 0;
   DECLARE cur CURSOR FOR SELECT IterationId FROM tmp_DocPurge;
   DECLARE CONTINUE HANDLER FOR NOT FOUND SET v_done = 1;
@@ -951,7 +950,7 @@ BEGIN
   IF NOT p_Unconditional THEN
     DELETE p FROM tmp_DocPurge p JOIN tmp_DocPurgeRestr r ON r.ChildId = p.IterationId;
   END IF;
-  SELECT v_purged, f.*, s.Server AS OnSite FROM tmp_DocPurge p JOIN v_DocFile f ON f.FileIterationId = p.IterationId
+  SELECT CAST(1 AS INT), f.*, s.Server AS OnSite FROM tmp_DocPurge p JOIN v_DocFile f ON f.FileIterationId = p.IterationId
     LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName;
   OPEN cur;
   l: LOOP
