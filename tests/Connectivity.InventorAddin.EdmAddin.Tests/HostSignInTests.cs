@@ -6,7 +6,7 @@ using Xunit;
 
 // 017 and the example second add-in in the host program (InventorHost.exe) as a user runs it with
 // piped commands, against a server of its own with a vault: Log In (a wrong password first), Status
-// and its Check connection, Log Out; a recorded log in replayed.
+// and its Check connection, Log Out (also with the server gone); a recorded log in replayed.
 public class HostSignInTests
 {
     // Writes input; with between, waits until the host has signed in, runs it, then writes then.
@@ -85,6 +85,20 @@ public class HostSignInTests
             string status = output.Substring(output.IndexOf("dialog: Status"));
             Assert.Contains("checkConnectionLinkLabel = Not connected", status);
             Assert.Contains("contactYourSysAdminLabel", status);
+        }
+    }
+
+    [Fact]
+    public void LogOutWithTheServerGoneEndsTheSession()
+    {
+        using (ClientServer server = new ClientServer())
+        {
+            string vault = server.CreateVault("o");
+            string output = RunHost("press Log In\nm_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=;OK\n",
+                server.Dispose, "press Log Out\nClose\nquit\n");
+
+            Assert.True(output.Contains("You are signed out of vault \"" + vault + "\""), output);
+            Assert.DoesNotContain("error: ", output);
         }
     }
 

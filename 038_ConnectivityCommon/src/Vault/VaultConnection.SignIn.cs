@@ -1,4 +1,5 @@
 using System;
+using System.Net;
 using Connectivity.Proxies.Security.SecurityServiceProxy;
 using Connectivity.Proxies.Utils;
 
@@ -72,7 +73,8 @@ namespace Connectivity.Common.Vault
 		}
 
 		/// <summary>
-		/// Ends the session on the server and forgets it.
+		/// Ends the session on the server and forgets it. A server that can't be reached answers
+		/// false, the session forgotten all the same.
 		/// </summary>
 		public bool SignOut()
 		{
@@ -87,6 +89,10 @@ namespace Connectivity.Common.Vault
 				header.Ticket = m_securityContext.Ticket;
 				service.SecurityHeaderValue = header;
 				service.SignOut();
+			}
+			catch (WebException)
+			{
+				return false;
 			}
 			finally
 			{
