@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Text;
 using System.Xml;
 using Xunit;
 
@@ -118,6 +119,33 @@ namespace Connectivity.Core.Operations.Tests
 				Assert.NotEqual(submit.NextStateId, approve.NextStateId);
 				Assert.Equal(WorkflowErrCodes.ActionDenied, Assert.Throws<WorkflowException>(() => workflows.ExecuteWorkflowCaseActivity(workflowCase, member, submit)).Code);
 				Assert.Equal(approve.NextStateId, workflows.GetWorkflowCaseByEntity(9001).CurrentStateId);
+			}
+		}
+
+		[Fact]
+		public void A_user_added_through_AdminService_is_a_routing_member_and_moves_a_case()
+		{
+			string vault = m_server.Vault("wf");
+			string suffix = Guid.NewGuid().ToString("N").Substring(0, 6), name = "Review " + suffix, ann = "ann_" + suffix;
+			string xml = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Workflow.xml"))
+				.Replace("\"Review\"", "\"" + name + "\"").Replace("\"Guest\"", "\"" + ann + "\"");
+			WorkflowService workflows = new WorkflowService();
+			AdminService admin = new AdminService();
+			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
+			{
+				long vaultId;
+				using (new Transaction(TransactionReqs.RequiresNone, DatabaseReqs.RequiresSystem))
+					vaultId = KnowledgeVaults.GetKnowledgeVault(vault).Id;
+				admin.AddUser(ann, "a1", "Ann", "A", "", true, null, new[] { vaultId }, null);
+				Assert.True(workflows.RegisterWorkflowDefinitions(new MemoryStream(Encoding.UTF8.GetBytes(xml))));
+			}
+			using (SystemPrincipal.Assign(SignIn(ann, "a1", vault)))
+			{
+				Workflow workflow = workflows.GetWorkflow(name);
+				WorkflowCase workflowCase = workflows.ActivateWorkflowCase(workflows.CreateWorkflowCase(workflow, workflows.GetWorkflowRouting(workflow, "Standard"), 9002));
+				WorkflowCaseRoutingMember member = workflows.GetWorkflowCaseRoutingMember(workflowCase, SystemIdentity.CurrentIdentity.User);
+				WorkflowActivity submit = workflows.GetWorkflowCaseActivity(workflowCase, "Submit");
+				Assert.Equal(submit.NextStateId, workflows.ExecuteWorkflowCaseActivity(workflowCase, member, submit).CurrentStateId);
 			}
 		}
 	}

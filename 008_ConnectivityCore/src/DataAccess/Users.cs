@@ -250,7 +250,7 @@ namespace Connectivity.Core.DataAccess
 		}
 
 		/// <summary>
-		/// Throws InvalidUserId when no user has this system name.
+		/// Throws InvalidUserId when no user has this system name (a user without one: this name).
 		/// </summary>
 		public static User GetUserBySystemName(string systemName)
 		{

@@ -30,7 +30,7 @@ END$$
 CREATE OR REPLACE PROCEDURE GetUserBySystemName(IN p_SystemName VARCHAR(255))
 BEGIN
   SELECT UserGroupId, Name, SystemName, PasswordHash, Salt, UserType, Active, FirstName, LastName, CreateDate, CreateUserId, SuperUser, Email
-    FROM UserGroup WHERE IsGroup = 0 AND SystemName = p_SystemName;
+    FROM UserGroup WHERE IsGroup = 0 AND IFNULL(SystemName, Name) = p_SystemName;
 END$$
 
 CREATE OR REPLACE PROCEDURE GetAllUsers()
