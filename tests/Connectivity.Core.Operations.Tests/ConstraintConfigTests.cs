@@ -36,7 +36,7 @@ namespace Connectivity.Core.Operations.Tests
 			string vault = m_server.Vault("pc");
 			// A part type of file iterations, a text property and one part whose tip iteration holds "PN-000042".
 			long type = Insert(vault, "INSERT INTO EntityType (Name, RequiredBySystem, EntityClassId) VALUES ('Part', 0, 10)");
-			long def = Insert(vault, "INSERT INTO PropertyDef (EntityClassId, SourceId, FriendlyName, SystemName, DataType) VALUES (10, 2, 'Part Number', 'PartNumber', 'nvarchar')");
+			long def = Convert.ToInt64(m_server.Scalar("USE `" + vault + "`; INSERT INTO PropertyDef (EntityClassId, SourceId, FriendlyName, SystemName, DataType) VALUES (10, 2, 'Part Number', 'PartNumber', 'nvarchar'); SELECT PREVIOUS VALUE FOR PropertyIdSeq"));
 			long master = Insert(vault, "INSERT INTO Entity (EntityClassId, EntityTypeId, CreateDate, CreateUserId) VALUES (9, " + type + ", UTC_TIMESTAMP(), 2)");
 			long iteration = Insert(vault, "INSERT INTO Entity (EntityClassId, EntityTypeId, CreateDate, CreateUserId) VALUES (10, " + type + ", UTC_TIMESTAMP(), 2)");
 			Insert(vault, "INSERT INTO Iteration (IterationId, MasterId, IterationNumber) VALUES (" + iteration + ", " + master + ", 1);" +

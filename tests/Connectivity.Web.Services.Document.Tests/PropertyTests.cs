@@ -45,6 +45,17 @@ namespace Connectivity.Web.Services.Document.Tests
 		}
 
 		[Fact]
+		public void A_file_size_reads_back_while_a_property_group_exists()
+		{
+			// a group's id is no definition's id (the first groups were numbered as File Size, Last Write, ...)
+			m_server.Doc("AddPropertyGroup", "<displayName>Checkout</displayName><documentColumnName>Checkout</documentColumnName><state>1</state><propertyDefIds><long>-41</long><long>-42</long></propertyDefIds>");
+			string fileId = Attribute(m_server.AddFile(m_server.NewFolder("Grouped"), "grouped.txt", "eighteen bytes ok!"), "AddFileResult", "Id");
+			string size = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
+				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12']/@Id").Value;
+			Assert.Equal("18", Text(m_server.Doc("GetProperties", "<fileIds><long>" + fileId + "</long></fileIds><propertyDefinitionIds><long>" + size + "</long></propertyDefinitionIds>"), "Val"));
+		}
+
+		[Fact]
 		public void Component_custom_properties_are_added_checked_and_deleted()
 		{
 			string name = "Finish" + m_server.Suffix;

@@ -71,5 +71,17 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal(Code(DocServiceErrCodes.UnrecognizedSearchOperator), m_server.DocFault("FindFileFoldersBySearchConditions",
 				Body(folder, "<SrchCond PropDefId=\"-30\" ValTyp=\"nvarchar\" SrchTxt=\"alpha\" PropTyp=\"SingleProperty\" />")));
 		}
+
+		[Fact]
+		public void Files_are_found_by_their_size_while_a_property_group_exists()
+		{
+			// a group's id is no definition's id (the first group was numbered as File Size)
+			m_server.Doc("AddPropertyGroup", "<displayName>Machines</displayName><documentColumnName>Machines</documentColumnName><state>1</state><propertyDefIds><long>-41</long></propertyDefIds>");
+			string folder = m_server.NewFolder("Grouped");
+			m_server.AddFile(folder, "small.txt", "small");
+			string size = m_server.Doc("GetAllPropertyDefinitions", "").SelectSingleNode(
+				"//*[local-name()='PropDef'][@SetId='b725f130-47ef-101a-a5f1-02608c9eebac'][@PropId='12']/@Id").Value;
+			Assert.Equal(new[] { "small.txt" }, Names("FindFilesBySearchConditions", folder, Condition(size, "bigint", SearchOperator.LessThan, "10")));
+		}
 	}
 }

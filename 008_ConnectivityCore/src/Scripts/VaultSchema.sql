@@ -44,8 +44,11 @@ CREATE TABLE IF NOT EXISTS PropertyDefinitionSource (
   Name VARCHAR(255) NOT NULL
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
+-- Property definitions and groups take their ids from one id space: the code tells a group's id from a definition's by value.
+CREATE SEQUENCE IF NOT EXISTS PropertyIdSeq NOCACHE;
+
 CREATE TABLE IF NOT EXISTS PropertyDef (
-  PropertyDefId BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  PropertyDefId BIGINT NOT NULL DEFAULT (NEXT VALUE FOR PropertyIdSeq) PRIMARY KEY,
   EntityClassId BIGINT NOT NULL,
   SourceId BIGINT NOT NULL,
   PropertyId VARCHAR(255) NULL,
@@ -101,7 +104,7 @@ CREATE TABLE IF NOT EXISTS BigProperty (
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
 
 CREATE TABLE IF NOT EXISTS PropertyGroup (
-  PropertyGroupId BIGINT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  PropertyGroupId BIGINT NOT NULL DEFAULT (NEXT VALUE FOR PropertyIdSeq) PRIMARY KEY,
   DisplayName VARCHAR(255) NOT NULL,
   SystemName VARCHAR(255) NOT NULL,
   Active TINYINT(1) NOT NULL DEFAULT 1

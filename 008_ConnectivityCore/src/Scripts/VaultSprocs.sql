@@ -35,7 +35,7 @@ BEGIN
   DECLARE v_id BIGINT;
   INSERT INTO PropertyDef (EntityClassId, SourceId, PropertyId, PropertySetId, FriendlyName, SystemName, DataType)
   VALUES (p_EntityClassId, p_SourceId, p_PropertyId, p_PropertySetId, p_FriendlyName, IFNULL(p_SystemName, p_FriendlyName), p_DataType);
-  SET v_id = LAST_INSERT_ID();
+  SET v_id = PREVIOUS VALUE FOR PropertyIdSeq;
   SELECT v_id;
 END$$
 
@@ -89,7 +89,7 @@ BEGIN
   ELSEIF p_UpdateId IS NULL THEN
     INSERT INTO PropertyDef (EntityClassId, SourceId, FriendlyName, SystemName, DataType, Active)
     VALUES (p_EntityClassId, 3, p_Name, p_Name, p_DataType, p_Active);
-    SET v_id = LAST_INSERT_ID();
+    SET v_id = PREVIOUS VALUE FOR PropertyIdSeq;
     SET p_RETURN_VALUE = 0;
     SELECT v_id;
   ELSE
@@ -204,7 +204,7 @@ BEGIN
   IF p_RETURN_VALUE = 0 THEN
     IF p_UpdateGroupId IS NULL THEN
       INSERT INTO PropertyGroup (DisplayName, SystemName, Active) VALUES (p_DisplayName, IFNULL(p_SystemName, p_DisplayName), p_Active);
-      SET v_id = LAST_INSERT_ID();
+      SET v_id = PREVIOUS VALUE FOR PropertyIdSeq;
     ELSE
       SET v_id = p_UpdateGroupId;
       UPDATE PropertyGroup SET DisplayName = p_DisplayName, SystemName = IFNULL(p_SystemName, SystemName), Active = p_Active
