@@ -55,16 +55,9 @@ namespace Connectivity.Explorer.Document
 			string newName = ChooseName(fileVersion.Name);
 			if (string.IsNullOrEmpty(newName))
 				return;
-			// A name the folder holds is refused before the copy, which would overwrite that file's working copy.
 			Folder folder = Folders.GetFolderByPath(root.VirtualPath);
-			foreach (File file in folder.GetFiles(File.Attributes.Hidden))
-			{
-				if (string.Equals(file.Name, newName, StringComparison.OrdinalIgnoreCase))
-				{
-					CommonMessageBox.Show(folder.FullName + " holds " + file.Name + " already.", "Copy");
-					return;
-				}
-			}
+			if (FileOperation.Holds(folder, newName, "Copy"))
+				return;
 			root.NewFileName = newName;
 			ArrayList results;
 			ArrayList failures = new ArrayList();

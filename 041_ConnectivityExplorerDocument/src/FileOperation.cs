@@ -92,6 +92,23 @@ namespace Connectivity.Explorer.Document
 			return VaultHierarchyItem.FormLocalPathFromVirtualPath(folder.FullName.TrimEnd('/') + "/" + name);
 		}
 
+		/// <summary>
+		/// Whether the folder holds a file named name already, which is then shown under title: such a
+		/// name is refused before the handler runs, which would write over that file's working copy.
+		/// </summary>
+		internal static bool Holds(Folder folder, string name, string title)
+		{
+			foreach (File file in folder.GetFiles(File.Attributes.Hidden))
+			{
+				if (string.Equals(file.Name, name, StringComparison.OrdinalIgnoreCase))
+				{
+					CommonMessageBox.Show(folder.FullName + " holds " + file.Name + " already.", title);
+					return true;
+				}
+			}
+			return false;
+		}
+
 		/// <summary>Gets each node's file to its local path, where it is missing (a project file's node names its folder only).</summary>
 		internal static void Download(ArrayList nodes)
 		{

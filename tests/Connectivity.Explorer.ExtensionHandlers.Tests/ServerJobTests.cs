@@ -189,13 +189,17 @@ public class ServerJobTests
 			parentFile.CheckoutLatestFileVersion(parentFile.ParentFolders[0], "ANOTHER-PC", "/elsewhere/Parent.dwg", "", null, null);
 			m_vault.Service.FileServices.CheckinFileWithDependencies(parentFile, "titled", false,
 				m_vault.Write("Main.dwg", DrawingText("XREF\tChild\tChild.dwg", "HEADERVAR\tTITLE\tSecond")), dependencies, "Main.dwg", null, true);
-			FileRenameCommand.ChooseName = name => "Beam.dwg";
 			Handlers.InMainWindow("RenameMenu", (files, command) =>
 			{
 				// No handler renames a text file.
 				Assert.True(files.SelectFile("Notes.txt"));
 				Assert.False(command("Rename...").Enabled);
 				Assert.True(files.SelectFile("Child.dwg"));
+				// A name the folder holds: refused before the handler writes a copy under it.
+				FileRenameCommand.ChooseName = name => "Broken.dwg";
+				command("Rename...").PerformClick();
+				Assert.False(File.Exists(Path.Combine(CurrentWorkingFolder.Instance.Retrieve("$/RenameMenu"), "Broken.dwg")));
+				FileRenameCommand.ChooseName = name => "Beam.dwg";
 				command("Rename...").PerformClick();
 				// A drawing a text file references: the handler refuses it.
 				Assert.True(files.SelectFile("Other.dwg"));
@@ -213,8 +217,9 @@ public class ServerJobTests
 			Assert.False(Find("$/RenameMenu/Other.dwg").CheckedOut);
 		});
 		FileRenameCommand.ChooseName = choose;
-		Assert.Single(messages);
-		Assert.Contains("Notes.txt", messages[0]);
+		Assert.Equal(2, messages.Count);
+		Assert.Equal("$/RenameMenu holds Broken.dwg already.", messages[0]);
+		Assert.Contains("Notes.txt", messages[1]);
 	}
 
 	[Fact]
