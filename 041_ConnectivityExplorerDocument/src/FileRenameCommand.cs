@@ -36,7 +36,8 @@ namespace Connectivity.Explorer.Document
 				string newName = ChooseName(fileVersion.Name);
 				if (string.IsNullOrEmpty(newName) || newName == fileVersion.Name)
 					return;
-				if (FileOperation.Holds(Folders.GetFolderByPath(root.VirtualPath), newName, "Rename"))
+				// Another file of the folder under that name (the file itself may change its name's case, as the server allows).
+				if (!string.Equals(newName, fileVersion.Name, StringComparison.OrdinalIgnoreCase) && FileOperation.Holds(Folders.GetFolderByPath(root.VirtualPath), newName, "Rename"))
 					return;
 				// The file, and the files referencing it whose references the handler repairs.
 				ArrayList changed = new ArrayList();
