@@ -2186,14 +2186,23 @@ namespace Autodesk.AutoCAD.LayerManager
 		private void ID_MENUITEM_LISTCTX_NEWLAYER_Click(object sender, EventArgs e)
 		{
 			LayerRecord referenceLayer = null;
-			if (gridLayers_.CurrentRowIndex >= 0)
+			if (gridLayers_.ListManager.Position >= 0)
 			{
 				// The layer in the current row, if any, is passed as a reference for the new
 				// layer.
 				referenceLayer = mgr_.CurrentView[gridLayers_.CurrentRowIndex] as
 					LayerRecord;
 			}
+			else
+			{
+				// Mono's grid moves to the first row of an empty list before it has built it, and
+				// paints it before the layer has its properties: it is unbound while the layer is
+				// made and bound anew after.
+				gridLayers_.DataSource = null;
+			}
 			int row = mgr_.AddNewLayer(referenceLayer);
+			if (gridLayers_.DataSource == null)
+				gridLayers_.DataSource = mgr_.CurrentView;
 
 			// Initiate editing
 			LayerGridTextColumn col = (LayerGridTextColumn)

@@ -252,6 +252,23 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void NewLayerOnAnEmptyListIsMadeAndShown()
+		{
+			string[] rows = null;
+			string output = Run("LAYERS\n",
+				On("MainForm", f => ((CheckBox)Get(f, "checkBoxInvert_")).Checked = true),
+				On("MainForm", f =>
+				{
+					Click(f, "ID_MENUITEM_LISTCTX_NEWLAYER_Click");
+					rows = Rows(Grid(f));
+					Type(Grid(f), "Name", "Stairs");
+					Press(f, "btnOK_");
+				}));
+			Assert.Equal(new[] { "Layer1" }, rows);
+			Assert.Contains(" Stairs on thawed unlocked", output);
+		}
+
+		[Fact]
 		public void HeaderClicksSortTheListAndTheOrderIsKeptForTheNextRun()
 		{
 			string[] byName = null, byOn = null, reopened = null;
