@@ -74,30 +74,18 @@ public class HostSignInTests
     }
 
     [Fact]
-    public void CheckConnectionWithTheServerGoneShowsNotConnected()
+    public void WithTheServerGoneCheckConnectionShowsNotConnectedAndLogOutEndsTheSession()
     {
         using (ClientServer server = new ClientServer())
         {
             string vault = server.CreateVault("c");
             string output = RunHost("press Log In\nm_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=;OK\n",
-                server.Dispose, "press Status\ncheckConnectionLinkLabel\nOK\nquit\n");
+                server.Dispose, "press Status\ncheckConnectionLinkLabel\nOK\npress Log Out\nClose\nquit\n");
 
             string status = output.Substring(output.IndexOf("dialog: Status"));
             Assert.Contains("checkConnectionLinkLabel = Not connected", status);
             Assert.Contains("contactYourSysAdminLabel", status);
-        }
-    }
-
-    [Fact]
-    public void LogOutWithTheServerGoneEndsTheSession()
-    {
-        using (ClientServer server = new ClientServer())
-        {
-            string vault = server.CreateVault("o");
-            string output = RunHost("press Log In\nm_userNameTextBox=Administrator;m_serverTextBox=" + server.Host + ";m_vaultTextBox=" + vault + ";m_passwordTextBox=;OK\n",
-                server.Dispose, "press Log Out\nClose\nquit\n");
-
-            Assert.True(output.Contains("You are signed out of vault \"" + vault + "\""), output);
+            Assert.True(status.Contains("You are signed out of vault \"" + vault + "\""), output);
             Assert.DoesNotContain("error: ", output);
         }
     }
