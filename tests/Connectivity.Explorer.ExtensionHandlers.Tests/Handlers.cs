@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -21,6 +22,20 @@ public static class Handlers
 
 	/// <summary>The messages the start showed (none when every handler loads).</summary>
 	public static List<string> StartMessages;
+
+	/// <summary>Gets each node's file to its local path (the project file's node names its folder; its file goes there).</summary>
+	public static ArrayList Download(ArrayList nodes)
+	{
+		foreach (PluginOperationNode node in nodes)
+		{
+			if (node.LocalPath == null)
+				node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
+			Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
+			if (!File.Exists(node.LocalPath))
+				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
+		}
+		return nodes;
+	}
 
 	public static ExplorerStart Start()
 	{

@@ -78,20 +78,6 @@ public class InventorServerJobTests
 		return null;
 	}
 
-	/// <summary>Gets each node's file to its local path (the project file's node names its folder; its file goes there).</summary>
-	private static ArrayList Download(ArrayList nodes)
-	{
-		foreach (PluginOperationNode node in nodes)
-		{
-			if (node.LocalPath == null)
-				node.LocalPath = VaultHierarchyItem.FormLocalPathFromVirtualPath(node.VirtualPath + "/" + node.FileVersion.Name);
-			Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
-			if (!File.Exists(node.LocalPath))
-				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
-		}
-		return nodes;
-	}
-
 	private static PluginOperationNode Node(ArrayList nodes, string name)
 	{
 		return nodes.Cast<PluginOperationNode>().Single(n => n.FileVersion.Name == name);
@@ -127,7 +113,7 @@ public class InventorServerJobTests
 			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.CopyExtensionHandler>(handler);
 
 			// The drawing, the assembly, its parts and the project file that governs the folder.
-			ArrayList nodes = Download(handler.GetDependents(drawing, FileVersion.DependencyRelationEnum.Children, false));
+			ArrayList nodes = Handlers.Download(handler.GetDependents(drawing, FileVersion.DependencyRelationEnum.Children, false));
 			Assert.Equal(new[] { "Designs.ipj", "Frame.iam", "Frame.idw", "Pin.ipt", "Plate.ipt" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).OrderBy(n => n).ToArray());
 			Assert.Equal("Frame.idw", ((PluginOperationNode)nodes[0]).FileVersion.Name);
 			Assert.Null(handler.GetCopyRestrictions(null, (PluginOperationNode)nodes[0]));
@@ -181,7 +167,7 @@ public class InventorServerJobTests
 			Assert.IsType<Connectivity.Explorer.ExtensionHandlerInventor.RenameExtensionHandler>(handler);
 
 			// The part, the assembly that uses it and the project file the assembly is read with.
-			ArrayList nodes = Download(handler.GetDependents(pin, false));
+			ArrayList nodes = Handlers.Download(handler.GetDependents(pin, false));
 			Assert.Equal(new[] { "Pin.ipt", "Frame.iam", "Designs.ipj" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
 			handler.AcquireRename(pin.File, "Bolt2.ipt", false, nodes);
 			ArrayList results;
@@ -215,7 +201,7 @@ public class InventorServerJobTests
 			ArrayList nodes = handler.GetDependents(pin);
 			PluginOperationNode replaced = (PluginOperationNode)nodes[0];
 			nodes.AddRange(handler.GetAdditionalDependents(replaced));
-			Download(nodes);
+			Handlers.Download(nodes);
 			Assert.Equal(new[] { "Designs.ipj", "Frame.iam", "Pin.ipt", "Plate.ipt" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).Distinct().OrderBy(n => n).ToArray());
 			FileVersion bolt = Latest("$/Replace/Bolt.ipt");
 			Folder folder = Folders.GetFolderByPath("$/Replace");

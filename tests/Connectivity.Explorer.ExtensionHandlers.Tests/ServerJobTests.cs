@@ -91,17 +91,6 @@ public class ServerJobTests
 		return null;
 	}
 
-	private static ArrayList Download(ArrayList nodes)
-	{
-		foreach (PluginOperationNode node in nodes)
-		{
-			Directory.CreateDirectory(Path.GetDirectoryName(node.LocalPath));
-			if (!File.Exists(node.LocalPath))
-				node.FileVersion.DownloadFileVersion(Path.GetDirectoryName(node.LocalPath), null);
-		}
-		return nodes;
-	}
-
 	[Fact]
 	public void Copy_a_drawing_with_its_reference_and_point_the_copy_at_the_copied_child()
 	{
@@ -112,7 +101,7 @@ public class ServerJobTests
 			ICopyExtensionHandler handler = (ICopyExtensionHandler)Handlers.For("document.copy", parent.Name)[0];
 			Assert.IsType<Connectivity.Explorer.ExtensionHandlerAutocad.CopyExtensionHandler>(handler);
 
-			ArrayList nodes = Download(handler.GetDependents(parent, FileVersion.DependencyRelationEnum.Children, false));
+			ArrayList nodes = Handlers.Download(handler.GetDependents(parent, FileVersion.DependencyRelationEnum.Children, false));
 			Assert.Equal(new[] { "Parent.dwg", "Child.dwg" }, nodes.Cast<PluginOperationNode>().Select(n => n.FileVersion.Name).ToArray());
 			// The dialog's defaults: the selected drawing copied, its reference left where it is.
 			Assert.Equal(PluginOperationNode.FileOperationType.FixedCopy, ((PluginOperationNode)nodes[0]).OperationType);
@@ -153,7 +142,7 @@ public class ServerJobTests
 			ArrayList children, parents;
 			ArrayList nodes = RenameExtHandler.GetDependentOperationNodes(child, false, null, out children, out parents);
 			new GetFileVersionDependentsHelper().GetVirtualPaths(nodes);
-			Download(nodes);
+			Handlers.Download(nodes);
 			PluginOperationNode moved = (PluginOperationNode)nodes[0];
 			PluginOperationNode parent = (PluginOperationNode)nodes[1];
 			Assert.Equal("Parent.dwg", parent.FileVersion.Name);
