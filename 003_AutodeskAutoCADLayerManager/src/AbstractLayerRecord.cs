@@ -108,7 +108,7 @@ namespace Autodesk.AutoCAD.LayerManager
 
 		protected virtual void OnIsOnChanged()
 		{
-			OnPropertyChanged("On");
+			OnPropertyChanged("IsOn");
 		}
 
 		protected virtual void OnViewportVisibilityDefaultChanged()
