@@ -249,7 +249,7 @@ namespace Autodesk.AutoCAD.LayerManager {
         int clickRow_ = -1;
 
         private void ID_FILTERCTX_DELETEROW_Click( object sender, EventArgs e ) {
-            this.gridFilter_.ListManager.List.Remove( this.gridFilter_.ListManager.Current );
+            this.gridFilter_.ListManager.List.RemoveAt( clickRow_ );
         }
 
         private void btnShowExample__Click( object sender, EventArgs e ) {
