@@ -153,7 +153,7 @@ namespace Autodesk.AutoCAD.LayerManager
 			using (SolidBrush backBrush = new SolidBrush(DataGrid.BackgroundColor))
 			using (SolidBrush foreBrush = new SolidBrush(DataGrid.ForeColor))
 			{
-				base.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight);
+				this.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight);
 			}
 		}
 
