@@ -361,7 +361,7 @@ namespace Autodesk.AutoCAD.LayerManager
 						// LayerRecord are skipped. The proxy is invalidated once for each layer
 						// added.
 						ArrayList layers = (ArrayList)drgevent.Data.GetData(typeof(ArrayList));
-						for (int i = 0; i < layers.Count; i++)
+						for (int i = 0; layers != null && i < layers.Count; i++)
 						{
 							LayerRecord lr = layers[i] as LayerRecord;
 							if (lr != null)
