@@ -560,7 +560,7 @@ namespace Autodesk.AutoCAD.LayerManager
                 }
                 // A sample bar as thick as the lineweight is drawn, capped at the cell height and
                 // a third of the width.
-                int width = LayerUtilities.LineWeightToPixel((LineWeight)val);
+                int width = (val is string) ? 0 : LayerUtilities.LineWeightToPixel((LineWeight)val);
                 if (width > bounds.Height) width = bounds.Height;
                 int rectWidth = bounds.Width / 3;
                 Rectangle rectangle = new Rectangle(bounds.X, bounds.Y + bounds.Height / 2 - width / 2, rectWidth, width);
