@@ -210,10 +210,14 @@ namespace Autodesk.AutoCAD.LayerManager
 			// rebuilding the list.
 			Commands.Current.SortDirection = direction;
             Commands.Current.SortProperty = property;
-            // -1 means no layer rows; the sort is recorded but AfterSort is then not raised.
+            // -1 means no layer rows; the sort is recorded and AfterSort is still raised.
             if (IndexOfFirstLayer < 0)
+            {
                 // Empty list -> nothing to sort.
+                if (onAfterSort_ != null)
+                    onAfterSort_(this, new EventArgs());
                 return;
+            }
 
 			// Only layer rows are sorted, with the name as tie breaker, so filter rows stay on
 			// top.
@@ -423,14 +427,12 @@ namespace Autodesk.AutoCAD.LayerManager
 			{
 				realFilter.LayerIds.Remove(lr.RealLayer.ObjectId);
 				if (fireEvent)
-				{
 					filter.Invalidate();
-					// A delete is reported only for group filters with fireEvent set; other
-					// removals leave the grid unnotified.
-					if (onListChanged_ != null)
-						onListChanged_(this, new ListChangedEventArgs(ListChangedType.ItemDeleted, i, -1));
-				}
 			}
+
+			// A delete is reported whenever fireEvent is set, whatever the filter kind.
+			if (fireEvent && onListChanged_ != null)
+				onListChanged_(this, new ListChangedEventArgs(ListChangedType.ItemDeleted, i, -1));
 		}
 
 		public void RemoveLayer(LayerFilterProxy filter, Autodesk.AutoCAD.DatabaseServices.LayerTableRecord ltr)
