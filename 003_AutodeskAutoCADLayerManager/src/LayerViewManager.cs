@@ -168,8 +168,8 @@ namespace Autodesk.AutoCAD.LayerManager
     /// Removes the named filter dictionary as a whole, not single filters. It does so only when it
     /// holds more than 100 entries and more entries than there are layers. For example, 150 filters
     /// and 80 layers remove it, while 150 filters and 200 layers keep it. A negative layerCount
-    /// means the layers have not been counted yet. The count is returned after an erase so a second
-    /// call can reuse it; otherwise 0 is returned.
+    /// means the layers have not been counted yet. The count, or a negative value if it was not
+    /// taken, is returned so a second call can reuse it.
     /// </summary>
     static private int EraseExcessiveFilters(
       Transaction t,
@@ -236,7 +236,7 @@ namespace Autodesk.AutoCAD.LayerManager
         }
       }
 
-      return 0;
+      return layerCount;
     }
 
     // Check if the LAYERFILTERALERT sysvar is ON / NOTIFY and if ON reset
@@ -266,7 +266,6 @@ namespace Autodesk.AutoCAD.LayerManager
           int layerCount = EraseExcessiveFilters(tr, layertable, -1, nod,
                                                  "ACAD_LAYERFILTERS",prompt);
           // Erase excessive filters from the ACLYDICTIONARY dictionary:
-          if (layerCount >= 0)
           {
             EraseExcessiveFilters(tr, layertable, layerCount, nod,
                                   "ACLYDICTIONARY",false);
@@ -1028,8 +1027,7 @@ namespace Autodesk.AutoCAD.LayerManager
           entry.newIndex = imageList.Images.Count - 1;
           imageMap_.Add(entry);
         }
-        else
-          index = entry.newIndex;
+        index = entry.newIndex;
 
         if (i == 0)
           normal = index;
