@@ -1902,8 +1902,8 @@ namespace Autodesk.AutoCAD.LayerManager
 					// This walks backwards down to the first layer row so that removals do not
 					// shift the rows still to be visited, and filter rows above that index are
 					// kept.
-					for (int idx = view.Count - 1; idx >= view.IndexOfFirstLayer;
-						--idx)
+					for (int idx = view.Count - 1; view.IndexOfFirstLayer >= 0 &&
+						idx >= view.IndexOfFirstLayer; --idx)
 					{
 						view.RemoveLayer(mgr_.CurrentFilterProxy, 
 							(LayerRecord)view[idx], false);
@@ -1964,7 +1964,12 @@ namespace Autodesk.AutoCAD.LayerManager
 			// Move it including its nested nodes into the new group.
 			LayerFilterCollection oldNested = proxy.RealFilter.NestedFilters;
 			LayerFilterCollection newNested = group.NestedFilters;
+			ArrayList nestedList = new ArrayList();
 			foreach (LayerFilter nested in oldNested)
+			{
+				nestedList.Add(nested);
+			}
+			foreach (LayerFilter nested in nestedList)
 			{
 				// We need to do this this way. Just adding would give an error
 				// indicating that the filter already has a parent.
