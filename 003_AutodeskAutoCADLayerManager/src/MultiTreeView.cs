@@ -125,7 +125,10 @@ namespace Autodesk.AutoCAD.LayerManager
 			HighlightNode(tn, bSelect);
 			if (bSelect)
 			{
-				selectedNodes_.Add(tn);
+				if (!selectedNodes_.Contains(tn))
+				{
+					selectedNodes_.Add(tn);
+				}
 			}
 			else
 			{
@@ -219,7 +222,7 @@ namespace Autodesk.AutoCAD.LayerManager
 					if (e.Control)
 					{
 						// Only visible nodes are selected, starting from the first root.
-						for (TreeNode tn = Nodes[0]; tn != null; tn = tn.NextVisibleNode)
+						for (TreeNode tn = Nodes.Count > 0 ? Nodes[0] : null; tn != null; tn = tn.NextVisibleNode)
 						{
 							SelectNode(tn, true);
 						}
