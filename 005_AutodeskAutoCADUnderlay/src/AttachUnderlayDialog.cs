@@ -863,7 +863,7 @@ namespace Autodesk.AutoCAD.Underlay
                 sheets = GetSheets(openDialog.Filename, m_host, m_underlayExtension, false, true);
                 // This makes the selection change caused by ReplaceCurrentUnderlayWith reuse these
                 // sheets instead of reading the file again.
-                m_bAlreadyCalledGetFile = true;
+                m_bAlreadyCalledGetFile = (sheets != null);
             }
             if (sheets != null)
             {
@@ -951,8 +951,9 @@ namespace Autodesk.AutoCAD.Underlay
 
             comboBoxName.DisplayMember = "Key";
             // This is set just before the DataSource assignment, whose selection change consumes
-            // the flag and binds the caller's sheets.
-            m_bAlreadyCalledGetFile = true;
+            // the flag and binds the caller's sheets; they belong to the first name only when the
+            // incoming entry was added above.
+            m_bAlreadyCalledGetFile = (undInfo.Key != null && m_sheets != null);
             comboBoxName.DataSource = undInfos;
             comboBoxName.SelectedIndex = 0;
 
@@ -1311,7 +1312,7 @@ namespace Autodesk.AutoCAD.Underlay
 
             // Remove the old underlayDef IF it is not the one that we are attaching
             // OR it was the file that we are attaching, but the sheet we selected changed the key
-            if (dic.Contains(newKey) || origKey != m_IncomingKey)
+            if (m_IncomingKey != null && dic.Contains(m_IncomingKey) && (dic.Contains(newKey) || origKey != m_IncomingKey))
             {
                 dic.Remove(m_IncomingKey);
             }
