@@ -718,9 +718,9 @@ namespace Autodesk.AutoCAD.Underlay
 				// Add the definition to the drawing, if it isn't there yet
 				Database db = Application.DocumentManager.MdiActiveDocument.Database;
 				// This requires a caller that has already started a transaction; the -ATTACH
-				// commands start one. Disposing here ends the caller's top transaction together
-				// with its using block.
-				using( Transaction tr = db.TransactionManager.TopTransaction )
+				// commands start one. The caller's top transaction stays open here and is ended
+				// by the caller's using block.
+				Transaction tr = db.TransactionManager.TopTransaction;
 				{
 					DBDictionary nod =
 						(DBDictionary)tr.GetObject( db.NamedObjectsDictionaryId, OpenMode.ForWrite );
