@@ -231,9 +231,9 @@ namespace Connectivity.Core.DataAccess
 		/// <returns>Returns the access permission definition.</returns>
 		public static AccessPermisionDefinition GetAccessControlPermissionDef(long id)
 		{
-			// The resources are looked up in the calling assembly, so that assembly must contain
+			// The resources are looked up in the assembly that contains this class, which holds
 			// UserRolePermissionResources.
-			ResourceManager rm = new ResourceManager("Connectivity.Core.DataAccess.UserRolePermissionResources", Assembly.GetCallingAssembly());
+			ResourceManager rm = new ResourceManager("Connectivity.Core.DataAccess.UserRolePermissionResources", typeof(AccessControl).Assembly);
 			return new AccessPermisionDefinition(
 				id,
 				rm.GetString("AccessPermissionName:" + id.ToString()),
@@ -248,7 +248,7 @@ namespace Connectivity.Core.DataAccess
 		/// <returns>Returns the access permission group.</returns>
 		public static AccessPermissionGroup GetAccessPermissionGroup(long id, ArrayList permissions)
 		{
-			ResourceManager rm = new ResourceManager("Connectivity.Core.DataAccess.UserRolePermissionResources", Assembly.GetCallingAssembly());
+			ResourceManager rm = new ResourceManager("Connectivity.Core.DataAccess.UserRolePermissionResources", typeof(AccessControl).Assembly);
 			return new AccessPermissionGroup(
 				id,
 				rm.GetString("AccessPermissionGroupName:" + id.ToString()),
