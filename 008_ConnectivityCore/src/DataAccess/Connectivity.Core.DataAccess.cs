@@ -30,7 +30,7 @@ namespace Connectivity.Core.DataAccess
             }
 
 
-            CompatibilityData productCompatiblity = GetProductCompatibility(dbProducts, GetSiteProducts(KnowledgeDatabaseType.KnowledgeVaultMaster));
+            CompatibilityData productCompatiblity = GetProductCompatibility(dbProducts, GetSiteProducts(KnowledgeDatabaseType.Master));
             CompatibilityData facilityCompatibility = GetFacilityCompatibility(dbFacilities, GetSiteFacilities());
 
             // Starts as EqualToSystem and keeps no incompatible items unless one of the two
