@@ -648,6 +648,10 @@ namespace Connectivity.Core.DataAccess
                         SqlParameterCache.GetSpParameterSet(DELETE_PROPERTY_DEF_ATTR);
             prams[0].Value = propertyDefId;
             prams[1].Value = attrKind;
+            if (attrVal is DateTime)
+            {
+                attrVal = ((DateTime)attrVal).ToUniversalTime();
+            }
             prams[2].Value = attrVal;
 
             SqlAccess.ExecuteNonQuery(
