@@ -442,7 +442,7 @@ namespace Connectivity.Core.DataAccess
 
 	public class PropertyGroupHandler : PropertyHandler
 	{
-		private static KnowledgeData RootPropertyTable, PropertyDefTable;
+		private KnowledgeData RootPropertyTable, PropertyDefTable;
 
 		public PropertyGroupHandler(Tables tables) : base (tables)
 		{
@@ -517,7 +517,7 @@ namespace Connectivity.Core.DataAccess
 						ids.Add(def.Id);
 
 				string searchSql = string.Format("SELECT EntityId,Value FROM Property WHERE PropertyDefId IN ({0})",
-					DataUtils.ArrayToCommaDelimitedString(ids.ToArray()));
+					ids.Count > 0 ? DataUtils.ArrayToCommaDelimitedString(ids.ToArray()) : "NULL");
 
 				KnowledgeData kdTable = Table.Knowledge.Make(searchSql, "EntityId",
 					Table.Knowledge.RootTable.Identifier, "EntityId");
@@ -578,12 +578,11 @@ namespace Connectivity.Core.DataAccess
 			foreach ( SearchCondition searchCondition in searchConditions )
 			{
 				long[] idList = PerformFullContentSearch(searchCondition.ConstructContainsString());
-				if ( idList.Length > 0 )
 				{
 					SearchData sdItem = new SearchData(searchCondition);
 					sdItem.SearchSQLTemplate = string.Format("{0}.EntityId IN ({1})",
 						RootTable.JoinTableAlias,
-						DataUtils.ArrayToCommaDelimitedString(idList));
+						idList.Length > 0 ? DataUtils.ArrayToCommaDelimitedString(idList) : "NULL");
 					m_conditions.Add(sdItem);
 				}
 			}
@@ -635,6 +634,7 @@ namespace Connectivity.Core.DataAccess
 				uint errorCode = (uint)exception.ErrorCode;
 				if ( errorCode == 0x8004181D || errorCode == 0x80041820 )
 					throw new EncodableException(CorePropertyErrCodes.FullContentSearchIndexingServiceDisabled);
+				throw;
 			}
 
 			// Return the list of file IDs back to the caller
