@@ -674,9 +674,9 @@ namespace Connectivity.Core.DataAccess
                 // fallback
                 when = DateTime.UtcNow.ToLocalTime();
             }
-            // Version id and resource id are passed in this order, the reverse of the column read
+            // Resource id and version id are passed in this order, the same as the column read
             // order, and this order determines the relative path produced.
-            Resource resource = new Resource(versionId, resourceId, version, extension);
+            Resource resource = new Resource(resourceId, versionId, version, extension);
             string relativeFilePath = ResourceStore.GetRelativeResourcePath(resource);
             return new ResourceChange(id, modification, when, relativeFilePath);
         }
