@@ -306,8 +306,8 @@ namespace Connectivity.Core.DataAccess
 			SqlParameter[] sqlSpParams = SqlParameterCache.GetSpParameterSet( REMOVE_USER_ROLE_SP );
 			sqlSpParams[0].Value = userGroupId;
 			sqlSpParams[1].Value = roleId;
-			// The removal is executed before the check, so when the exception below is thrown the
-			// role has already been removed unless an outer transaction rolls it back.
+			// The removal is executed before the check, so before the exception below is thrown the
+			// role is assigned back to the user/group.
 			SqlAccess.ExecuteNonQuery( CommandType.StoredProcedure, REMOVE_USER_ROLE_SP, sqlSpParams );
 
 			// Get the number of active admin users
@@ -318,6 +318,7 @@ namespace Connectivity.Core.DataAccess
 			// dropped to zero after removing a role from user, throw an exception
 			if (newAdminUserCount == 0 && adminUserCount != newAdminUserCount)
 			{
+				AddRole( userGroupId, roleId );
 				throw new Connectivity.Core.Exceptions.CoreException(Connectivity.Core.Exceptions.CoreErrCodes.AdministratorCannotBeRemoved);
 			}
 		}
