@@ -314,6 +314,16 @@ namespace Connectivity.Core.DataAccess
         /// <returns></returns>
         public IMessageCtrl AsyncProcessMessage(IMessage im, IMessageSink ims)
         {
+            IMethodMessage call = im as IMethodMessage;
+            if (call != null && !(call is IConstructionCallMessage))
+            {
+                ServiceAPIAttribute attributes = GetServiceRequirements(call.MethodBase);
+                if (attributes == null)
+                {
+                    throw new CoreException(CoreErrCodes.TransactionManagementError);
+                }
+                CheckPermissions(attributes.PrincipalRequirements, attributes.PermissionRequirements);
+            }
             return m_next.AsyncProcessMessage(im, ims);
         }
 
@@ -439,6 +449,8 @@ namespace Connectivity.Core.DataAccess
         {
             // set the current active permissions
             Utilities.SetCallcontextData<Permission.SystemPermission?>(attributes.PermissionRequirements);
+            try
+            {
 
 			// is this permission gatekeeper for system calls
             if (attributes.DatabaseRequirements == DatabaseReqs.RequiresNone)
@@ -465,6 +477,14 @@ namespace Connectivity.Core.DataAccess
 			}
 			// setup environment
 			SetupTransactionContext(attributes.TransactionRequirements, transdatabase, m_databaselock != null ? DatabaseUser.Admin : DatabaseUser.Service); 
+            }
+            catch
+            {
+                Utilities.SetCallcontextData<Permission.SystemPermission?>(m_previousPermissions);
+                if (m_databaselock != null)
+                    m_databaselock.Dispose();
+                throw;
+            }
         }
 
 		/// <summary>
