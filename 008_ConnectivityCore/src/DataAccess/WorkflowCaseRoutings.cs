@@ -322,12 +322,12 @@ namespace Connectivity.Core.DataAccess
         }
 
 		/// <summary>
-		/// Passes the routing member's own id where the overload below expects a user id. The add
-		/// overload passes UserId instead.
+		/// Passes the routing member's user id, which the overload below expects. The add
+		/// overload passes UserId as well.
 		/// </summary>
 		public static void RemoveWorkflowCaseRoutingMemberRole(ObjectsCore.WorkflowCase workflowCase, ObjectsCore.WorkflowCaseRoutingMember workflowCaseRoutingMember, ObjectsCore.WorkflowRole workflowRole)
 		{
-			RemoveWorkflowCaseRoutingMemberRole(workflowCase.Id, workflowCaseRoutingMember.Id, workflowRole.Id);
+			RemoveWorkflowCaseRoutingMemberRole(workflowCase.Id, workflowCaseRoutingMember.UserId, workflowRole.Id);
 		}
 
 		public static void RemoveWorkflowCaseRoutingMemberRole(long workflowCaseId, long userId, long roleId)
