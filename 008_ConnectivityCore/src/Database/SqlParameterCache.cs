@@ -286,7 +286,7 @@ namespace Connectivity.Core.Database
 			ArrayList keysToRemove;
 			// Enumerating a Hashtable while it changes throws, so keys are gathered and removed
 			// under one lock.
-			lock(paramCache)
+			lock(paramCache.SyncRoot)
 			{
 				keysToRemove = new ArrayList();
 				//find the list of parameters we're supposed to delete from the cache.
