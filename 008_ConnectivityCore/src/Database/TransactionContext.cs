@@ -111,19 +111,25 @@ namespace Connectivity.Core.Database
         /// </summary>
         internal void Close()
         {
-            if (m_transaction != null)
+            try
             {
-                if (m_transactionState == TransactionState.Complete)
+                if (m_transaction != null)
                 {
-                    m_transaction.Commit();
+                    if (m_transactionState == TransactionState.Complete)
+                    {
+                        m_transaction.Commit();
+                    }
+                    else
+                    {
+                        m_transaction.Rollback();
+                    }
                 }
-                else
-                {
-                    m_transaction.Rollback();
-                }
-                m_transaction = null;
             }
-            m_connection.Close();
+            finally
+            {
+                m_transaction = null;
+                m_connection.Close();
+            }
         }
 
         /// <summary>
@@ -264,6 +270,7 @@ namespace Connectivity.Core.Database
         /// </summary>
         private TransactionContext m_previousContext = TransactionBase.ActiveTransactionContext;
         private TransactionContext m_currentContext;
+        private TransactionContext m_reusedContext;
 
         public virtual void Dispose()
         {
@@ -283,6 +290,10 @@ namespace Connectivity.Core.Database
             if (m_currentContext != null)
             {
                 m_currentContext.SetAbort();
+            }
+            else if (m_reusedContext != null)
+            {
+                m_reusedContext.SetAbort();
             }
         }
 
@@ -346,6 +357,10 @@ namespace Connectivity.Core.Database
                 m_currentContext = new TransactionContext(database, databaseUser, transact);
                 Utilities.SetCallcontextData<TransactionContext>(m_currentContext);
             }
+            else
+            {
+                m_reusedContext = m_previousContext;
+            }
         }
 
         /// <summary>
@@ -355,12 +370,18 @@ namespace Connectivity.Core.Database
         {
             if (m_currentContext != null)
             {
-                if (closeContext)
+                try
                 {
-                    m_currentContext.Close();
+                    if (closeContext)
+                    {
+                        m_currentContext.Close();
+                    }
                 }
-                Utilities.SetCallcontextData<TransactionContext>(m_previousContext);
-                m_currentContext = null;
+                finally
+                {
+                    Utilities.SetCallcontextData<TransactionContext>(m_previousContext);
+                    m_currentContext = null;
+                }
             }
         }
 
