@@ -107,13 +107,13 @@ namespace Connectivity.Core.Exceptions
 			if (r == null)
 			{
 				StringBuilder z = new StringBuilder();
-				z.AppendFormat(x,s);
+				z.AppendFormat(x,s.Replace("{","{{").Replace("}","}}"));
 				string[] p = GetParams(null);
 				if (p != null)
 				{
 					int c = p.Length;
 					for (int i = 0; i<c; i++)
-						z.AppendFormat(x,p[i]);
+						z.AppendFormat(x,(p[i] ?? "").Replace("{","{{").Replace("}","}}"));
 				}
 				return z.ToString();
 			}
