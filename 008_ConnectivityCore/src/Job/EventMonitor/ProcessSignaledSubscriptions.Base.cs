@@ -83,10 +83,22 @@ namespace Connectivity.Core.Job.EventMonitor
                                                           packagedData.SignaledSubscToSignaledEvent, 
                                                           out unhandledEventids);
 
-                                // Cleanup covers only the events under the first subscription's
-                                // key. Events under the group's other keys are not deleted here.
+                                // Cleanup covers the events under every key in the group.
+                                ArrayList groupEvents = new ArrayList();
+                                foreach (EventSubscription groupSubscrip in subscWithSameUserId)
+                                {
+                                    string groupKey = SignaledSubscriptionData.GetHashKey(groupSubscrip.EventCategoryID,
+                                                                                          groupSubscrip.EventID,
+                                                                                          groupSubscrip.EntityID,
+                                                                                          groupSubscrip.KnowledgeVaultID);
+                                    ArrayList keyEvents = (ArrayList)packagedData.SignaledSubscToSignaledEvent[groupKey];
+                                    if (keyEvents != null)
+                                    {
+                                        groupEvents.AddRange(keyEvents);
+                                    }
+                                }
                                 CleanupSubscription(subscWithSameUserId, 
-                                                    (ArrayList)packagedData.SignaledSubscToSignaledEvent[hashKey], 
+                                                    groupEvents, 
                                                     unhandledEventids);
                             }
                         }
