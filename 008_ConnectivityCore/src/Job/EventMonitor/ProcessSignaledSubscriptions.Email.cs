@@ -88,6 +88,7 @@ namespace Connectivity.Core.Job.EventMonitor
             string lastName = string.Empty;
             string email = string.Empty;
             StringBuilder strEmailBody = new StringBuilder();
+            ArrayList handledEventids = new ArrayList();
             foreach (EventSubscription eventSubsc in eventSubscArray)
             {
                 // Category ids are looked up as given. They must match the upper-case keys used by
@@ -148,6 +149,7 @@ namespace Connectivity.Core.Job.EventMonitor
                                 continue;
                             }
 
+                            handledEventids.Add(signaledEvent.EventSignaledID);
                             if ((emailBdy != null) && (emailBdy.Length > 0))
                             {
                                 strEmailBody.Append("\n\n");
@@ -175,12 +177,17 @@ namespace Connectivity.Core.Job.EventMonitor
                         emailBoby       += Utilities.FormattedUserName(firstName, lastName);
                         try
                         {
-                            // Send errors are swallowed, so events already counted as handled are
-                            // deleted even if the mail never went out.
+                            // On a send error the events put into the mail are reported unhandled,
+                            // so they are kept for a later run.
                             EmailService.Send(email, strEmailSubject, (emailBoby + strEmailBody.ToString()), 0, null);
                         }
-                        catch (Exception)
-                        {}
+                        catch (Exception error)
+                        {
+                            Trace.WriteLineIf(JobService.TraceSwitch.TraceInfo,
+                                              new Exception("Connectivity.Core.Job.EventMonitor.EventEmailDispatcher - "+
+                                                            "EmailSignaledSubscriptions" + Environment.NewLine, error).ToString());
+                            unhandledEventids.AddRange(handledEventids);
+                        }
                     }                    
                 }
             }
