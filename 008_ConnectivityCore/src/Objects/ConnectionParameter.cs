@@ -22,8 +22,8 @@ namespace Connectivity.Core.Objects
 
         public ConnectionParameter(TimeSpan timeoutSpan)
         {
-            // Fractional seconds give text like "1.5", which GetExecutionTimeoutSpan cannot parse.
-            m_executionTimeoutSecs = timeoutSpan.TotalSeconds.ToString();
+            // Fractional seconds are dropped, since GetExecutionTimeoutSpan parses whole seconds only.
+            m_executionTimeoutSecs = ((int)timeoutSpan.TotalSeconds).ToString();
         }
 	            
         /// <summary>
