@@ -59,7 +59,15 @@ namespace Connectivity.Core.Objects
 
 		public override int GetHashCode()
 		{
-			return this.Identifier.GetHashCode();
+			unchecked
+			{
+				int hash = 17;
+				hash = hash * 31 + (this.JoinTable == null ? 0 : this.JoinTable.GetHashCode());
+				hash = hash * 31 + (this.JoinColumn == null ? 0 : this.JoinColumn.GetHashCode());
+				hash = hash * 31 + this.SourceTableId.GetHashCode();
+				hash = hash * 31 + (this.SourceColumn == null ? 0 : this.SourceColumn.GetHashCode());
+				return hash;
+			}
 		}
 	}
 }
