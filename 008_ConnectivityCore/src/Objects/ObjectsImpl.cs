@@ -492,16 +492,18 @@ namespace Connectivity.Core.DataAccess
             if (sbMandatory.Length > 0)
                 sbFinal.Append(sbMandatory.ToString());
 
+            bool firstClause = sbMandatory.Length == 0;
             foreach (StringBuilder sbSearchClause in sbSearch.Values)
             {
-                if (sbMandatory.Length == 0)
+                if (sbMandatory.Length == 0 && sbSearch.Count == 1)
                     sbFinal.Append(sbSearchClause.ToString());
                 else
                 {
-                    sbFinal.AppendLine("AND (");
+                    sbFinal.AppendLine(firstClause ? "(" : "AND (");
                     sbFinal.Append(sbSearchClause.ToString());
                     sbFinal.AppendLine(")");
                 }
+                firstClause = false;
             }
 
             return sbFinal.ToString();
