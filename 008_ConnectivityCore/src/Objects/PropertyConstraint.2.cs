@@ -120,7 +120,7 @@ namespace Connectivity.Core.Objects
                         {
                             // An empty string is never valid under Sentence case, because valid
                             // stays false.
-                            if (propertyValue.ToString().Length > 0)
+                            if (propertyValue.ToString().Trim().Length > 0)
                             {
                                 // The rebuilt text is trimmed, so a value with leading or trailing
                                 // spaces never matches itself. "hello world" becomes "Hello
