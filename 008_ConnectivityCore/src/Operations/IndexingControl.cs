@@ -103,6 +103,18 @@ namespace Connectivity.Core.Operations
                         windowsImpersonationContext.Undo();
                     }
                 }
+                else if (indexCatalog.Started == false)
+                {
+                    WindowsImpersonationContext windowsImpersonationContext = SystemPrincipal.CurrentPrincipal.ImpersonateWindowsAdmin();
+                    try
+                    {
+                        indexCatalog.Start();
+                    }
+                    finally
+                    {
+                        windowsImpersonationContext.Undo();
+                    }
+                }
                 fullContentInfo.Enabled = true;
                 KnowledgeVaults.SetFullContentInfo(this.knowledgeVault, fullContentInfo);
             }
