@@ -191,7 +191,7 @@ namespace Connectivity.Core.Operations
 					if (ValidateStepProducts(step.Products))
 					{
 						Transaction trx = step.IsTransactable 
-							? new Transaction(TransactionReqs.RequiresNone, GetDatabaseReqs(), DatabaseUser.System)
+							? new Transaction(TransactionReqs.RequiresNew, GetDatabaseReqs(), DatabaseUser.System)
 							: null;
 						try
 						{
@@ -201,6 +201,7 @@ namespace Connectivity.Core.Operations
 							}
 							MigrationOperation migrationstep = step.LoadOperation(GetDatabaseName());
 							migrationstep.Execute();
+							if (trx != null) { trx.SetComplete(); }
 						}
 						finally
 						{
