@@ -138,7 +138,24 @@ namespace Connectivity.Core.Operations
 			StopIndexing();
 
 			// relocate the store
-			RelocateResourcestore(currentStore, newStore);
+			try
+			{
+				RelocateResourcestore(currentStore, newStore);
+			}
+			catch
+			{
+				// the move was rolled back, so set indexing back as it was
+				try
+				{
+					RestartIndexing();
+				}
+				catch
+				{
+					// ignore
+				}
+
+				throw;
+			}
 
 			// restart indexing
 			try
