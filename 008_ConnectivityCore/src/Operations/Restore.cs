@@ -78,7 +78,8 @@ namespace Connectivity.Core.Operations
                 // aborts the restore.
                 RestoreLegacyData(emergencySource);
 
-                // Leaves m_databaselock set; it is released only at the end of the try block.
+                // Leaves m_databaselock set; it is released at the end of the try block, or in the
+                // catch before the rollback.
                 RestoreKnowledgeVaultMaster(emergencySource);
 
                 //
@@ -115,13 +116,18 @@ namespace Connectivity.Core.Operations
                     // When PostBackupStateID has no value, StateID is set to an empty string.
                     CD.MetadataState.Instance.StateID = emergencySource.PostBackupStateID != null ? emergencySource.PostBackupStateID.Value.ToString() : string.Empty;
 
-                    // Reached only on success. When an exception is thrown, the lock is not
-                    // disposed on this path.
+                    // Reached only on success; on an exception the catch below releases the lock.
                     m_databaselock.Dispose();
+                    m_databaselock = null;
                 }
             }
             catch (Exception)
             {
+                if (m_databaselock != null)
+                {
+                    m_databaselock.Dispose();
+                    m_databaselock = null;
+                }
                 // Rollback uses the emergency source's vault and library lists, or in
                 // IncrementalRestore the lists captured at construction.
                 RollbackRestore(emergencySource);
@@ -301,9 +307,8 @@ namespace Connectivity.Core.Operations
 				{
 					if (m_progressState != null)
 						m_progressState.IncrementAndNotify();
-					// This exits the whole method, not just this vault, so later vaults get no
-					// file store and no progress step.
-					return;
+					// Only this vault is skipped; later vaults are still processed.
+					continue;
 				}
 
 				// With no destination override, the store goes back to its original root;
