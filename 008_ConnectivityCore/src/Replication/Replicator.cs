@@ -283,9 +283,9 @@ namespace Connectivity.Core.Replication
 
                     // Validate against checksum
                     checksum = GetChecksumFromFilestore(resContext, res);
-                    // Only the file's existence is checked after download; the new checksum is
-                    // recorded as it is, not compared with res.Checksum.
-                    if (checksum == -1)
+                    // After download the file must exist and, when a checksum is recorded, match
+                    // res.Checksum.
+                    if (checksum == -1 || (res.Checksum != -1 && checksum != res.Checksum))
                     {
                         throw new Exception(String.Format(
                             ResourceUtil.GetString("Replicator"),
