@@ -287,7 +287,7 @@ namespace Connectivity.Core.Services
 
 		/// <summary>
 		/// update user password. only the user itself or a user with the
-		/// update permission can update the password.
+		/// admin update permission can update the password.
 		/// </summary>
 		[ServiceAPI(TransactionReqs.RequiresNew, DatabaseReqs.RequiresSystem
 			, SystemPermission.UserUpdate)]
@@ -301,10 +301,10 @@ namespace Connectivity.Core.Services
 			// Update Password.
 			//===========================================
 			SystemIdentity identity = SystemIdentity.CurrentIdentity;
-			// Same self-or-UserUpdate rule as UpdateUser, with the same BadId error on refusal.
+			// Self-or-AdminUserUpdate rule, with the same BadId error on refusal as UpdateUser.
 			// The password value itself is passed on without any check here.
 			if (identity.User.Id == userId
-				|| identity.HasPermission((long)SystemPermission.UserUpdate))
+				|| identity.HasPermission((long)SystemPermission.AdminUserUpdate))
 			{
 				Users.UpdatePassword(userId, password);
 			}
