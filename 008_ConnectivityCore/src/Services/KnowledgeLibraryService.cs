@@ -682,6 +682,8 @@ namespace Connectivity.Core.Services
 			if (KnowledgeMasters.PathExistsAtDBServer(newDb) || 
 				KnowledgeMasters.PathExistsAtDBServer(newLog))
 			{
+				// restore the previous source library
+				new AttachLibrary(srcLibrary.DatabaseName, srcDb, srcLog).Execute();
 				throw new CoreException(CoreErrCodes.DbFileAlreadyExists);
 			}
 
