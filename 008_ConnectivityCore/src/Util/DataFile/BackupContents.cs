@@ -80,12 +80,12 @@ namespace Connectivity.Core.Util.DataFile
 			} 
 			else // Get Vaults
 			{
-				string dbname = contentsStream.ReadLine().Trim();
+				string dbname = ReadTrimmedLine(contentsStream);
                 
                 for (; dbname != null && (dbname != KvmTagv1) && (dbname != KvmTagv2) && (dbname != KvmTagv3);
-						 dbname = contentsStream.ReadLine().Trim())
+						 dbname = ReadTrimmedLine(contentsStream))
 				{
-                    string p = contentsStream.ReadLine().Trim();
+                    string p = ReadTrimmedLine(contentsStream);
 
                     if(p == LibraryFilestoreTag)
                     {
@@ -96,6 +96,9 @@ namespace Connectivity.Core.Util.DataFile
                         contents.KnowledgeVaults.Add(new Objects.KnowledgeVault(0, dbname, p, Guid.Empty, DateTime.Now, 0));
                     }
 				}
+
+                if (dbname == null)
+                    throw new CoreException(CoreErrCodes.ContentfileWrongFormatted);
 
                 //Get Vault Master
 				contents.KnowledgeVaultMasterName = dbname.TrimEnd(new char[] { ' ', ':' });
@@ -163,6 +166,12 @@ namespace Connectivity.Core.Util.DataFile
                 }
             };
 		}
+
+        private static string ReadTrimmedLine(StreamReader reader)
+        {
+            string s = reader.ReadLine();
+            return s == null ? null : s.Trim();
+        }
 
         /// <summary>
         /// Determine VaultVersion.
