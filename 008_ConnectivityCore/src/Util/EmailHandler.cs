@@ -104,9 +104,8 @@ namespace Connectivity.Core.Util
 
             if (smtpAuthenticate)
             {
-                // When authentication is on, the local machine name is used as the credential
-                // domain.
-                mailSender.Credentials = new NetworkCredential(user, pass, System.Environment.MachineName);
+                // When authentication is on, the given user name and password are used as they are.
+                mailSender.Credentials = new NetworkCredential(user, pass);
             }
 
             // Any port of -1 or lower keeps the SmtpClient default port.
