@@ -381,10 +381,17 @@ namespace Connectivity.Core.Util
 			path = path.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar);
 
 			// Path is valid when rooted and cannonicalizing it returns the same path
-			if (Path.IsPathRooted(path) && String.Compare(path, Path.GetFullPath(path),true) == 0)
-				return true;
-			else
+			try
+			{
+				if (Path.IsPathRooted(path) && String.Compare(path, Path.GetFullPath(path),true) == 0)
+					return true;
+				else
+					return false;
+			}
+			catch (Exception)
+			{
 				return false;
+			}
 		}
 
 
