@@ -285,6 +285,7 @@ namespace Connectivity.Core.Util
             break;
           }
         case "any":
+        case "varchar":
         case "nvarchar":
         case "text":
         case "ntext":
