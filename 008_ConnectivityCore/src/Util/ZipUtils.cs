@@ -111,9 +111,9 @@ namespace Connectivity.Core.Util
                         }
                         using (FileStream fileStream = File.Create(filePath))
                         {
-                            // Entries with size 0 or an unknown size (-1) give an empty file, and
-                            // their data is not read.
-                            if (zipEntry.Size > 0)
+                            // Entries with size 0 give an empty file, and their data is not read.
+                            // Entries with an unknown size (-1) are read like any other.
+                            if (zipEntry.Size != 0)
                             {
                                 int size = 2048;
                                 byte[] data = new byte[size];
@@ -132,7 +132,7 @@ namespace Connectivity.Core.Util
                                         break;
                                     }
                                 } //while (true)
-                            } //if (zipEntry.Size > 0)
+                            } //if (zipEntry.Size != 0)
                         }
                     } //if (fileName != null && fileName.Length > 0)
                 } //while ((zipEntry = zipStream.GetNextEntry()) != null) 
@@ -236,10 +236,15 @@ namespace Connectivity.Core.Util
             {
                 outStream.SetLength(inArray.Length);
                 byte[] decompressedBytes = new byte[CHUNCK_SIZE];
-                // The loop ends only once the inflater reports that it is finished.
+                // The loop ends once the inflater reports that it is finished, and input that
+                // runs out before the end of the stream throws.
                 while (!inflater.IsFinished)
                 {
                     int nc = inflater.Inflate(decompressedBytes);
+                    if (nc == 0 && inflater.IsNeedingInput)
+                    {
+                        throw new Exception();
+                    }
                     outStream.Write(decompressedBytes, 0, nc);
                 }
                 outStream.SetLength(outStream.Position);
