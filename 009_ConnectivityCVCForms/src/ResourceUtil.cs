@@ -42,11 +42,10 @@ namespace Connectivity.CVC.Forms
             string stringValue = m_resources.GetString(resourceName);
             if (stringValue == null)
             {
-                // A missing string is replaced by its name plus placeholders {0}..{9}, so a
-                // String.Format call with up to ten arguments still succeeds and shows the name
-                // and arguments; for example "Title" with "a" becomes "Title:a" followed by
-                // spaces.
-                stringValue = resourceName + ":{0} {1} {2} {3} {4} {5} {6} {7} {8} {9}";
+                // A missing string is replaced by its name alone, so a String.Format call with
+                // any number of arguments still succeeds and shows the name; for example "Title"
+                // with "a" becomes "Title".
+                stringValue = resourceName;
             }
 
             return stringValue;
