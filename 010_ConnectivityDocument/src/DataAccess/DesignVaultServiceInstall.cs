@@ -447,9 +447,8 @@ namespace Connectivity.Document.DataAccess
 			Roles.AddPermission(SystemPermission.LabelRead, rscMgr.GetString("LabelRead"), adminRole, vaultEditorRole, vaultConsumerRole);
 			Roles.AddPermission(SystemPermission.LabelCreate, rscMgr.GetString("LabelCreate"), adminRole, vaultEditorRole);
 			Roles.AddPermission(SystemPermission.LabelDelete, rscMgr.GetString("LabelDelete"), adminRole, vaultEditorRole);
-			// AdminVault is granted to editor and consumer but not to adminRole, and with no
-			// label. Administrator rights come through a path that is not set here.
-			Roles.AddPermission(SystemPermission.AdminVault, null, vaultEditorRole, vaultConsumerRole);
+			// AdminVault is granted to adminRole only, and with no label.
+			Roles.AddPermission(SystemPermission.AdminVault, null, adminRole);
 			// UserUpdate and UserRead are granted to all three roles, including consumers.
 			Roles.AddPermission(SystemPermission.UserUpdate, rscMgr.GetString("UserUpdate"), adminRole, vaultConsumerRole, vaultEditorRole);
 			Roles.AddPermission(SystemPermission.UserRead, rscMgr.GetString("UserRead"), adminRole, vaultConsumerRole, vaultEditorRole);
@@ -644,10 +643,9 @@ namespace Connectivity.Document.DataAccess
 		private static string FileIterationTable = "FileIteration";
 		private static string FileMasterTable = "FileMaster";
 		/// <summary>
-		/// Groups by IterationID. Each group therefore holds one row, and MaxIteration is that
-		/// iteration's own number.
+		/// Gives each iteration the highest iteration number of its master as MaxIteration.
 		/// </summary>
-		private static string MaxIterTable = "SELECT IterationID,MAX(IterationNumber) as MaxIteration FROM dbo.Iteration GROUP BY IterationID";
+		private static string MaxIterTable = "SELECT i.IterationID, mx.MaxIteration FROM dbo.Iteration i INNER JOIN (SELECT MasterID, MAX(IterationNumber) as MaxIteration FROM dbo.Iteration GROUP BY MasterID) mx ON mx.MasterID = i.MasterID";
 		/// <summary>
 		/// Used only when Productstream is supported. A file iteration is flagged when any
 		/// iteration of the same master is linked to a committed item, either as a component xref
