@@ -397,6 +397,7 @@ namespace Connectivity.Document.Services
 				// ids, is turned into OBJECT_NOT_FOUND.
 				if (e.Message == "FOLDER_COUNT_MISMATCH")
 					throw new DocumentException(DocServiceErrCodes.OBJECT_NOT_FOUND);
+				throw;
 			}
 			return results;
 		}
@@ -1536,6 +1537,8 @@ namespace Connectivity.Document.Services
 						// see file status, admin settings, and design service.
 						try
 						{
+							if (psts.Code != 1)
+								continue;
 							// The size is read before deleting, because it cannot be read
 							// afterwards. Only deletions that succeed add to the reported total.
 							long psize = ResourceStore.GetResourceSize(ctx,resource);
@@ -2137,6 +2140,7 @@ namespace Connectivity.Document.Services
 				// FILE_NOT_FOUND.
 				if (e.Message == "FILE_COUNT_MISMATCH")
 					throw new DocumentException(DocServiceErrCodes.FILE_NOT_FOUND);
+				throw;
 			}
 
 			return results;
