@@ -971,13 +971,13 @@ namespace Connectivity.Document.Services
 					throw new DocumentException(DocServiceErrCodes.GET_FOLDERS_BY_FILE_MASTER_ID);
 				}
 
-				// A null result stops the loop and an empty result returns. Either way, the ids
-				// after it in the sorted list are not processed.
+				// A null or empty result skips this id. The ids after it in the sorted list are
+				// still processed.
 				System.Collections.ArrayList curResults = Connectivity.Document.DataAccess.Folders.DeleteFileFromFolder(id, folderId, true);
 				if(curResults == null)
-					break;
+					continue;
 				if(curResults.Count == 0)
-					return;
+					continue;
 	
 				// The stored copies are removed per file right after its database delete. If a
 				// later id throws, files processed earlier are already gone.
