@@ -645,10 +645,9 @@ namespace Connectivity.Document.Util {
             XmlDocument bomXmlDoc = BomXml.CreateXmlFromString(bomXml);
 
             if (bomXmlDoc != null) { // Open and migrate the XML if applicable
-                // The version is taken from the namespace of the document's first child node, so
-                // that node must be the root element. A leading declaration or comment has an
-                // empty namespace and falls through to the unknown-version error.
-                switch (bomXmlDoc.FirstChild.NamespaceURI) {
+                // The version is taken from the namespace of the document's root element. A
+                // leading declaration or comment is not consulted.
+                switch (bomXmlDoc.DocumentElement.NamespaceURI) {
                     case BomXml.UriUID_v3:
                         break;
                     case BomXml.UriUID_v2:
