@@ -63,12 +63,15 @@ namespace Connectivity.Explorer.Component
                     List<FilePath>[] parents = Components.GetAssociatedFilePathsByComponents(m_components,
                         ComponentServiceProxy.ComponentAssociationRelationEnum.AssumingComponent,
                         recurseParents, fileAttribs == File.Attributes.Referenced);
-                    // Relies on both results having one list per component, in the same order and
-                    // not null; a null child list fails here.
+                    // Relies on both results having one list per component, in the same order;
+                    // a null list for a component is treated as having no usages.
                     for (int i = 0; i < paths.Length; i++)
                     {
                         List<FilePath> tmpList = paths[i];
-                        tmpList.AddRange(parents[i]);
+                        if (tmpList == null)
+                            paths[i] = parents[i];
+                        else if (parents[i] != null)
+                            tmpList.AddRange(parents[i]);
                     }
                 }
             }
