@@ -133,7 +133,8 @@ namespace Connectivity.Explorer.Component
                 m_templates = BomExtractorUtils.GetAvailableTemplates();
                 // Both loading paths sort with the same comparer so combo indexes line up with
                 // m_templates.
-                Array.Sort(m_templates, new TemplateComparer());
+                if (m_templates != null)
+                    Array.Sort(m_templates, new TemplateComparer());
 
                 if ((m_templates != null) && (m_templates.Length != 0))
                 {
@@ -227,7 +228,8 @@ namespace Connectivity.Explorer.Component
             {
                 m_templates = BomExtractorUtils.GetAvailableTemplates();
 
-                Array.Sort(m_templates, new TemplateComparer());
+                if (m_templates != null)
+                    Array.Sort(m_templates, new TemplateComparer());
             }
 
             // With no templates, extraction is forced off and the combo stays disabled.
