@@ -68,6 +68,9 @@ namespace Connectivity.Explorer.Component
 		}
 
 		protected override void Dispose( bool disposing ) {
+		    if ( disposing ) {
+		        ComponentPropertyManagementController.ComponentPropertiesChanged -= new ComponentPropertyManagementController.ComponentPropertiesChangedDelegate(PropertyManagementDialog_ComponentPropertiesChanged);
+		    }
 		    base.Dispose( disposing );
 		}
 
@@ -79,8 +82,7 @@ namespace Connectivity.Explorer.Component
 			m_treeListDriver.HotCellHandler = this;
 
 			m_treeListDriver.SelectionChanged += new Connectivity.Explorer.Framework.TreeListDriver.SelectionChangedHandler( OnSelectionChanged );
-            // Static event: the subscription holds this control alive and is never removed in the
-            // code shown.
+            // Static event: the subscription holds this control alive until Dispose removes it.
             ComponentPropertyManagementController.ComponentPropertiesChanged += new ComponentPropertyManagementController.ComponentPropertiesChangedDelegate(PropertyManagementDialog_ComponentPropertiesChanged);
         }
 
