@@ -87,7 +87,8 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                         appPath = null;
                         continue;
                     }
-                    break;
+                    if (appPath != null)
+                        break;
                 }
             }
             return appPath;
