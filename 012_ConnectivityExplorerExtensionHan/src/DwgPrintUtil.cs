@@ -138,12 +138,17 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                         originPointX = layout.Extents.MinPoint.X;
                         originPointY = layout.Extents.MinPoint.Y;
                     }
+                    else
+                    {
+                        originPointX = db2.Extmin.X;
+                        originPointY = db2.Extmin.Y;
+                    }
 
                     // Builds a window of sheet size centred on the plot area: centre = plotArea /
                     // 2 + origin, half span = plotArea * div / 2. The "rightTop" values are the
                     // lower corner and the "leftBottom" values the upper one. Example: X axis 400,
                     // divX 0.7425 gives 51.5 and 348.5, a span of 297. In model space the origin
-                    // stays 0,0 rather than Extmin.
+                    // is Extmin.
                     double rightTopPointX = plotAreaXAxis / 2 * (1 - divX) + originPointX;
                     double rightTopPointY = plotAreaYAxis / 2 * (1 - divY) + originPointY;
 
@@ -441,12 +446,13 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 
                     #endregion
 
-                    // Only reached if every step succeeded. Any exception lands in the empty
-                    // catch, nothing is committed, and the copy is still saved below.
+                    // Only reached if every step succeeded. Any exception is passed on to the
+                    // caller, nothing is committed, and no copy is saved.
                     transaction.Commit();
                 }
                 catch
                 {
+                    throw;
                 }
                 finally
                 {
