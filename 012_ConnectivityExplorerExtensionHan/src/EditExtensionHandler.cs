@@ -40,8 +40,8 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
         }
 
         /// <summary>
-        /// Attaches to the AutoCAD instance registered as active and caches it for the handler's
-        /// lifetime. Returns null when none is running or the attach fails, and a later call tries
+        /// Attaches to the AutoCAD instance registered as active and caches it while it stays
+        /// reachable. Returns null when none is running or the attach fails, and a later call tries
         /// again.
         /// </summary>
         private AcadApplication App
@@ -51,7 +51,16 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                 // Test for this id an existing instance case
                 if (m_acadApp != null)
                 {
-                    return m_acadApp;
+                    try
+                    {
+                        // Touch the cached instance to make sure it is still running.
+                        bool visible = m_acadApp.Visible;
+                        return m_acadApp;
+                    }
+                    catch
+                    {
+                        m_acadApp = null;
+                    }
                 }
 
                 try
@@ -69,6 +78,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                 }
                 catch
                 {
+                    m_acadApp = null;
                     return null;
                 }
             }
