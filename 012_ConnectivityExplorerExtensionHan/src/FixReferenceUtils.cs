@@ -137,11 +137,10 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 
                     string newDir = string.Empty;
                     string fullNewFileName;
-                    // When NewFilePath ends with a separator, GetDirectoryName drops that
-                    // separator, so newDir then has no trailing separator; otherwise one is
-                    // appended. E.g. "C:\\a\\" gives "C:\\a", "C:\\a" gives "C:\\a\\".
+                    // When NewFilePath ends with a separator it is used as is; otherwise one is
+                    // appended. E.g. "C:\\a\\" and "C:\\a" both give "C:\\a\\".
                     if (curOpNode.NewFilePath.Length > 0 && curOpNode.NewFilePath[curOpNode.NewFilePath.Length - 1] == (char)Path.DirectorySeparatorChar)
-                        newDir = System.IO.Path.GetDirectoryName(curOpNode.NewFilePath);
+                        newDir = curOpNode.NewFilePath;
                     else
                         newDir = curOpNode.NewFilePath + (char)Path.DirectorySeparatorChar;
                     // An empty NewFileName means the file keeps its original name.
@@ -189,8 +188,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                 {
                     PluginOperationNode parentOpNode = null;   // store parent op node
                     // Matches on the full new file name, the same key built in
-                    // SetupReferenceReplacements; if no node matches, parentOpNode stays null and
-                    // the next line dereferences it.
+                    // SetupReferenceReplacements; if no node matches, the project is skipped.
                     foreach (PluginOperationNode opNode in opNodes)
                     {
                         if (opNode.FullyQualifiedNewFile == fileName)
@@ -199,6 +197,8 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                             break;
                         }
                     }
+                    if (parentOpNode == null)
+                        continue;
 
                     // build list of new xref paths from xrefs
                     ArrayList newXrefInfo = new ArrayList();
@@ -299,7 +299,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                         PluginOperationNode xrefNode = xref.OperationNode;
                         // Manually added dependencies and those rejected by IsFixableDependent are
                         // left untouched.
-                        if (!xref.ManualAdd && IsFixableDependent(dwgOpNode.FullyQualifiedNewFile, xrefNode.FullyQualifiedNewFile))
+                        if (!xref.ManualAdd && dwgOpNode != null && IsFixableDependent(dwgOpNode.FullyQualifiedNewFile, xrefNode.FullyQualifiedNewFile))
                         {
                             foundDependent = true;
                             // Dependencies reported as auto-publishing documentation are counted
