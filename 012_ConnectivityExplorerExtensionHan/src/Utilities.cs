@@ -30,7 +30,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
             {
                 return String.Format(".{0}", Path.DirectorySeparatorChar);
             }
-            string[] fromDirs = fromDir.Split(Path.DirectorySeparatorChar);
+            string[] fromDirs = fromDir.TrimEnd(Path.DirectorySeparatorChar).Split(Path.DirectorySeparatorChar);
             string[] toDirs = toPath.Split(Path.DirectorySeparatorChar);
             // Split always returns at least one element, so this branch is never taken.
             if (fromDirs.Length == 0 || toDirs.Length == 0)
