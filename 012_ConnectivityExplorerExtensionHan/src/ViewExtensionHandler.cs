@@ -29,14 +29,24 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
 
             string viewerTempDir = ViewUtils.GetViewerTempDir(selectedFileVersion);
             DirectoryInfo viewerTempDirInfo = new DirectoryInfo(viewerTempDir);
-            if (!viewerTempDirInfo.Exists)
+            bool download = !viewerTempDirInfo.Exists;
+            if (download)
                 viewerTempDirInfo.Create();
 
             string fileToView;
-            // The folder was just created if missing, so Exists here reflects the state read
+            // The folder was just created if missing, so download reflects the state read
             // before Create, and download is true only when the folder was new; files in an
             // existing folder are reused.
-            bool retVal = PreProcess(!viewerTempDirInfo.Exists, viewerTempDir, selectedFileVersion, out fileToView);
+            bool retVal = false;
+            try
+            {
+                retVal = PreProcess(download, viewerTempDir, selectedFileVersion, out fileToView);
+            }
+            finally
+            {
+                if (download && !retVal)
+                    DeleteTempDir(viewerTempDirInfo);
+            }
             if (retVal)
             {
                 try
@@ -84,6 +94,22 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                 fileToView = ehiDirectParent.LocalPath;
 
             return true;
+        }
+
+        private static void DeleteTempDir(DirectoryInfo dir)
+        {
+            try
+            {
+                foreach (FileInfo file in dir.GetFiles("*", SearchOption.AllDirectories))
+                    file.Attributes &= ~FileAttributes.ReadOnly;
+                dir.Delete(true);
+            }
+            catch (IOException)
+            {
+            }
+            catch (UnauthorizedAccessException)
+            {
+            }
         }
 
         private void View(string fileToView)
