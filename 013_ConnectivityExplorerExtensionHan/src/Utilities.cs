@@ -47,8 +47,8 @@ namespace Connectivity.Explorer.ExtensionHandlerCimmetry
 			{
 				if (args.ContainsKey("ProjectFile"))
 				{
-					// A non-string value becomes null through "as", and then IniFileName takes the
-					// project-file branch.
+					// A non-string value becomes null through "as", and then IniFileName falls back
+					// to the settings file beside the viewed file.
 					m_projectFile = args["ProjectFile"] as string;
 				}
 				if (args.ContainsKey("XREFPATH"))
@@ -166,7 +166,7 @@ namespace Connectivity.Explorer.ExtensionHandlerCimmetry
 				// Build the INI file name and the INI file.
 				string projectFileWithoutExtension = String.Empty;
 				System.IO.FileInfo fileInfo;
-				if (m_projectFile != String.Empty)
+				if (!String.IsNullOrEmpty(m_projectFile))
 				{
 					fileInfo = new System.IO.FileInfo(m_projectFile);
 					projectFileWithoutExtension = fileInfo.Name;
@@ -196,13 +196,13 @@ namespace Connectivity.Explorer.ExtensionHandlerCimmetry
 				Microsoft.Win32.RegistryKey sk = rk.OpenSubKey(subKey);
 				// This is the dir path with the exe
 				string path = (string)sk.GetValue("Path");	
-				// The registry value holds the directory, so cutting at the last backslash returns
-				// its parent; "C:\a\b" gives "C:\a".
+				// The registry value holds the directory, so it is returned without any trailing
+				// backslash; "C:\a\b\" gives "C:\a\b".
 				int indexToLastSlash = path.LastIndexOf("\\");
 				if (indexToLastSlash != -1)
 				{
 					// This returns the dir path without the exe.
-					return path.Substring(0, indexToLastSlash);
+					return path.TrimEnd('\\');
 				}
 				// A value with no backslash gives null, the same result as a missing key.
 				return null;
