@@ -933,7 +933,10 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 		{
 			m_rfCache = new List<ReferenceFileCacheEntry>();
 			ReferenceInfo rInfo = new ReferenceInfo(Doc);
-			foreach (object referencedFileDescriptorObj in Doc.File.ReferencedFileDescriptors)
+			IEnumerable referencedFileDescriptors = (InventorVersion <= 10) ?
+				(IEnumerable)Doc.ReferencedFileDescriptors :
+				(IEnumerable)Doc.File.ReferencedFileDescriptors;
+			foreach (object referencedFileDescriptorObj in referencedFileDescriptors)
 			{
 				bool isDatabaseRedirection;
 				string fullFileName;
