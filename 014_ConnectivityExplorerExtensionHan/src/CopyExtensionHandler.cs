@@ -106,7 +106,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                 copyRestriction = ResourceUtil.GetString("toolTipCannotChangeIPJ");
             else if (!Connectivity.Common.Utils.Path.HasExtension(opNode.OriginalFileName, ".idw", ".dwg", ".ipn") &&
                     newOpType == PluginOperationNode.FileOperationType.NONE)
-                ResourceUtil.GetString("toolTipInventorIgnore");
+                copyRestriction = ResourceUtil.GetString("toolTipInventorIgnore");
 
             return copyRestriction;
         }
@@ -131,7 +131,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                     else
                        foundParentNode = parentNode;
                 }
-                return true;
+                return foundParentNode != null;
             }
             return false;
         }
