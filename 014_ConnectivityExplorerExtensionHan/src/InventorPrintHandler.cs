@@ -48,18 +48,17 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                         break;
                     }
                 } else {
-                    // The loop below registers the first process that was also in the earlier
-                    // list, not a new one. found is never reset, so once it is set the outer loop
-                    // exits on that same pass.
-                    bool found = false;
+                    // The loop below registers the first process that was not in the earlier
+                    // list, which is the one just started.
                     foreach (Process newProcess in allInventorProcess) {
+                        bool found = false;
                         foreach (Process oldProcess in previousInventorProcess) {
                             if (newProcess.Id == oldProcess.Id) {
                                 found = true;
                                 break;
                             }
                         }
-                        if (found) {
+                        if (!found) {
                             PrinterUtil.InventorPID.Add(this.GetType(), (uint)newProcess.Id);
                             break;
                         }
