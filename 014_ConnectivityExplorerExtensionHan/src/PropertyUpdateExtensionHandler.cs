@@ -110,6 +110,8 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                             {
                                 record.Reason = string.Empty;
                                 successfulUpdate = true;
+                                if (bGetSafeName)
+                                    oneOrMorePropertiesValid = true;
                             }
                         }
                     }
