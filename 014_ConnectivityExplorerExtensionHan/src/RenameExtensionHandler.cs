@@ -175,7 +175,7 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
                         (!IsManualAttachment(node, childOpNode)))
                     {
                         fi = new System.IO.FileInfo(node.LocalPath);
-                        if (Path.HasExtension(fi.FullName, inventorExtensions) && node.CheckoutAllowed)
+                        if (Path.HasExtension(fi.FullName, inventorExtensions) && IsValidParent(node.FileVersion) && node.CheckoutAllowed)
                         {
                             // A referencing file with no project file is allowed only when its
                             // vault folder is a library. Otherwise the whole acquire fails.
