@@ -78,9 +78,8 @@ namespace Connectivity.Proxies.Item
         public static void UpdateItemRevision(SecurityContext secCtxt, ref Item revision, long primary, long[] secondary, Attmt[] attachments, PropInst[] userDefinedProperties, int activeInputs)
         {
             ItemServiceWse wse = GetService(secCtxt);
-            // Sends the value in secondary for both the secondary and the standard-component
-            // parameters of UpdateAndCommitItem.
-            revision = wse.UpdateAndCommitItem(revision, primary, secondary, secondary, attachments, userDefinedProperties, activeInputs);
+            // Sends no standard-component links to UpdateAndCommitItem.
+            revision = wse.UpdateAndCommitItem(revision, primary, secondary, null, attachments, userDefinedProperties, activeInputs);
         }
 
         /// <summary>
