@@ -81,7 +81,7 @@ namespace Connectivity.Services.Component
 
             //Create a map of component in the bom
             ArrayList compList = new ArrayList();
-            if (compBOMProxy == null || compBOMProxy.CompArray.Length == 0)
+            if (compBOMProxy == null || compBOMProxy.CompArray == null || compBOMProxy.CompArray.Length == 0)
             {
                 return compList;
             }
