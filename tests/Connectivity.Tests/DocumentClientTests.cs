@@ -90,6 +90,22 @@ namespace Connectivity.Tests
 		}
 
 		[Fact]
+		public void A_file_of_exactly_two_download_parts_comes_down_whole()
+		{
+			// 8 MB: two full 4 MB parts, so the request for a third part is past the end of the file.
+			byte[] content = new byte[8192 * 1024];
+			new Random(8).NextBytes(content);
+			string path = Path.Combine(m_vault.Local, "Even.dwg");
+			System.IO.File.WriteAllBytes(path, content);
+			Folder folder = m_vault.NewFolder("Even");
+			File file = m_folders.AddFile(folder, path, "even", null, null, null, null, null, FileClassification.None, false);
+
+			string target = Path.Combine(m_vault.Local, "evendown");
+			file.FileVersion.DownloadFileVersion(target, null);
+			Assert.Equal(content, System.IO.File.ReadAllBytes(Path.Combine(target, "Even.dwg")));
+		}
+
+		[Fact]
 		public void Associations_and_the_BOM_come_back_as_checked_in()
 		{
 			Folder folder = m_vault.NewFolder("Assembly");

@@ -1699,7 +1699,9 @@ namespace Connectivity.Proxies.Document
                     // Is this the failed message request case?
                     // If so, this just means we are finished with the final part (we were lucky enough to get back the
                     // the size of the download the first time around).
-                    if (e.Message == "1099")
+                    // The server answers a range past the end with INVALID_BYTE_RANGE (1192).
+                    string errorCode = Connectivity.Proxies.Utils.SoapExceptionParser.GetErrorCode(e);
+                    if (errorCode == "1099" || errorCode == "1192")
                     {
                         // Nothing to do, it is expected.
                     }
