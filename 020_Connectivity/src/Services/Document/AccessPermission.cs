@@ -246,12 +246,12 @@ namespace Connectivity.Services.Document
 				// snapshot; edits to it never reach the group.
 				AccessPermission[] arGroup = (AccessPermission[])group.PermisArray.ToArray(typeof(AccessPermission));
 
-				bool bResultOK = true;
+				bool bResultOK = arGroup.Length > 0 && arGroup.Length <= arPermis.Length;
 
 				// Comparison is by position and length of the group's list; the caller's list must
-				// be in the same order and at least as long, or indexing throws. A group with no
-				// permissions matches any input.
-				for (int j = 0; j < arGroup.Length; j++)
+				// be in the same order and at least as long, or the group does not match. A group
+				// with no permissions never matches here.
+				for (int j = 0; bResultOK && j < arGroup.Length; j++)
 				{
 					if (arGroup[j].Value != arPermis[j].Value)
 					{
@@ -278,15 +278,21 @@ namespace Connectivity.Services.Document
 		{
 			AccessPermissionGroup group = null;
 
-			// Name match ignores case. If no name matches, the loop leaves the last group
-			// selected, and an empty group list leaves it null so the return throws.
+			// Name match ignores case. If no name matches, the fallback group is selected, and
+			// if there is none an empty list is returned.
 			for (int i = 0; i < m_accessPermisGroups.Count; i++)
 			{
-				group = (AccessPermissionGroup)m_accessPermisGroups[i];
-				if (String.Compare(group.Name, groupName, true, CultureInfo.InvariantCulture) == 0)
+				AccessPermissionGroup candidate = (AccessPermissionGroup)m_accessPermisGroups[i];
+				if (String.Compare(candidate.Name, groupName, true, CultureInfo.InvariantCulture) == 0)
 				{
+					group = candidate;
 					break;
 				}
+			}
+
+			if (group == null)
+			{
+				group = m_unknownAccessPermisGroup;
 			}
 
 			// Reference comparison: only the exact fallback instance chosen in init counts as
@@ -300,7 +306,7 @@ namespace Connectivity.Services.Document
 				bUnknown = false;
 			}
 
-            return group.PermisArray;
+            return group != null ? group.PermisArray : new ArrayList();
 		}
 
         public ArrayList GetDefaultPermissions()
