@@ -796,8 +796,9 @@ namespace Connectivity.Services.Document
             if (currentComp.BOMStruct == BOMStructureEnum.Phantom)
             {
                 RemovePhantomChildren(currentComp);
+                compIndex = Array.IndexOf(this.m_serverState.CompArray, currentComp);
             }
-            long currentCompId = GetComponentDefId(compIndex);
+            long currentCompId = currentComp.Id;
 
             BOMComp replaceComp = CloneComponent(replaceBOMData.m_serverState.CompArray[replaceRootIndex]);
             // The current Id is kept, so existing instances, scheme occurrences and references
@@ -813,14 +814,14 @@ namespace Connectivity.Services.Document
             // Old properties are dropped before the source properties are copied, so the component
             // never keeps both sets.
             RemoveComponentAttributes(currentCompId);
-            CopyCompAttributesFromBOM(replaceBOMData, currentCompId, GetComponentDefId(replaceRootIndex));
+            CopyCompAttributesFromBOM(replaceBOMData, currentCompId, replaceBOMData.GetComponentDefId(replaceRootIndex));
 
             if (replaceComp.BOMStruct == BOMStructureEnum.Phantom)
             {
                 // Scheme occurrences are dropped only when the replacement is a phantom, before
                 // its children are copied in under the same Id.
                 RemoveSchemeOccurrences(currentCompId);
-                CopyPhantomChildren(replaceBOMData, currentCompId, GetComponentDefId(replaceRootIndex));
+                CopyPhantomChildren(replaceBOMData, currentCompId, replaceBOMData.GetComponentDefId(replaceRootIndex));
             }
         }
 
