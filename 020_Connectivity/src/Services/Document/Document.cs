@@ -63,16 +63,14 @@ namespace Connectivity.Services.Document
             if (obj == null || obj.GetType() != this.GetType())
                 return false;
 
-            // Compares hash codes, which are the truncated VersionId, so two versions whose ids
-            // differ only above 32 bits would compare equal.
-            return (obj.GetHashCode() == this.GetHashCode());
+            // Compares the full VersionId.
+            return (((FileVersion)obj).VersionId == this.VersionId);
         }
 
         public override int GetHashCode()
         {
-            // Convert.ToInt32 throws OverflowException once VersionId exceeds Int32.MaxValue, so
-            // this hash and Equals both fail for such ids.
-            return Convert.ToInt32(this.VersionId);
+            // Hashes the full 64-bit VersionId without overflow.
+            return this.VersionId.GetHashCode();
         }
 
         public override string ToString()
@@ -341,10 +339,9 @@ namespace Connectivity.Services.Document
 				Dependency dep = obj as Dependency;
 				if( dep == null ) return false;
 
-				// Parent and child are compared through FileVersion hash codes, i.e. by VersionId;
-				// LinkType takes no part in equality.
-				return this.m_parent.GetHashCode() == dep.m_parent.GetHashCode()
-					&& this.m_child.GetHashCode() == dep.m_child.GetHashCode()
+				// Parent and child are compared by VersionId; LinkType takes no part in equality.
+				return this.m_parent.VersionId == dep.m_parent.VersionId
+					&& this.m_child.VersionId == dep.m_child.VersionId
 					&& this.m_manualAdd == dep.m_manualAdd;
 			}
 
@@ -489,7 +486,7 @@ namespace Connectivity.Services.Document
 				if( obj == null || obj.GetType() != this.GetType() )
 					return false;
 
-				return( obj.GetHashCode() == this.GetHashCode() );
+				return( ((Path)obj).File.Equals( this.File ) );
 			}
 
 			public override int GetHashCode()
