@@ -73,6 +73,7 @@ namespace Connectivity.Services.Document
                 for (int i = 0; i < allFilesArray.Length; i++)
                 {
                     DocumentServiceProxy.File[] protoVersions = allFilesArray[i].Files;
+                    if (protoVersions != null)
                     foreach (DocumentServiceProxy.File protoVersion in protoVersions)
                    {
                        fileVersions.Add(FileVersion.Create(protoVersion, this));
