@@ -381,19 +381,19 @@ namespace Connectivity.Services.Document
 
         public override bool Equals(object obj)
         {
-            // Objects are equal only when their runtime types match exactly and their hash codes
-            // match, which here means the same MasterId.
+            // Objects are equal only when their runtime types match exactly and they have the
+            // same MasterId.
             if (obj == null || obj.GetType() != this.GetType())
             {
                 return false;
             }
-            return obj.GetHashCode() == this.GetHashCode();
+            return ((File)obj).MasterId == this.MasterId;
         }
 
         public override int GetHashCode()
         {
-            // Convert.ToInt32 throws OverflowException if MasterId is outside the int range.
-            return Convert.ToInt32(this.MasterId);
+            // Hashes the full 64-bit MasterId.
+            return this.MasterId.GetHashCode();
         }
 
         public FilePath FilePath
