@@ -40,13 +40,14 @@ namespace Connectivity.Web.Services.Objects
 		/// object passed into the function.</returns>
 		public static Connectivity.Content.Objects.ContentQuery ToServiceObject(ContentQuery query)
 		{
-			// Both constraintFields and returnFields must be non-null, because foreach over a null
-			// array throws NullReferenceException. An empty array gives an empty engine array.
+			// A null constraintFields or returnFields is treated like an empty array.
+			// An empty array gives an empty engine array.
 			// Elements are converted in order, so each engine index matches its position in the
 			// request.
 			Connectivity.Content.Objects.ContentQuery ret
 				= new Connectivity.Content.Objects.ContentQuery();
 			System.Collections.Generic.List<Connectivity.Content.Objects.QueryConstraint> constraints = new System.Collections.Generic.List<Connectivity.Content.Objects.QueryConstraint>();
+			if(query.constraintFields != null)
 			foreach(QueryConstraint constraint in query.constraintFields)
 			{
 				Connectivity.Content.Objects.QueryConstraint svcConst =
@@ -56,6 +57,7 @@ namespace Connectivity.Web.Services.Objects
 			ret.constraintFields = constraints.ToArray();
 
 			System.Collections.Generic.List<Connectivity.Content.Objects.QueryReturn> returns = new System.Collections.Generic.List<Connectivity.Content.Objects.QueryReturn>();
+			if(query.returnFields != null)
 			foreach(QueryReturn ret_field in query.returnFields)
 			{
 				Connectivity.Content.Objects.QueryReturn svcRet = QueryReturn.ToServiceObject(ret_field);
