@@ -73,15 +73,19 @@ namespace Connectivity.Web.Services
 		{
 			try
 			{
-                System.IO.Stream resourceStream = m_siteService.DownloadResource(
+                using (System.IO.Stream resourceStream = m_siteService.DownloadResource(
                     new Connectivity.Core.Objects.Resource(resourceid, versionid, version, extension),
-                    firstByte, lastByte);
-
-                // Length is read twice, once for the buffer size and once for the read count, so
-                // both use the same value.
+                    firstByte, lastByte))
+                {
+                // Length is read once for the buffer size, and the buffer is filled until that
+                // many bytes have been read.
                 byte[] buf = new byte[(int)resourceStream.Length];
-                resourceStream.Read(buf, 0, (int)resourceStream.Length);
+                int offset = 0;
+                int count;
+                while (offset < buf.Length && (count = resourceStream.Read(buf, offset, buf.Length - offset)) > 0)
+                    offset += count;
 				return buf;
+                }
 			}
 			catch(Exception ex)
 			{
