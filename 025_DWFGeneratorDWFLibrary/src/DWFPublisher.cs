@@ -162,9 +162,8 @@ namespace DWFGenerator.DWFLibrary
                     {
                         foreach(Document oDoc in oDocs)
                         {
-                            // Exact, case-sensitive path match; a differently cased path opens a
-                            // second copy.
-                            if(strFullFileName==oDoc.FullFileName)
+                            // Case-insensitive path match, as file paths are on Windows.
+                            if(string.Equals(strFullFileName, oDoc.FullFileName, StringComparison.OrdinalIgnoreCase))
                             {
                                 oSourceDoc = oDoc;
                                 break;
