@@ -111,11 +111,15 @@ namespace DWFGenerator.DWFLibrary.Utils
           // Both serialize and deserialize mark the file read-only afterwards, so each read or
           // write clears the attribute first or it fails.
           XmlSerializer serializer = new XmlSerializer(typeof(PublishOptions));
+          if (File.Exists(strFileName))
+          {
+            File.SetAttributes(strFileName, FileAttributes.Normal);
+          }
           TextWriter writer = new StreamWriter(strFileName, false);
           serializer.Serialize(writer, m_PublishOptions);
           writer.Close();
-          // A later call on an existing read-only file throws in the StreamWriter and returns
-          // false.
+          // Marked read-only again; a later call clears the attribute before opening the
+          // StreamWriter.
           File.SetAttributes(strFileName, FileAttributes.ReadOnly);
           bRes = true;
         }
