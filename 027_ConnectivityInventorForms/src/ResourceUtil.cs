@@ -27,10 +27,10 @@ namespace Connectivity.Inventor.Forms
 
             if (ret == null)
             {
-                // A missing name never yields null. The key comes back with ten placeholders, so a
-                // String.Format call with up to ten arguments still succeeds and shows the key,
-                // for example "Foo:a b" when two arguments are passed.
-                ret = resourceName + ":{0} {1} {2} {3} {4} {5} {6} {7} {8} {9}";
+                // A missing name never yields null. The key comes back without placeholders, so a
+                // String.Format call with any number of arguments still succeeds and shows the key,
+                // for example "Foo" when two arguments are passed.
+                ret = resourceName;
             }
             return ret;
         }
