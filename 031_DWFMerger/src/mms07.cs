@@ -24,7 +24,7 @@ namespace DWFMerger{
 		private unsafe void ReleaseNative()
 		{
 			// The name is freed before the struct because it is reached through it.
-			NativeMethods.delete(m_pDWFInputFile->m_fileName); NativeMethods.delete(m_pDWFInputFile); m_pDWFInputFile = null;
+			Marshal.FreeHGlobal(new IntPtr(m_pDWFInputFile->m_fileName)); NativeMethods.delete(m_pDWFInputFile); m_pDWFInputFile = null;
 		}
 
 		public override unsafe String ToString() { return new String( m_pDWFInputFile->m_fileName );}
@@ -38,7 +38,7 @@ namespace DWFMerger{
 
 			if (disposing) 
 			{
-				NativeMethods.delete(m_pDWFInputFile->m_fileName); NativeMethods.delete(m_pDWFInputFile); m_pDWFInputFile = null;
+				Marshal.FreeHGlobal(new IntPtr(m_pDWFInputFile->m_fileName)); NativeMethods.delete(m_pDWFInputFile); m_pDWFInputFile = null;
 			}
 			else 
 			{
