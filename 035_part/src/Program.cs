@@ -13,18 +13,18 @@ internal class InventorAddInRegInfo : IAddInRegistrationInfo
     /// from the search path, usually beside this executable.
     /// </summary>
     [System.Runtime.InteropServices.DllImport("InventorVault.dll", EntryPoint = "DllRegisterServer")]
-    internal static extern void Register_InventorAddInDLL();
+    internal static extern int Register_InventorAddInDLL();
     [System.Runtime.InteropServices.DllImport("IVComponent.dll", EntryPoint = "DllRegisterServer")]
-    internal static extern void Register_IVComponentDLL();
+    internal static extern int Register_IVComponentDLL();
     [System.Runtime.InteropServices.DllImport("TSVaultLib.dll", EntryPoint = "DllRegisterServer")]
-    internal static extern void Register_TSVaultLibDLL();
+    internal static extern int Register_TSVaultLibDLL();
 
     [System.Runtime.InteropServices.DllImport("InventorVault.dll", EntryPoint = "DllUnregisterServer")]
-    internal static extern void Unregister_InventorAddInDLL();
+    internal static extern int Unregister_InventorAddInDLL();
     [System.Runtime.InteropServices.DllImport("IVComponent.dll", EntryPoint = "DllUnregisterServer")]
-    internal static extern void Unregister_IVComponentDLL();
+    internal static extern int Unregister_IVComponentDLL();
     [System.Runtime.InteropServices.DllImport("TSVaultLib.dll", EntryPoint = "DllUnregisterServer")]
-    internal static extern void Unregister_TSVaultLibDLL();
+    internal static extern int Unregister_TSVaultLibDLL();
 
     private string m_guidStr = "{DB59141E-ED84-4211-A87D-31E2A8D91B22}";
 
@@ -57,16 +57,16 @@ internal class InventorAddInRegInfo : IAddInRegistrationInfo
     /// </summary>
     public void Register()
     {
-        Register_InventorAddInDLL();
-        Register_IVComponentDLL();
-        Register_TSVaultLibDLL();
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Register_InventorAddInDLL());
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Register_IVComponentDLL());
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Register_TSVaultLibDLL());
     }
 
     public void Unregister()
     {
-        Unregister_InventorAddInDLL();
-        Unregister_IVComponentDLL();
-        Unregister_TSVaultLibDLL();
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Unregister_InventorAddInDLL());
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Unregister_IVComponentDLL());
+        System.Runtime.InteropServices.Marshal.ThrowExceptionForHR(Unregister_TSVaultLibDLL());
     }
 
     /// <summary>
