@@ -214,7 +214,7 @@ namespace Autodesk.AutoCAD.LayerManager
       {
         using (SolidBrush foreBrush = new SolidBrush(DataGrid.ForeColor))
         {
-          base.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight);
+          Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight);
         }
       }
     }
