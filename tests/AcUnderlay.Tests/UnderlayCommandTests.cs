@@ -120,6 +120,17 @@ namespace AcUnderlay.Tests
 		}
 
 		[Fact]
+		public void DwfAttachDialogWithTheNewNameCancelledAttachesTheChosenSheetOfTheExistingUnderlay()
+		{
+			// The other plan.dwf gets no name, so the dialog offers only the drawing's plan and its sheets.
+			string output = Run(string.Format(AttachPlan, Plan) + "DWFATTACH\n" + Path.Combine(Dir, "other", "plan.dwf") +
+				"\nbtn_cancel\nListBox=Upper floor;checkBoxSpecifyInsertionPt=false;checkBoxSpecifyScale=false;btn_ok\nLIST\n");
+			Assert.DoesNotContain("failed", output);
+			Assert.Contains("definition=plan-Upper floor file=" + Plan + " item=Upper floor ", output);
+			Assert.DoesNotContain("Roof", output.Substring(output.LastIndexOf("Command: LIST")));
+		}
+
+		[Fact]
 		public void DwfClipRejectsOtherUnderlaysThenClipsAndTurnsTheClipOff()
 		{
 			string output = Run(string.Format(AttachPlan, Plan) + "-DGNATTACH\n" + Site + "\n\n0,0\n\n\n" +
