@@ -214,6 +214,25 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void ReplaceLayersOfANewGroupTakesTheLayersOfThePickedObjects()
+		{
+			string[] grouped = null;
+			Run("ALL\n\n",
+				On("MainForm", f =>
+				{
+					ToolBar tree = (ToolBar)Get(f, "tbTree_");
+					Call(f, "OnToolbarButtonClick", tree, new ToolBarButtonClickEventArgs((ToolBarButton)Get(f, "tbbtnNewGroup_")));
+					Click(f, "ID_MENUITEM_TREECTX_SELECTLAYERS_REPLACE_Click");
+					grouped = Rows(Grid(f));
+					Press(f, "btnOK_");
+				}));
+			Assert.Equal(new[] { "Walls" }, grouped);
+			Autodesk.AutoCAD.LayerManager.LayerFilterTree filters = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.LayerFilters;
+			Autodesk.AutoCAD.LayerManager.LayerGroup group = (Autodesk.AutoCAD.LayerManager.LayerGroup)filters.Root.NestedFilters.Cast<Autodesk.AutoCAD.LayerManager.LayerFilter>().Single(x => x.Name == "Group Filter1");
+			Assert.Equal(new[] { Layer("Walls").ObjectId }, group.LayerIds.Cast<ObjectId>().ToArray());
+		}
+
+		[Fact]
 		public void AnEmptyListShowsEmptyAndTheManagerGoesOn()
 		{
 			string[] inverted = null, searched = null, back = null;
