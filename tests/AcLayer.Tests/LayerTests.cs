@@ -233,6 +233,43 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void LayerFiltersOfADrawingWithMoreLayersThanFiltersAreKept()
+		{
+			// 120 more layers and 101 entries in the layer table's ACLYDICTIONARY: fewer filters
+			// than layers, so the manager keeps them.
+			ObjectId filterDict = ObjectId.Null;
+			string layers = string.Concat(Enumerable.Range(0, 120).Select(i => "LAYERNEW\nL" + i + "\n"));
+			Run(Setup + layers, db =>
+			{
+				using (Transaction t = db.TransactionManager.StartTransaction())
+				{
+					LayerTable table = (LayerTable)t.GetObject(db.LayerTableId, OpenMode.ForWrite);
+					table.CreateExtensionDictionary();
+					DBDictionary ext = (DBDictionary)t.GetObject(table.ExtensionDictionary, OpenMode.ForWrite);
+					DBDictionary filters = new DBDictionary();
+					filterDict = ext.SetAt("ACLYDICTIONARY", filters);
+					t.AddNewlyCreatedDBObject(filters, true);
+					for (int i = 0; i < 101; i++)
+					{
+						DBDictionary entry = new DBDictionary();
+						filters.SetAt("F" + i, entry);
+						t.AddNewlyCreatedDBObject(entry, true);
+					}
+					t.Commit();
+				}
+			}, "",
+				On("MainForm", f => Press(f, "btnOK_")));
+			Database drawing = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database;
+			using (Transaction t = drawing.TransactionManager.StartTransaction())
+			{
+				LayerTable table = (LayerTable)t.GetObject(drawing.LayerTableId, OpenMode.ForRead);
+				DBDictionary ext = (DBDictionary)t.GetObject(table.ExtensionDictionary, OpenMode.ForRead);
+				Assert.True(ext.Contains("ACLYDICTIONARY"));
+				Assert.Equal(filterDict, ext.GetAt("ACLYDICTIONARY"));
+			}
+		}
+
+		[Fact]
 		public void AnEmptyListShowsEmptyAndTheManagerGoesOn()
 		{
 			string[] inverted = null, searched = null, back = null;
