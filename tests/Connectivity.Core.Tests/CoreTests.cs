@@ -243,6 +243,16 @@ namespace Connectivity.Core.Tests
 		}
 
 		[Fact]
+		public void TraceMessageKeepsTheBracesOfAParameter()
+		{
+			// A parameter such as a file name may hold braces; the trace shows it as it is.
+			string message = new ExceptionEncoder(new CoreException(CoreErrCodes.DatabaseLocked, "part{1}.ipt"))
+				.GetTraceMessage();
+
+			Assert.Contains("part{1}.ipt", message);
+		}
+
+		[Fact]
 		public void SearchConditionBuildsItsClause()
 		{
 			SearchCondition contains = new SearchCondition(0, string.Empty, string.Empty, "nvarchar",
