@@ -72,5 +72,33 @@ namespace Connectivity.Core.Operations.Tests
 			Assert.Equal("603", m_server.Fault("JobService.asmx", JobNs, "ExecuteJob", "<jobId>" + Guid.Empty + "</jobId>"));
 			m_server.Fault("JobService.asmx", JobNs, "ExecuteJob", "<jobId>job</jobId>");
 		}
+
+		[Fact]
+		public void The_email_job_removes_the_handled_events_of_each_of_a_users_subscriptions()
+		{
+			string suffix = Guid.NewGuid().ToString("N").Substring(0, 6);
+			long cy = Convert.ToInt64(m_server.Scalar("INSERT INTO " + m_server.SystemDatabase + ".UserGroup (Name, FirstName, LastName, Email, CreateDate) " +
+				"VALUES ('cy" + suffix + "', 'Cy', 'Cole', 'cy" + suffix + "@localhost', UTC_TIMESTAMP()); SELECT LAST_INSERT_ID()"));
+			EventService events = new EventService();
+			using (SystemPrincipal.Assign(SignIn("Administrator", "")))
+			{
+				// One user, two subscriptions, both signaled before the job runs.
+				events.CreateSubscription(EntityCategory, 1, 601, 0, cy);
+				events.CreateSubscription(EntityCategory, 1, 602, 0, cy);
+				events.SignalEvent(EntityCategory, 1, 601, 0, 2, "Gear " + suffix, "File", null);
+				events.SignalEvent(EntityCategory, 1, 602, 0, 2, "Axle " + suffix, "File", null);
+			}
+
+			m_server.Call("JobService.asmx", JobNs, "ExecuteJob", "<jobId>" + EmailJob + "</jobId>");
+			string mail = null;
+			for (int i = 0; i < 50 && mail == null; i++, Thread.Sleep(100))
+				mail = m_server.Mails.Find(m => m.Contains("To: cy" + suffix + "@localhost"));
+			Assert.NotNull(mail);
+			Assert.Contains("Object: Gear " + suffix, mail);
+			Assert.Contains("Object: Axle " + suffix, mail);
+
+			// Both events were mailed, so both are gone.
+			Assert.Equal(0L, Convert.ToInt64(m_server.Scalar("SELECT COUNT(*) FROM " + m_server.SystemDatabase + ".SignaledEvent WHERE EntityId IN (601, 602)")));
+		}
 	}
 }
