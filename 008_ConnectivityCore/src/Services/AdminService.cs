@@ -272,10 +272,10 @@ namespace Connectivity.Core.Services
 				// update User.
 				//===========================================
 			SystemIdentity identity = SystemIdentity.CurrentIdentity;
-			// A caller who is neither the target user nor holds UserUpdate gets BadId rather than
-			// PermissionDenied. That is the same error an unknown or hidden id produces.
+			// A caller who is neither the target user nor holds AdminUserUpdate gets BadId rather
+			// than PermissionDenied. That is the same error an unknown or hidden id produces.
 			if (identity.User.Id == userId
-				|| identity.HasPermission((long)SystemPermission.UserUpdate))
+				|| identity.HasPermission((long)SystemPermission.AdminUserUpdate))
 			{
 				Users.UpdateUser(userId, firstName, lastName, email);
 			}
