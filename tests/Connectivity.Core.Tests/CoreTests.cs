@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.IO;
@@ -270,6 +271,66 @@ namespace Connectivity.Core.Tests
 			SearchCondition number = new SearchCondition(0, string.Empty, string.Empty, "bigint",
 				(long)SearchCondition.SearchOperatorEnum.GreaterThan, "12", SearchCondition.PropertySearchType.SingleProperty);
 			Assert.Equal("P.Size > 12", number.ConstructSQLClause("P.Size"));
+		}
+
+		[Fact]
+		public void OptionalConditionGroupsAreJoinedWithAnd()
+		{
+			// Two groups of optional conditions and no mandatory one: each group in parentheses,
+			// its members joined with OR, the groups with AND.
+			SearchCondition bolt = new SearchCondition(0, string.Empty, string.Empty, "nvarchar",
+				(long)SearchCondition.SearchOperatorEnum.Contains, "bolt", SearchCondition.PropertySearchType.SingleProperty);
+			bolt.CombineType = SearchCondition.CombiningOption.Optional;
+			SearchCondition size = new SearchCondition(0, string.Empty, string.Empty, "bigint",
+				(long)SearchCondition.SearchOperatorEnum.GreaterThan, "12", SearchCondition.PropertySearchType.SingleProperty);
+			size.CombineType = SearchCondition.CombiningOption.Optional;
+
+			SQLBuilder builder = new SQLBuilder();
+			builder.AddToSelectList(new List<PropertyData> { new PropertyData(new[] { "P.Id" }) });
+			builder.AddToWhereConditions(new List<SearchData> {
+				new SearchData("P.Name", "nvarchar", bolt), new SearchData("P.Title", "nvarchar", bolt), new SearchData("P.Size", "bigint", size) });
+			string sql = builder.SQL.Replace("\r\n", "\n");
+
+			Assert.Equal("WHERE\n(\nP.Name LIKE N'%bolt%'\nOR P.Title LIKE N'%bolt%'\n)\nAND (\nP.Size > 12\n)",
+				sql.Substring(sql.IndexOf("WHERE")).TrimEnd());
+		}
+	}
+
+	public class ZipTests
+	{
+		// A stream that can't seek, as a zip streamed to a pipe or a socket is written.
+		class ForwardOnlyStream : MemoryStream
+		{
+			public override bool CanSeek { get { return false; } }
+		}
+
+		[Fact]
+		public void UnzipKeepsTheDataOfEntriesWhoseSizeFollowsThem()
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "coretest_zip_" + Guid.NewGuid().ToString("N").Substring(0, 6));
+			Directory.CreateDirectory(Path.Combine(folder, "out"));
+			try
+			{
+				// Written without seeking, each entry's sizes come after its data (a data descriptor),
+				// so they read as unknown (-1) when the archive is read.
+				ForwardOnlyStream zipped = new ForwardOnlyStream();
+				using (ICSharpCode.SharpZipLib.Zip.ZipOutputStream zip = new ICSharpCode.SharpZipLib.Zip.ZipOutputStream(zipped))
+				{
+					zip.IsStreamOwner = false;
+					zip.PutNextEntry(new ICSharpCode.SharpZipLib.Zip.ZipEntry("Databases/vault_dbbak"));
+					byte[] content = System.Text.Encoding.ASCII.GetBytes("INSERT INTO t VALUES (1);");
+					zip.Write(content, 0, content.Length);
+				}
+				string zipFile = Path.Combine(folder, "backup.zip");
+				File.WriteAllBytes(zipFile, zipped.ToArray());
+
+				Assert.True(ZipUtils.UnzipContents(new FileInfo(zipFile), new DirectoryInfo(Path.Combine(folder, "out"))));
+				Assert.Equal("INSERT INTO t VALUES (1);", File.ReadAllText(Path.Combine(folder, "out", "Databases", "vault_dbbak")));
+			}
+			finally
+			{
+				Directory.Delete(folder, true);
+			}
 		}
 	}
 
