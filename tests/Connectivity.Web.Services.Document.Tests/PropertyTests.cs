@@ -114,5 +114,19 @@ namespace Connectivity.Web.Services.Document.Tests
 			Assert.Equal("Unknown", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-45']/*[local-name()='Val']").InnerText);
 			Assert.Equal("false", values.SelectSingleNode("//*[local-name()='PropInst'][@PropDefId='-33']/*[local-name()='Val']").InnerText);
 		}
+
+		[Fact]
+		public void Every_version_answers_the_highest_version_number_of_its_file()
+		{
+			string folder = m_server.NewFolder("Versions");
+			XmlDocument first = m_server.AddFile(folder, "versioned.txt", "v1");
+			string v1 = Attribute(first, "AddFileResult", "Id");
+			string master = Attribute(first, "AddFileResult", "MasterId");
+			m_server.NewVersion(folder, master, "v2");
+			string v3 = Attribute(m_server.NewVersion(folder, master, "v3"), "CheckinFileResult", "Id");
+			// intrinsic -22 (Max Iteration Number) through the document product's query knowledge
+			XmlDocument values = m_server.Doc("GetProperties", "<fileIds><long>" + v1 + "</long><long>" + v3 + "</long></fileIds><propertyDefinitionIds><long>-22</long></propertyDefinitionIds>");
+			Assert.Equal(new[] { "3", "3" }, values.SelectNodes("//*[local-name()='PropInst'][@PropDefId='-22']/*[local-name()='Val']").Cast<XmlNode>().Select(n => n.InnerText).ToArray());
+		}
 	}
 }
