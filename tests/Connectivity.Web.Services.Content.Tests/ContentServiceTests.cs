@@ -171,6 +171,8 @@ namespace Connectivity.Web.Services.Content.Tests
 			Assert.Equal(1, Call(library, "Search2", fasteners + "<recurse>false</recurse>").SelectNodes("//*[local-name()='Family']").Count);
 			Assert.Equal(3, Call(library, "Search2", fasteners + "<recurse>true</recurse>").SelectNodes("//*[local-name()='Family']").Count);
 			Assert.Equal(2, Call(library, "Search2", "<query maxResults=\"2\"><constraint property=\"Name\" operator=\"LIKE\"><value>%</value></constraint><return property=\"Name\" /></query><recurse>false</recurse>").SelectNodes("//*[local-name()='Family']").Count);
+			// No return field: the families alone.
+			Assert.Equal(2, Call(library, "Search2", "<query maxResults=\"0\"><constraint property=\"Category\" operator=\"IN\"><value>Bolts</value><value>Nuts</value></constraint></query><recurse>false</recurse>").SelectNodes("//*[local-name()='Family']").Count);
 
 			// The same as XML: a ContentQuery element.
 			XmlDocument xml = Call(library, "Search", "<searchXML><ContentQuery maxResults=\"0\" recurse=\"true\" xmlns=\"\"><constraint property=\"Category\" operator=\"IN\"><value>Bolts</value><value>Nuts</value></constraint></ContentQuery></searchXML>");
