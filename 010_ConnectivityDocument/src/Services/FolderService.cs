@@ -1077,9 +1077,9 @@ namespace Connectivity.Document.Services
 				System.Collections.ArrayList results =
 					Connectivity.Document.DataAccess.Folders.DeleteFileFromFolder(id, folderId, false);
 				if(results == null)
-					break;				
+					continue;				
 				if(results.Count == 0)
-					return;
+					continue;
 				
 				IResourceCtx vault = SystemPrincipal.CurrentPrincipal.KnowledgeVault;
 
