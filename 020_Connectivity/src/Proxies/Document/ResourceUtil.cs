@@ -19,10 +19,9 @@ namespace Connectivity.Proxies.Document
             string resource = m_resources.GetString(resourceName);
             if (resource == null)
             {
-                // A missing resource falls back to its own name plus placeholders {0} to {9}, so
-                // String.Format with up to ten arguments still shows which key and values were
-                // involved.
-                resource = resourceName + ":{0} {1} {2} {3} {4} {5} {6} {7} {8} {9}";
+                // A missing resource falls back to its own name, so String.Format with any
+                // number of arguments still shows which key was involved.
+                resource = resourceName;
             }
             return resource;
         }
