@@ -174,7 +174,7 @@ namespace Connectivity.Explorer.Component
 					}
 					else
 					{
-						IExtractionTemplate[] templates = BomExtractorUtils.GetAvailableTemplates();
+						IExtractionTemplate[] templates = BomExtractorUtils.GetAvailableTemplates() ?? new IExtractionTemplate[0];
 						foreach( IExtractionTemplate template in templates )
 						{
 							// Template names compare case-insensitively.
