@@ -91,8 +91,11 @@ public class ServerJobTests
 		return null;
 	}
 
-	[Fact]
-	public void Copy_a_drawing_with_its_reference_and_point_the_copy_at_the_copied_child()
+	[Theory]
+	[InlineData("")]
+	// The target folder as a folder path may be given, ending in a separator.
+	[InlineData("/")]
+	public void Copy_a_drawing_with_its_reference_and_point_the_copy_at_the_copied_child(string separator)
 	{
 		var messages = Handlers.RunAnsweringMessages(() =>
 		{
@@ -111,7 +114,7 @@ public class ServerJobTests
 			{
 				// The user copies the reference too; the command hands both on as copies.
 				node.OperationType = PluginOperationNode.FileOperationType.Copy;
-				node.NewFilePath = target;
+				node.NewFilePath = target + separator;
 				node.NewFileName = "New" + node.OriginalFileName;
 			}
 
