@@ -62,4 +62,30 @@ public class RegisterInventorAddInTests
             Directory.Delete(dir, true);
         }
     }
+
+    [Fact]
+    public void ALibraryWhoseRegistrationFailsIsReported()
+    {
+        // IVComponent's entry point returns E_FAIL: the run fails and TSVaultLib is not registered.
+        string dir = Path.Combine(Path.GetTempPath(), "reg-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(dir);
+        try
+        {
+            foreach (string f in new[] { "RegisterInventorAddIn.exe", "InventorRegistration.dll", "libInventorVault.so", "libTSVaultLib.so" })
+                File.Copy(Path.Combine(s_bin, f), Path.Combine(dir, f));
+            File.WriteAllText(Path.Combine(dir, "fail.c"), "int DllRegisterServer(void) { return (int)0x80004005; }\n");
+            using (Process gcc = Process.Start(new ProcessStartInfo("gcc", "-shared -fPIC -o libIVComponent.so fail.c") { WorkingDirectory = dir, UseShellExecute = false }))
+                gcc.WaitForExit();
+
+            string output;
+            Assert.Equal(1, Run(dir, "/register", out output));
+            Assert.Contains("InventorVault: DllRegisterServer", output);
+            Assert.Contains("Registration of RegisterInventorAddIn failed", output);
+            Assert.DoesNotContain("TSVaultLib: DllRegisterServer", output);
+        }
+        finally
+        {
+            Directory.Delete(dir, true);
+        }
+    }
 }
