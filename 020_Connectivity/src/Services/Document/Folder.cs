@@ -67,16 +67,15 @@ namespace Connectivity.Services.Document
 			if (obj == null || obj.GetType() != this.GetType())
 				{ return false; }
 
-			// Equality rests on Id alone, through GetHashCode. Two folders of the same runtime
-			// type with equal Id are equal even when their other state differs.
-			return obj.GetHashCode() == this.GetHashCode();
+			// Equality rests on Id alone. Two folders of the same runtime type with equal Id are
+			// equal even when their other state differs.
+			return ((Folder)obj).Id == this.Id;
 		}
 
 		//------------------------------------------------------------
 		public override int GetHashCode()
 		{
-			// Convert.ToInt32 throws OverflowException when Id exceeds the int range.
-			return System.Convert.ToInt32 (this.Id);
+			return this.Id.GetHashCode();
 		}
 
 		//------------------------------------------------------------
