@@ -333,21 +333,17 @@ namespace Connectivity.Services.Component
       }
 
       /// <summary>
-      /// Equality rests only on the hash code, meaning the Id for this type; two objects of the
-      /// same runtime type with equal Ids are equal whatever their other fields.
+      /// Equality rests only on the Id; two objects of the same runtime type with equal Ids are
+      /// equal whatever their other fields.
       /// </summary>
       public override bool Equals( object obj )
       {
          if ((obj == null) || (obj.GetType() != this.GetType()))
             return false;
-         return (obj.GetHashCode() == this.GetHashCode());
+         return (((Component)obj).Id == this.Id);
       }
 
-      /// <summary>
-      /// Convert.ToInt32 throws OverflowException for an Id outside the int range, so such a
-      /// component cannot be hashed, compared or stored as a dictionary key.
-      /// </summary>
-      public override int  GetHashCode()            { return Convert.ToInt32(this.Id); }
+      public override int  GetHashCode()            { return this.Id.GetHashCode(); }
 
       public override string ToString()             { return this.Name; }
         
@@ -395,14 +391,10 @@ namespace Connectivity.Services.Component
       {
          if ((obj == null) || (obj.GetType() != this.GetType()))
             return false;
-         return (obj.GetHashCode() == this.GetHashCode());
+         return (((ComponentInstance)obj).Id == this.Id);
       }
 
-      /// <summary>
-      /// Like Component, Convert.ToInt32 throws OverflowException when the instance id is outside
-      /// the int range.
-      /// </summary>
-      public override int  GetHashCode()   { return Convert.ToInt32(m_serverState.CompInstId); }
+      public override int  GetHashCode()   { return m_serverState.CompInstId.GetHashCode(); }
 
       public override string ToString()    { return Id.ToString(); }
         
