@@ -9,7 +9,7 @@ cd "$ROOT"
 PORT="${BACKEND_WEB_PORT:-8280}"
 SITE="$ROOT/022_ConnectivityWebServices/site"
 if [ -z "$BACKEND_NO_BUILD" ]; then
-  for proj in 022_ConnectivityWebServices/Connectivity.Web.Services.csproj 021_ConnectivityWebServices/Connectivity.Web.Services.Content.csproj 023_ConnectivityWebServicesObjects/Connectivity.Web.Services.Objects.csproj stubs/WebHost/WebHost.csproj; do
+  for proj in 022_ConnectivityWebServices/Connectivity.Web.Services.csproj 021_ConnectivityWebServices/Connectivity.Web.Services.Content.csproj 023_ConnectivityWebServicesObjects/Connectivity.Web.Services.Objects.csproj stubs/ComponentService/ComponentService.csproj stubs/WebHost/WebHost.csproj; do
     dotnet build "$proj" -v q -nologo >/dev/null || { dotnet build "$proj" -v q -nologo; exit 1; }
   done
 fi
