@@ -32,7 +32,7 @@ namespace Connectivity.InventorAddin.EdmAddin
         {
             // Inventor takes icons only as picture objects, so the Windows Forms icon is wrapped
             // in one (the VB6 compatibility conversion is not in Mono).
-            return(stdole.IPictureDisp) new IconPicture(icon);
+            return new IconPicture(icon);
         }
         /// <summary>
         /// All three buttons use this overload, so each is a query-only command under the add-in's
