@@ -272,7 +272,8 @@ BEGIN
       CREATE TEMPORARY TABLE tmp_DocDelMasters (FileMasterId BIGINT NOT NULL PRIMARY KEY);
       INSERT IGNORE INTO tmp_DocDelMasters SELECT l.FileMasterId FROM v_DocFolderFile l JOIN tmp_DocFolders t ON t.FolderId = l.FolderId;
       SELECT f.*, s.Server AS OnSite FROM v_DocLatestFile f JOIN tmp_DocDelMasters d ON d.FileMasterId = f.FileMasterId
-        LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName;
+        LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName
+       WHERE NOT EXISTS (SELECT 1 FROM v_DocFolderFile o LEFT JOIN tmp_DocFolders t ON t.FolderId = o.FolderId WHERE o.FileMasterId = d.FileMasterId AND t.FolderId IS NULL);
       DELETE a FROM Association a JOIN tmp_DocFolders t ON t.FolderId = a.FromId WHERE a.EntityClassId IN (6, 7);
       DELETE a FROM Association a JOIN tmp_DocFolders t ON t.FolderId = a.ToId WHERE a.EntityClassId = 7;
       DELETE lf FROM LabelFile lf JOIN tmp_DocFolders t ON t.FolderId = lf.FolderId;
@@ -442,7 +443,7 @@ BEGIN
   SELECT v_code AS Code, v_info AS Info, p_FileMasterId AS ChildId, v_parent AS ParentId;
   IF v_code = 0 THEN
     SELECT f.*, s.Server AS OnSite FROM v_DocLatestFile f LEFT JOIN IterSite s ON s.IterationId = f.FileIterationId AND s.Server = p_SiteName
-     WHERE f.FileMasterId = p_FileMasterId;
+     WHERE f.FileMasterId = p_FileMasterId AND NOT EXISTS (SELECT 1 FROM v_DocFolderFile WHERE FileMasterId = p_FileMasterId AND FolderId <> p_FolderId);
     DELETE FROM Association WHERE FromId = p_FolderId AND ToId = p_FileMasterId AND EntityClassId = 6;
     DELETE lf FROM LabelFile lf JOIN Iteration i ON i.IterationId = lf.FileIterationId WHERE lf.FolderId = p_FolderId AND i.MasterId = p_FileMasterId;
     IF NOT EXISTS (SELECT 1 FROM v_DocFolderFile WHERE FileMasterId = p_FileMasterId) THEN
