@@ -48,6 +48,22 @@ namespace Connectivity.Web.Services.Document.Tests
 		}
 
 		[Fact]
+		public void A_shared_file_keeps_its_contents_when_deleted_from_one_folder_or_with_a_folder()
+		{
+			string from = m_server.NewFolder("From"), to = m_server.NewFolder("To");
+			string below = Attribute(m_server.Doc("AddFolder", "<name>Below</name><parentId>" + from + "</parentId><isLibrary>false</isLibrary>"), "AddFolderResult", "Id");
+			XmlDocument one = m_server.AddFile(from, "one.txt", "one"), two = m_server.AddFile(below, "two.txt", "two");
+			m_server.Doc("ShareFile", "<fileMasterId>" + Id(one, "AddFile", "MasterId") + "</fileMasterId><folderId>" + to + "</folderId>");
+			m_server.Doc("ShareFile", "<fileMasterId>" + Id(two, "AddFile", "MasterId") + "</fileMasterId><folderId>" + to + "</folderId>");
+
+			m_server.Doc("DeleteFileFromFolder", "<fileMasterId>" + Id(one, "AddFile", "MasterId") + "</fileMasterId><folderId>" + from + "</folderId>");
+			m_server.Doc("DeleteFolderHierarchy", "<folderId>" + from + "</folderId>");
+			Assert.Equal(2, Attributes(m_server.Doc("GetLatestFilesByFolderId", "<folderId>" + to + "</folderId><includeHidden>true</includeHidden>"), "File", "Id").Count);
+			Assert.Equal("one", Encoding.UTF8.GetString(Convert.FromBase64String(Text(m_server.Doc("DownloadFile", "<fileId>" + Id(one, "AddFile") + "</fileId><allowSync>false</allowSync>"), "fileContents"))));
+			Assert.Equal("two", Encoding.UTF8.GetString(Convert.FromBase64String(Text(m_server.Doc("DownloadFile", "<fileId>" + Id(two, "AddFile") + "</fileId><allowSync>false</allowSync>"), "fileContents"))));
+		}
+
+		[Fact]
 		public void Associations_link_versions_and_a_used_version_is_not_purged()
 		{
 			string folder = m_server.NewFolder("Assy");
