@@ -450,10 +450,6 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                     // caller, nothing is committed, and no copy is saved.
                     transaction.Commit();
                 }
-                catch
-                {
-                    throw;
-                }
                 finally
                 {
                     if (dbObject != null)

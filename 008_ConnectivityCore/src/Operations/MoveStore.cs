@@ -142,31 +142,19 @@ namespace Connectivity.Core.Operations
 			{
 				RelocateResourcestore(currentStore, newStore);
 			}
-			catch
+			finally
 			{
-				// the move was rolled back, so set indexing back as it was
+				// restart indexing, also when the move failed and was rolled back
 				try
 				{
+					// Failures are swallowed: after a move the vault already points at the new
+					// store and the move has succeeded; after a failed move its error is passed on.
 					RestartIndexing();
 				}
 				catch
 				{
 					// ignore
 				}
-
-				throw;
-			}
-
-			// restart indexing
-			try
-			{
-				// Failures after relocation are swallowed, since the vault already points at the
-				// new store and the move has succeeded.
-				RestartIndexing();
-			}
-			catch
-			{
-				// ignore
 			}
 
 			// delete the old files store
