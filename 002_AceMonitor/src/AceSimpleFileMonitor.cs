@@ -147,11 +147,12 @@ namespace AceMonitor
             FileNameReadOnlyPair TargetFile = null;
             //scan the list of known files in the path with that extension to see if 
             //the file that caused this event is one we are interested in..
-            foreach (FileNameReadOnlyPair o in _fileList)
+            foreach (FileNameReadOnlyPair o in _fileList.ToArray())
                 if (e.FullPath.ToLower() == o.fileNameAndPath) TargetFile = o;
             // A watcher covers every file with its extension in the folder, so events for files
             // that were never added are ignored here. Paths are compared in lower case because
-            // every stored path is lower case.
+            // every stored path is lower case. The list is copied first: a host may add or remove
+            // files on its own thread while this event runs on the watcher's.
             if (TargetFile == null) return;  //we are not interested in changes that do not occur to files contained in the this._fileList
             try
             {
@@ -238,7 +239,7 @@ namespace AceMonitor
             // Either the new or the old name can match a watched file. At most one rename event is
             // sent, because of the break. The stored path is not updated, so a file that has been
             // renamed away is still watched under its old name.
-            foreach (FileNameReadOnlyPair o in _fileList)
+            foreach (FileNameReadOnlyPair o in _fileList.ToArray())
                 if ((e.FullPath.ToLower() == o.fileNameAndPath) || (e.OldFullPath.ToLower() == o.fileNameAndPath))
                 {
                     //we found the file we are interested in
@@ -249,9 +250,9 @@ namespace AceMonitor
                     }
                     catch (COMException comEx)
                     {
-                        // This uses the same retry rule as onChanged, but once retries run out, or
-                        // the error is a different COM error, it is rethrown wrapped, not
-                        // swallowed. The exception then escapes on the watcher's thread.
+                        // This uses the same retry rule as onChanged: once retries run out, or the
+                        // error is a different COM error, the event is dropped, as nothing on the
+                        // watcher's thread could handle it.
                         if ((_appBusyErrorRetry < 100) && (comEx.ErrorCode == unchecked((Int32)0x8001010A)))
                         {
                             Thread.Sleep(100); //100msec delay then try again
@@ -259,11 +260,9 @@ namespace AceMonitor
                             this.onRenamed(source, e);
                         }
                         else
-                        {
                             _appBusyErrorRetry = 0;
-                            throw new COMException(comEx.ToString(), comEx);
-                        }
                     }
+                    catch {}
                     break;
                 }
         }
