@@ -112,8 +112,8 @@ internal partial class Module1
 		}
 		else if (azg == flag)
 		{
-			result.InitializePromptManager();
 			result = c.PrefPrMgr.Instance();
+			result.InitializePromptManager();
 			azg = false;
 		}
 		return result;
