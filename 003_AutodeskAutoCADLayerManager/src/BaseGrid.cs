@@ -105,8 +105,8 @@ namespace Autodesk.AutoCAD.LayerManager
 				GridColumnStylesCollection cols = tab.GridColumnStyles;
 				if (cols.Count > 0)
 				{
-					// Example: columns of 100 and 150 in a 300-wide client plus a 17-wide
-					// scrollbar give 250 < 317, so the last column grows by 317-250-5 = 62.
+					// Example: columns of 100 and 150 in a 300-wide client less a 17-wide
+					// scrollbar give 250 < 283, so the last column grows by 283-250-5 = 28.
 					int totalwidth =  (tab.RowHeadersVisible ? tabCtrl.RowHeaderWidth : 0);
 					foreach (DataGridColumnStyle col in cols)
 					{
@@ -114,7 +114,7 @@ namespace Autodesk.AutoCAD.LayerManager
 					}
 					DataGridColumnStyle last = cols[cols.Count -1];
 					// The column widths + mouse pad is smaller than the standard size, increase the last column's width
-					int ctrlwidth = tabCtrl.ClientRectangle.Width + VertScrollBar.Size.Width;
+					int ctrlwidth = tabCtrl.ClientRectangle.Width - VertScrollBar.Size.Width;
 					if ( totalwidth < ctrlwidth )
 					{
 						last.Width += ctrlwidth - totalwidth - 5;

@@ -31,6 +31,22 @@ namespace AcLayer.Tests
 		}
 
 		[Fact]
+		public void ColumnsFitBesideTheVerticalScrollBarWithoutAHorizontalOne()
+		{
+			string setup = Setup;
+			for (int i = 0; i < 30; i++) setup += "LAYERNEW\nL" + i + "\n";
+			bool vertical = false, horizontal = true;
+			Run(setup, "", On("MainForm", f =>
+			{
+				vertical = ((ScrollBar)Get(Grid(f), "VertScrollBar")).Visible;
+				horizontal = ((ScrollBar)Get(Grid(f), "HorizScrollBar")).Visible;
+				Press(f, "btnCancel_");
+			}));
+			Assert.True(vertical);
+			Assert.False(horizontal);
+		}
+
+		[Fact]
 		public void NewLayerIsNamedInTheGridAndRenameKeepsItsSettings()
 		{
 			string output = Run("LAYERS\n", On("MainForm", f =>
