@@ -165,14 +165,10 @@ namespace Autodesk.AutoCAD.LayerManager
 			OnPropertyChanged("Description");
 		}
 
-		/// <summary>
-		/// Raises the "Description" notice, not "IsUsed", so listeners keyed on IsUsed are not told
-		/// of this change.
-		/// </summary>
 		protected virtual void OnIsUsedChanged()
 		{
 			LayerViewManager.Current.RegenRequired = 1;
-			OnPropertyChanged("Description");
+			OnPropertyChanged("IsUsed");
 		}
 
 		protected virtual void OnIsErasedChanged()
