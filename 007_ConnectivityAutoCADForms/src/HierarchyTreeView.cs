@@ -163,7 +163,11 @@ namespace Connectivity.AutoCAD.Forms
             else
             {
                 TreeNode root = m_treeView.Nodes[0];
+                // The nodes only take the model's states here: AfterCheck would write each one
+                // back and push a parent's state onto its children, losing their own.
+                m_treeView.AfterCheck -= new TreeViewEventHandler( OnTreeViewAfterCheck );
                 UpdateNodes( root );
+                m_treeView.AfterCheck += new TreeViewEventHandler( OnTreeViewAfterCheck );
             }
 
             m_treeView.EndUpdate();

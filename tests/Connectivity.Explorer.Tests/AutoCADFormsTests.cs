@@ -85,4 +85,37 @@ public class AutoCADFormsTests
 			}
 		});
 	}
+
+	[Fact]
+	public void ReactivatingTheViewShowsTheModelsMixedChecksAndKeepsThem()
+	{
+		Ui.Run(() =>
+		{
+			Item root = new Item("main.dwg", true);
+			Item sub = new Item("sub.dwg", true);
+			Item first = new Item("first.dwg", true);
+			Item second = new Item("second.dwg", true);
+			root.Children.Add(sub);
+			sub.Children.Add(first);
+			sub.Children.Add(second);
+			using (Form form = new Form())
+			{
+				HierarchyViewControl control = new HierarchyViewControl(root);
+				form.Controls.Add(control);
+				form.Show();
+				// The model changes while the view is away, then the view is shown again.
+				sub.Checked = true;
+				first.Checked = true;
+				control.View.ActivateView();
+				TreeNode node = control.View.m_treeView.Nodes[0].Nodes[0];
+				Assert.False(second.Checked);
+				Assert.True(node.Checked);
+				Assert.True(node.Nodes[0].Checked);
+				Assert.False(node.Nodes[1].Checked);
+				// A check made after it still reaches the model and the children.
+				node.Checked = false;
+				Assert.False(first.Checked);
+			}
+		});
+	}
 }
