@@ -58,6 +58,8 @@ namespace Connectivity.Web.Services.Admin.Tests
 			// Roles: the seeded Administrator role and its permissions; given and taken.
 			Assert.Contains("Administrator", Attributes(Call("GetAllRoles", ""), "Role", "Name"));
 			Assert.Equal(new[] { "1" }, Attributes(Call("GetRolesByUserId", "<userId>" + annId + "</userId>"), "Role", "Id").ToArray());
+			// The seeded Administrator role has a system name: a system role.
+			Assert.Equal(new[] { "true" }, Attributes(Call("GetRolesByUserId", "<userId>" + annId + "</userId>"), "Role", "IsSys").ToArray());
 			Assert.Empty(Attributes(Call("GetRolesByUserId", "<userId>" + bobId + "</userId>"), "Role", "Id"));
 			int rolePermissions = Attributes(Call("GetPermissionsByRoleId", "<roleId>1</roleId>"), "Permis", "Id").Count;
 			Assert.True(rolePermissions > 20);

@@ -56,11 +56,10 @@ namespace Connectivity.Web.Services.Objects
 		public string m_name;
 
 		/// <summary>
-		/// XmlSerializer writes only public members, so this private field is never emitted under
-		/// IsSys.
+		/// True for a system role (one with a system name); sent as IsSys.
 		/// </summary>
 		[XmlAttribute(AttributeName="IsSys")]
-		private bool m_isSystemRole;
+		public bool m_isSystemRole;
 
 		[XmlAttribute(AttributeName="Descr")]
 		private string m_description;
