@@ -434,9 +434,9 @@ namespace Connectivity.Explorer.ExtensionHandlerInventor
 
                     // NOTE: If the library is empty, we need to make sure empty folders don't exist
                     System.IO.DirectoryInfo newDir = new System.IO.DirectoryInfo(fileLocations.ContentCenterPath);
-                    // Delete(false) works only on an empty folder. The check keeps a populated
-                    // content folder from being removed or throwing.
-                    if ((newDir.GetFiles().Length == 0) && (newDir.GetDirectories().Length == 0))
+                    // Delete(false) works only on an empty folder. The check keeps a missing or
+                    // populated content folder from being removed or throwing.
+                    if (newDir.Exists && (newDir.GetFiles().Length == 0) && (newDir.GetDirectories().Length == 0))
                     {
                         newDir.Delete(false);
                     }

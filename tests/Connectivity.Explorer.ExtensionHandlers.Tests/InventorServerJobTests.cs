@@ -340,4 +340,29 @@ public class InventorServerJobTests
 		// No viewer is installed here: the launcher of 013 takes its not-installed path.
 		Assert.Equal(new[] { "The viewer is not installed on this computer." }, messages);
 	}
+
+	[Fact]
+	public void View_an_assembly_whose_project_has_a_content_library_with_no_local_folder()
+	{
+		Inventor.FileLocations locations = new Inventor.ApprenticeServerComponentClass().FileLocations;
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			Designs("ViewContent");
+			// The project's content library, in a vault folder never downloaded.
+			locations._SetLibraryVault("Content Center Files", "$/ViewContent/Content");
+			FileVersion frame = Latest("$/ViewContent/Frame.iam");
+			IViewExtensionHandler handler = (IViewExtensionHandler)Handlers.For("document.view", frame.Name)[0];
+			try
+			{
+				handler.View(frame, (IViewLauncherExtensionHandler)Handlers.For("document.viewlauncher", "a.txt")[0]);
+			}
+			finally
+			{
+				locations._SetLibraryVault("Content Center Files", "");
+			}
+			// The project file was rewritten and handed to the launcher with the assembly.
+			Assert.Single(Directory.GetFiles(ViewUtils.GetViewerTempDir(frame), "Designs.ipj.ini", SearchOption.AllDirectories));
+		});
+		Assert.Equal(new[] { "The viewer is not installed on this computer." }, messages);
+	}
 }
