@@ -271,15 +271,16 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                     {
                         copyResults.Add(new PluginStatus(Path.GetFileName(File), PluginStatus.PluginStatusCode.Error,
                             Utilities.ResourceUtil.Format("copyCannotOpenFile", Path.GetFileName(File))));
-                        // This return skips all remaining files in the map.
-                        return false;
+                        // The remaining files in the map are still repaired.
+                        continue;
                     }
 
                     if (!myDB.IsSupportedFileVersion())
                     {
                         copyResults.Add(new PluginStatus(Path.GetFileName(File), PluginStatus.PluginStatusCode.Error,
                             Utilities.ResourceUtil.GetString("copyDesignACADOldVersion")));
-                        return false;
+                        myDB.Close();
+                        continue;
                     }
 
                     PluginOperationNode dwgOpNode = null;   // store dwg op node
@@ -342,7 +343,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                                     {
                                         copyResults.Add(new PluginStatus(xrefNode.NewFileName, PluginStatus.PluginStatusCode.Error,
                                             Utilities.ResourceUtil.Format("acadRepairError", Path.GetFileName(xrefNode.NewFileName))));
-                                        return false;
+                                        continue;
                                     }
                                 }
                                 // An excluded dependency is not copied, so its xref block is
@@ -363,7 +364,6 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                                     {
                                         copyResults.Add(new PluginStatus(xrefNode.OriginalFileName, PluginStatus.PluginStatusCode.Error,
                                             Utilities.ResourceUtil.Format("acadRepairError", Path.GetFileName(xrefNode.OriginalFileName))));
-                                        return false;
                                     }
                                     continue;
                                 }
@@ -401,7 +401,6 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                                         {
                                             copyResults.Add(new PluginStatus(xrefNode.NewFileName, PluginStatus.PluginStatusCode.Error,
                                                 Utilities.ResourceUtil.Format("acadRepairError", Path.GetFileName(xrefNode.NewFileName))));
-                                            return false;
                                         }
                                     }
                                 }
@@ -417,8 +416,7 @@ namespace Connectivity.Explorer.ExtensionHandlerAutocad
                             myDB.Save(false);
                         }
                     }
-                    catch { copyResults.Add(new PluginStatus(File, PluginStatus.PluginStatusCode.Error, Utilities.ResourceUtil.GetString("acadFileSaveError"))); return false; }
-                    // Not reached when an earlier step returns false.
+                    catch { copyResults.Add(new PluginStatus(File, PluginStatus.PluginStatusCode.Error, Utilities.ResourceUtil.GetString("acadFileSaveError"))); }
                     myDB.Close();
                 }
             }

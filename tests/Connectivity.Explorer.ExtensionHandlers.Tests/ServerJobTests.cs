@@ -132,6 +132,46 @@ public class ServerJobTests
 	}
 
 	[Fact]
+	public void Copy_drawings_where_one_cannot_be_opened_and_point_the_others_at_the_copies()
+	{
+		var messages = Handlers.RunAnsweringMessages(() =>
+		{
+			string target = Path.Combine(SignIn(), "Copy");
+			// Top.dwg references A.dwg and B.dwg, each referencing Leaf.dwg; in each folder one of
+			// A and B is password-protected. The copies have the same names either way, so the
+			// handler meets them in the same order, and one of the two runs meets the locked one
+			// before the other.
+			foreach (string locked in new[] { "A", "B" })
+			{
+				Connectivity.Services.Document.Folder folder = m_vault.NewFolder("Locked" + locked);
+				Connectivity.Services.Document.File leaf = m_vault.AddFile(folder, "Leaf.dwg", DrawingText());
+				long[] children = new[] { "A", "B" }.Select(name => m_vault.AddFile(folder, name + ".dwg", name == locked
+					? "CAD-STANDIN-DRAWING 1 ENCRYPTED\nXREF\tLeaf\tLeaf.dwg" : DrawingText("XREF\tLeaf\tLeaf.dwg"), new[] { leaf.FileVersion.Id }).FileVersion.Id).ToArray();
+				m_vault.AddFile(folder, "Top.dwg", DrawingText("XREF\tA\tA.dwg", "XREF\tB\tB.dwg"), children);
+
+				FileVersion top = Latest("$/Locked" + locked + "/Top.dwg");
+				ICopyExtensionHandler handler = (ICopyExtensionHandler)Handlers.For("document.copy", top.Name)[0];
+				ArrayList nodes = Handlers.Download(handler.GetDependents(top, FileVersion.DependencyRelationEnum.Children, false));
+				foreach (PluginOperationNode node in nodes)
+				{
+					node.OperationType = PluginOperationNode.FileOperationType.Copy;
+					node.NewFilePath = target;
+					node.NewFileName = "New" + node.OriginalFileName;
+				}
+				ArrayList results;
+				Assert.False(handler.DoCopy(nodes, new Progress(), out results));
+				Assert.False(handler.PostCopy(out results));
+				Assert.Equal(new[] { "New" + locked + ".dwg" }, results.Cast<PluginStatus>().Where(r => !r.Success).Select(r => r.Name).ToArray());
+				string[] lines = File.ReadAllLines(Path.Combine(target, "NewTop.dwg"));
+				Assert.Contains("XREF\tA\tNewA.dwg", lines);
+				Assert.Contains("XREF\tB\tNewB.dwg", lines);
+				Assert.Contains("XREF\tLeaf\tNewLeaf.dwg", File.ReadAllLines(Path.Combine(target, "New" + (locked == "A" ? "B" : "A") + ".dwg")));
+			}
+		});
+		Assert.Empty(messages);
+	}
+
+	[Fact]
 	public void Move_a_drawing_and_repair_the_reference_of_the_parent_left_behind()
 	{
 		var messages = Handlers.RunAnsweringMessages(() =>
